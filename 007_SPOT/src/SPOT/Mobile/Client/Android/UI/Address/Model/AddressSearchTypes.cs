@@ -1,0 +1,8 @@
+namespace SPOT.Mobile.Client.Android.UI.Address.Model
+{
+    public enum AddressSearchTypes
+    {
+        Google,
+        Teologic
+    }
+}

@@ -1,0 +1,8 @@
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop
+{
+    public enum LockerDropOffStage
+    {
+        LockerUnit,
+        Confirmation
+    }
+}

@@ -1,0 +1,9 @@
+using System;
+
+namespace SPOT.Mobile.Client.Android.UI.Orders.Model
+{
+    public class ListRowDelivery : IListRowItem
+    {
+        public override ListRowType Type => ListRowType.DeliveryRequest;
+    }
+}

@@ -1,0 +1,8 @@
+namespace SPOT.Mobile.Client.Android.UI.TermsOfUse
+{
+    public enum TermsOfUseType
+    {
+        SignUp,
+        Delivery
+    }
+}

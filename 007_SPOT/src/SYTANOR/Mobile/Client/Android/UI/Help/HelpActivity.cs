@@ -1,0 +1,27 @@
+using Android.App;
+using Android.OS;
+using Android.Widget;
+using SYTANOR.Mobile.Client.Android.Code;
+using SYTANOR.Mobile.Client.Android.UI.Helper;
+using SYTANOR.Mobile.Client.Android.UI.Menu;
+
+namespace SYTANOR.Mobile.Client.Android.UI.Help
+{
+    [Activity(Label = "HelpActivity", Theme = "@style/MyThemeNoTitle")]
+    public class HelpActivity : AuthorizeActivity
+    {
+        protected override void OnCreate(Bundle savedInstanceState)
+        {
+            this.Title = Settings.Views.Help.ViewTitle.Value;
+            base.OnCreate(savedInstanceState);
+            SetContentView(Resource.Layout.ActivityHelp);
+            
+            var root = this.FindViewById<RelativeLayout>(Resource.Id.root);
+            root.SetFrameworkImage(Settings.Views.General.BackgroundImage);
+
+            LeftIcon = LeftIconType.Back;
+
+            SetActionBar();
+        }
+    }
+}

@@ -1,0 +1,11 @@
+using Java.Lang;
+
+namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+{
+	public class OrderCoupon
+	{
+		public string Amount { get; set; }
+
+		public string Name { get; set; }
+	}
+}

@@ -1,0 +1,10 @@
+using Java.Lang;
+
+namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+{
+	public class OrderDiscount
+	{
+		public string Amount { get; set; }
+		public string Name { get; set; }
+	}
+}

@@ -1,0 +1,12 @@
+using Java.Lang;
+
+namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+{
+	public class OrderItemDetail : Object
+	{
+		public string Name { get; set; }
+		public string Price { get; set; }
+
+		public string DescriptorType { get; set; }
+	}
+}

@@ -1,0 +1,15 @@
+using Java.Lang;
+
+namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+{
+	public class OrderLocker
+	{
+		public string LockerPINType { get; set; }
+
+		public string LockerBank { get; set; }
+
+		public string LockerNumber { get; set; }
+
+		public string LockerPIN { get; set; }
+	}
+}

@@ -1,0 +1,7 @@
+namespace SYTANOR.Mobile.Client.Android.UI.Route.Model
+{
+    public class ListHeader
+    {
+        public string GroupName { get; set; }
+    }
+}

@@ -1,0 +1,21 @@
+using Android.Content;
+using Android.Widget;
+using Android.Views;
+using SYTANOR.Mobile.Client.Android.UI.General;
+using SYTANOR.Mobile.Client.Android.Code;
+
+namespace SYTANOR.Mobile.Client.Android.UI.Route.Model
+{
+	public class RoutePickupEntry
+	{
+		public string Date { get; set; }
+		public string TimeRange { get; set; }
+		public bool Selected { get; set; }
+		public RoutePickupEntry (string date, string timeRange, bool selected)
+		{
+			this.Date = date;
+			this.TimeRange = timeRange;
+			this.Selected = selected;
+		}
+	}
+}

@@ -1,0 +1,12 @@
+using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using System.Collections.Generic;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA
+{
+    public class GetNotificationsV2ReturnObject : ISPOTAPIReturnObject
+    {
+        public List<NotificationMethod> NotificationMethods { get; set; }
+
+        public List<NotificationType> NotificationTypes { get; set; }
+    }
+}

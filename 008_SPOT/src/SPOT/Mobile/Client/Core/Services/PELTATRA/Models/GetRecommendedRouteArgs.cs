@@ -1,0 +1,11 @@
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class GetRecommendedRouteArgs
+    {
+        public string EntryMode { get; set; }
+
+        public GeoLocation Location { get; set; }
+
+        public Address Address { get; set; }
+    }
+}

@@ -1,0 +1,12 @@
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class LoginArgs
+    {
+        public string User { get; set; }
+        public string Password { get; set; }
+        public string AuthProvider { get; set; }
+        public string AuthToken { get; set; }
+	}
+}

@@ -1,0 +1,14 @@
+using System;
+using System.Collections.Generic;
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class PostLockerEventParams
+	{
+		public Guid LockerID { get; set; }
+		public string EventType { get; set; }
+		public string Comments { get; set; }
+		public List<Guid> InvoiceIDList { get; set; }
+    }
+}

@@ -1,0 +1,19 @@
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class ResetWithMobileLoginCodeParams
+    {
+        public string PhoneNumber { get; set; }
+        public string MobileLoginCode { get; set; }
+        public string EmailAddress { get; set; }
+        public string Password { get; set; }
+    }
+
+    public class ResetWithMobileLoginCodeReturnObject
+    {
+        public bool Success { get; set; }
+        public string Message { get; set; }
+        public CustomerLookupSummary CustomerInfo { get; set; }
+    }
+}

@@ -1,0 +1,12 @@
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class RetrieveCustomerFeedbackParams
+    {
+        public string FeedbackCategory { get; set; }
+        public int NextFeedbackNumber { get; set; }
+        public int MaximumCount { get; set; }
+        public string Direction { get; set; }
+    }
+}

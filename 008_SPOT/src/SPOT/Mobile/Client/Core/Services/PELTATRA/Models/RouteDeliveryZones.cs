@@ -1,0 +1,9 @@
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class RouteDeliveryZones
+    {
+        public double Latitude { get; set; }
+        public double Longitude { get; set; }
+        public int Ordinal { get; set; }
+    }
+}

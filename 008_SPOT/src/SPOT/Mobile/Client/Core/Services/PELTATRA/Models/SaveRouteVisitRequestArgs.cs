@@ -1,0 +1,47 @@
+using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class SaveRouteVisitRequestArgs
+	{
+		public string VisitType { get; set; }
+		public string PickupDate { get; set; }
+		public string RouteSessionID { get; set; }
+		public int InsertAsStopNumber { get; set; }
+		public int ETAOffset { get; set; }
+		public int DetourTime { get; set; }
+		public int DetourDistance { get; set; }
+		public string DeliveryDate { get; set; }
+		public string Comments { get; set; }
+		public string InstructionsRequests { get; set; }
+		public int DeliveryType { get; set; }
+		public string DeliveryComments { get; set; }
+		public string PickupTimeRange { get; set; }
+		public string PickupStartTime { get; set; }
+		public string PickupEndTime { get; set; }
+		public string DeliveryTimeRange { get; set; }
+		public string DeliveryStartTime { get; set; }
+		public string DeliveryEndTime { get; set; }
+		public string PickupRouteID { get; set; }
+		public string PickupRouteName { get; set; }
+		public string DeliveryRouteID { get; set; }
+		public string DeliveryRouteName { get; set; }
+		public bool PickupIsRegular { get; set; }
+		public bool PickupIsCancelled { get; set; }
+		public bool DeliveryIsRegular { get; set; }
+		public bool DeliveryIsCancelled { get; set; }
+		public decimal PickupServiceFee { get; set; }
+		public string PickupServiceFeeAdjName { get; set; }
+		public bool DeliveryIsRush { get; set; }
+		public string DeliveryRushCaption { get; set; }
+		public decimal DeliveryRushFee { get; set; }
+		public string DeliveryRushFeeAdjName { get; set; }
+		public string DeliveryRushDate { get; set; }
+		public bool AcceptTerms { get; set; }
+		public bool AcceptTermsBypass { get; set; }
+		public bool StandbyEnabled { get; set; }
+		public SaveRouteVisitRequestArgs_Address PickupAddress { get; set; } = new SaveRouteVisitRequestArgs_Address();
+		public SaveRouteVisitRequestArgs_Address DeliveryAddress { get; set; } = new SaveRouteVisitRequestArgs_Address();
+	}
+}

@@ -1,0 +1,10 @@
+using System;
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class SaveSignUpAttemptReturnObject
+	{
+		public Guid SignupAttemptID { get; set; }
+    }
+}

@@ -1,0 +1,15 @@
+using System;
+using System.Collections.Generic;
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class ServiceWindowOverride
+	{
+		public Guid ID { get; set; }
+		public Guid ServiceWindowID { get; set; }
+		public int AppliesToDaysOfWeek { get; set; }
+		public List<ServiceType> ServiceTypes { get; set; }
+		public decimal ServiceFee { get; set; }
+    }
+}

@@ -1,0 +1,14 @@
+using System;
+using SPOT.Mobile.Client.Core.Services.PELTATRA;
+
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class SetPushTokenArgs
+    {
+        public Guid CustomerID { get; set; }
+        public Guid ApplicationID { get; set; }
+        public string Platform { get; set; }
+        public string PushToken { get; set; }
+        public bool Enabled { get; set; }
+    }
+}

@@ -1,0 +1,8 @@
+namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+{
+    public class ValidatePhoneNumberParams
+    {
+        public string PhoneNumber { get; set; }
+        public int? Mode { get; set; }
+    }
+}

@@ -1,0 +1,41 @@
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Data.Entities;
+using SPOT.Mobile.Client.Core.Data.Infrastructure;
+
+namespace SPOT.Mobile.Client.Core.Services
+{
+    public class StorageService
+    {
+        private readonly DB _db;
+        private readonly ILog _log;
+
+        public StorageService(DB db, ILog log)
+        {
+            _db = db;
+            _log = log;
+        }
+
+        private LocalStorage _localStorage;
+
+        public LocalStorage GetLocalStorage()
+        {
+            if(_localStorage == null)
+            {
+                _localStorage = _db.LocalStorage.GetOrNull(0);
+            }
+            return _localStorage ?? new LocalStorage();
+        }
+
+        public void SaveLocalStorage(LocalStorage storage)
+        {
+            _db.LocalStorage.Save(storage);
+            _localStorage = null;
+        }
+
+        public void ClearLocalStorage()
+        {
+            _db.LocalStorage.ClearAllCachedData();
+            _localStorage = null;
+        }
+    }
+}

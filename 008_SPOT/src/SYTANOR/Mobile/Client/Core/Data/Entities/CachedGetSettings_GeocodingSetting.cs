@@ -1,0 +1,14 @@
+using SQLite;
+
+namespace SYTANOR.Mobile.Client.Core.Data.Entities
+{
+    [PreserveAttribute(AllMembers = true)]
+    public class CachedGetSettings_GeocodingSetting
+    {
+        [PrimaryKey, AutoIncrement]
+        public int? Id { get; set; }
+        public string Enabled { get; set; }
+        public string AddressLookupMethod { get; set; }
+        public string GoogleAPIKey { get; set; }
+    }
+}

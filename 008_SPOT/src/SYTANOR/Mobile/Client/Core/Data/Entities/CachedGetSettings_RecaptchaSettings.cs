@@ -1,0 +1,12 @@
+using SQLite;
+
+namespace SYTANOR.Mobile.Client.Core.Data.Entities
+{
+    [PreserveAttribute(AllMembers = true)]
+    public class CachedGetSettings_RecaptchaSettings
+    {
+        [PrimaryKey, AutoIncrement]
+        public int? Id { get; set; }
+        public string SiteKey { get; set; }
+    }
+}

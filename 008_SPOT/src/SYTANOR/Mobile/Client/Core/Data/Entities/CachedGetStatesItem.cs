@@ -1,0 +1,20 @@
+using System;
+using SQLite;
+using SQLiteNetExtensions.Attributes;
+
+namespace SYTANOR.Mobile.Client.Core.Data.Entities
+{
+    [Preserve(AllMembers = true)]
+    public class CachedGetStatesItem
+    {
+        [PrimaryKey, AutoIncrement]
+        public int? Id { get; set; }
+
+        public Guid NodeID { get; set; }
+
+        public String Key { get; set; }
+
+        public String Name { get; set; }
+
+    }
+}
