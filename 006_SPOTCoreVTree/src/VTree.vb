@@ -1034,9 +1034,9 @@ Imports System.Xml
      .Replace(ChrW(39), "&apos;") _
      .Replace("""", "&quot;")
 
-    For loopVar As Integer = 0 To result.Length - 1
-      If (AscW(result.Chars(loopVar)) <= encodeLimit) Or (result.Chars(loopVar) > ChrW(126)) Then
-        result = result.Replace(result.Chars(loopVar), "&#x" & String.Format("{0:X2}", AscW(result.Chars(loopVar))) & ";")
+    For loopVar As Integer = 0 To value.Length - 1
+      If (AscW(value.Chars(loopVar)) <= encodeLimit) Or (value.Chars(loopVar) > ChrW(126)) Then
+        result = result.Replace(value.Chars(loopVar), "&#x" & String.Format("{0:X2}", AscW(value.Chars(loopVar))) & ";")
       End If
     Next
 
@@ -1184,7 +1184,7 @@ Imports System.Xml
   End Sub
 
   Private Sub SerializeValueBinary(binaryStream As ByteBuilder, obj As Object)
-    Select Case obj.GetType.Name.ToUpperInvariant
+    Select Case If(obj Is Nothing, String.Empty, obj.GetType.Name.ToUpperInvariant)
       Case "BOOLEAN"
         binaryStream.Append(11)
         binaryStream.Append(CByte(If(CBool(obj), 1, 0)))
@@ -1266,7 +1266,7 @@ Imports System.Xml
 
   Private Sub SerializeStringBinary(binaryStream As ByteBuilder, value As String)
     Dim ctrl As Byte = 128
-    Dim len As Integer = If(Not StringIsEmpty(value), value.Length, 0)
+    Dim len As Integer = If(Not StringIsEmpty(value), Encoding.UTF8.GetByteCount(value), 0)
 
     If len < 64 Then
       ctrl = ctrl Or 64
@@ -1307,7 +1307,7 @@ Imports System.Xml
       ctrl = ctrl Or 128
     End If
 
-    If bAllowDuplicates Then
+    If node.bAllowDuplicates Then
       ctrl = ctrl Or 64
     End If
 
@@ -1854,7 +1854,7 @@ Imports System.Xml
 
       If pos > 0 Then
         len = result.IndexOf(";", pos + 2) - pos
-        substr = result.Substring(pos - 1, len + 1)
+        substr = result.Substring(pos - 1, len + 2)
         result = result.Replace(substr, ChrW(CInt(substr.Replace("&#", "").Replace(";", "").Replace("x", "&h"))))
       Else
         Exit Do
