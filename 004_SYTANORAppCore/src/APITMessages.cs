@@ -2,7 +2,7 @@ using System;
 using Newtonsoft.Json;
 
 
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     public class APITRequest
     {

@@ -4,7 +4,7 @@ using System.Threading.Tasks;
 using System.Linq;
 using Microsoft.EntityFrameworkCore;
 
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     public class DB
     {

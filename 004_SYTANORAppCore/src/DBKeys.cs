@@ -1,4 +1,4 @@
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     public class DBKeys
     {
@@ -10,6 +10,6 @@ namespace SYTANOR.App.Core
         public const string StoreRouteList = "StoreList";
         public const string UserSettings = "UserSettings";
 
-        public const string SYTANORTracSettings = "SYTANORTracSettings";
+        public const string SYTANORTracSettings = "SPOTTracSettings";
     }
 }

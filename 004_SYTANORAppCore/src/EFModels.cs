@@ -4,7 +4,7 @@ using System.ComponentModel.DataAnnotations.Schema;
 using Microsoft.EntityFrameworkCore;
 using System.ComponentModel.DataAnnotations;
 
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     [Table("KeyValuePair")]
     public class KeyValuePair

@@ -1,4 +1,4 @@
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     public class LoginInfo
     {

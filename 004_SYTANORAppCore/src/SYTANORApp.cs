@@ -1,4 +1,4 @@
-using SYTANOR.AppFramework;
+using SPOT.AppFramework;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -7,7 +7,9 @@ using System.Text;
 using System.Net;
 using System.IO;
 using System.Threading.Tasks;
-using static SYTANOR.App.Core.APITChannel;
+using static SPOT.App.Core.APITChannel;
+using SYTANORApp = SPOT.App.Core.SPOTApp;
+using SYTANORTracSettings = SPOT.App.Core.SPOTTracSettings;
 using Xamarin.Essentials;
 using Xamarin.Forms;
 using Newtonsoft.Json;
@@ -22,9 +24,9 @@ using System.Net.Security;
 
 #nullable enable
 
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
-    public class SYTANORApp
+    public class SPOTApp
     {
         public static string AppName { get; set; } = "Connect Mobile";
 
@@ -43,6 +45,8 @@ namespace SYTANOR.App.Core
         public static OSInfoHandler OSInfoHandler;
         
         public static ILicenseBackupHandler LicenseBackupHandler;
+
+        public static ISecureStorage SecureStorage = new EssentialsSecureStorage();
 
         private static string CachedDeviceKey;
         public static string DeviceKey => CachedDeviceKey;
@@ -114,9 +118,14 @@ namespace SYTANOR.App.Core
             }
         }
 
-        public static async Task DisplayMessageAsync(string title, string message, IEnumerable<PopupAction> actions, bool isAlert = false)
+        public static async Task DisplayMessageAsync(string title, string message, IEnumerable<PopupAction> actions, bool isAlert = false, bool isDismissable = false)
         {
             await AppHandlers?.DisplayMessageAsync(title, message, actions, isAlert);
+        }
+
+        public static async Task DisplayMessageAsync(string title, string message, PopupAction action, bool isAlert = false)
+        {
+            await DisplayMessageAsync(title, message, new PopupAction[] { action }, isAlert);
         }
 
         public static async Task DisplayInfoMessage(string title, string message, IEnumerable<PopupAction> actions)
@@ -157,7 +166,7 @@ namespace SYTANOR.App.Core
         public static APITChannel APIT;
         #endregion
 
-        public SYTANORApp()
+        public SPOTApp()
         {
         }
 
@@ -172,7 +181,7 @@ namespace SYTANOR.App.Core
             //      to a minimum of 'tls1.2'
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12;
 
-            BuildInfo = JsonConvert.DeserializeObject<SYTANOR.AppFramework.BuildInfo>(Resources.GetString("Resources.buildinfo.json"));
+            BuildInfo = JsonConvert.DeserializeObject<SPOT.AppFramework.BuildInfo>(Resources.GetString("Resources.buildinfo.json"));
 
             switch (BuildInfo.AppInstancePublishableLexicalKey.ToUpper() ?? "")
             {
@@ -220,7 +229,7 @@ namespace SYTANOR.App.Core
             
             Diagnostics = new SYTANORAppDiagnostics();
 
-            var tryLoadSettings = DB.GetValue<SYTANORTracSettings>("SYTANORTracSettings");
+            var tryLoadSettings = DB.GetValue<SYTANORTracSettings>("SPOTTracSettings");
             if (tryLoadSettings.Status == DBResultStatus.NotFound || tryLoadSettings.Status == DBResultStatus.Exception)
             {
                 // Force it to write (bug fix required the first time we did this)
@@ -229,7 +238,7 @@ namespace SYTANOR.App.Core
                 AppSettings.InvoiceSymbologies = SYTANORTracSettings.GetDefaultSymbologySettings();
                 AppSettings.HSLSymbologies = SYTANORTracSettings.GetDefaultSymbologySettings();
                 AppSettings.BagSymbologies = SYTANORTracSettings.GetDefaultSymbologySettings();
-                DB.SetValueAsync<SYTANORTracSettings>("SYTANORTracSettings", AppSettings).GetAwaiter().GetResult();
+                DB.SetValueAsync<SYTANORTracSettings>("SPOTTracSettings", AppSettings).GetAwaiter().GetResult();
             }
             else if (tryLoadSettings.Status == DBResultStatus.OK)
             {
@@ -247,10 +256,10 @@ namespace SYTANOR.App.Core
                     AppSettings.HSLSymbologies.Find(s => (s.Name ?? "") == (sym.Name ?? "")).Code = sym.Code;
                     AppSettings.BagSymbologies.Find(s => (s.Name ?? "") == (sym.Name ?? "")).Code = sym.Code;
                 }
-                await DB.SetValueAsync<SYTANORTracSettings>("SYTANORTracSettings", AppSettings);
+                await DB.SetValueAsync<SYTANORTracSettings>("SPOTTracSettings", AppSettings);
             }
 
-            var durableID = await Xamarin.Essentials.SecureStorage.GetAsync(DeviceIdKey);
+            var durableID = await SecureStorage.GetAsync(DeviceIdKey);
             if (string.IsNullOrEmpty(durableID))
             {
                 // Check to see if we backed up the device id onto the backup license media...
@@ -260,7 +269,7 @@ namespace SYTANOR.App.Core
                     // Save a new device ID
                     durableID = $"{Guid.NewGuid()}";
 
-                    await Xamarin.Essentials.SecureStorage.SetAsync(DeviceIdKey, durableID);
+                    await SecureStorage.SetAsync(DeviceIdKey, durableID);
 
                     LicenseBackupHandler?.SaveDeviceId(durableID);
                 }
@@ -286,7 +295,7 @@ namespace SYTANOR.App.Core
         public static UserSettings CurrentUserSettings;
         public static SYTANORTracSettings AppSettings;
         public static Guid? SessionAutoRenewSPAccountNodeID;
-        public static SYTANOR.AppFramework.BuildInfo BuildInfo;
+        public static SPOT.AppFramework.BuildInfo BuildInfo;
 
         public class SYTANORAppDiagnostics
         {

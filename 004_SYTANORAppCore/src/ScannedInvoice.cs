@@ -1,6 +1,6 @@
 using System;
 
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     public class ScannedInvoice
     {

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-namespace SYTANOR.App.Core
+namespace SPOT.App.Core
 {
     public class StoreInfo
     {

@@ -1,6 +1,6 @@
 Imports System.Linq
 
-Public Class AppComponentInfo : Inherits CrossAppDomainObject : Implements IChangeTreeGenerator(Of Topology, AppComponentInfo)
+Public Class AppComponentInfo : Inherits AppComponent : Implements IChangeTreeGenerator(Of Topology, AppComponentInfo)
 
     Public Property InstanceID As Guid
     Public Property LexicalKey As String

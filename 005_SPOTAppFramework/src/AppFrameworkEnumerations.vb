@@ -21,6 +21,36 @@ Public Enum AccessLevel
     ''' applications.
     ''' </summary>
     System
+    ''' <summary>
+    ''' Levels that the settings trees name. Each name with the meaning of an existing level is
+    ''' declared equal to it.
+    ''' </summary>
+    [Public]
+    [Private]
+    [Protected]
+    Anonymous
+    Customer
+    Configuration
+    Customization
+    Customized = Customization
+    [ReadOnly]
+    Reader = [ReadOnly]
+    ReadWrite
+    ReadWriteChange
+    ReadWriteNoChange
+    ReadWriteConfigure
+    AppStoreReadWrite
+    NoAccess
+    None = NoAccess
+    Hidden
+    Fixed
+    Developer
+    Development = Developer
+    User = Basic
+    Normal = Basic
+    Standard = Basic
+    Administrator = System
+    SystemAdministrator = System
 End Enum
 ''' <summary>
 ''' Defines the origins of appsettings and how the information is distributed.
@@ -85,6 +115,10 @@ Public Enum AppState
     Initializing
     Running
     Faulted
+    ''' <summary>
+    ''' The state before the first run and after a stop.
+    ''' </summary>
+    Initial = Stopped
 End Enum
 ''' <summary>
 ''' Specifies a way to restrict setting isolation 
@@ -106,10 +140,16 @@ Public Enum AppIsolationLevel
     Workstation = 32
     [User] = 64
     ''' <summary>
-    ''' All is the Or of every bit above: 1+2+4+8+16+32+64 = 127. A new member takes the next power
-    ''' of two (128), and All must grow to 255 to include it.
+    ''' The app runs isolated in its own process, application domain or thread.
     ''' </summary>
-    [All] = 127
+    PROCESS = 128
+    APPDOMAIN = 256
+    THREAD = 512
+    ''' <summary>
+    ''' All is the Or of every bit above: 1+2+4+...+512 = 1023. A new member takes the next power
+    ''' of two (1024), and All must grow to 2047 to include it.
+    ''' </summary>
+    [All] = 1023
 End Enum
 ''' <summary>
 ''' Setttings can be optionally isolated by WelreLio user accounts and workstations.
@@ -182,6 +222,11 @@ Public Enum AppInstancingMode
     ''' remaining instances triggers the group state.
     ''' </summary>
     DeploymentGroup
+    ''' <summary>
+    ''' Any number of independent instances run, each on its own device, and none is listed in the
+    ''' topology.
+    ''' </summary>
+    MULTI_INSTANCE
 End Enum
 ''' <summary>
 ''' Members are bits and combine with Or. App Or Host gives 5, and All (15) is
@@ -324,6 +369,23 @@ Public Enum ValueLevel
     [SPWorkstation] = 11
     <EnumMember(Value:="U")>
     [Agent] = 12
+    ''' <summary>
+    ''' Other names of the levels above. Default, Model and Development name the root defaults,
+    ''' Application the app and Device or Instance the app instance. Each carries the code of its
+    ''' level, so EnumValue gives the same code whichever name GetName returns.
+    ''' </summary>
+    <EnumMember(Value:="R")>
+    [Default] = Root
+    <EnumMember(Value:="R")>
+    Model = Root
+    <EnumMember(Value:="R")>
+    Development = Root
+    <EnumMember(Value:="A")>
+    Application = App
+    <EnumMember(Value:="I")>
+    Device = AppInstance
+    <EnumMember(Value:="I")>
+    Instance = AppInstance
 End Enum
 ''' <summary>
 ''' Indicates whether has values or not.
@@ -355,6 +417,9 @@ Public Enum ValueKind
     ''' deleted.
     <EnumMember(Value:="X")>
     [Deleted] = 4
+    ''' A plain specified value, not a script, root reference or empty entry.
+    <EnumMember(Value:="V")>
+    Primitive = SpecifiedValue
 End Enum
 ''' <summary>
 ''' Indicates the node's setting type.
@@ -463,12 +528,13 @@ Public Enum JobRecurrence
 End Enum
 ''' <summary>
 ''' Minutes, Hours and Days have the same names and numbers (0, 1, 2) as in JobRepeatDurationUnit.
-''' Only the duration enum adds Indefinitely as 3.
+''' Here None (3) means no unit is selected, while the duration enum has Indefinitely as 3.
 ''' </summary>
 Public Enum JobRepeatUnit
     [Minutes]
     [Hours]
     [Days]
+    [None]
 End Enum
 ''' <summary>
 ''' Specifies the unit of time a job repetition occurs or 
@@ -598,12 +664,25 @@ Public Enum ResultStatus
     Warning
     Failed
     [Exception]
+    ''' <summary>
+    ''' Other names of OK. VB ignores case, so Success also answers to SUCCESS.
+    ''' </summary>
+    Success = OK
+    Succeed = OK
 End Enum
 
 Public Enum AppComponentType
     AppFramework
     StandaloneClient
     AppCenterClient
+    ''' <summary>
+    ''' A platform app installs on its devices on its own, so it is a standalone client.
+    ''' </summary>
+    PLATFORM_APP = StandaloneClient
+    ''' <summary>
+    ''' A web service hosted outside the app framework hosts.
+    ''' </summary>
+    SERVICE
 End Enum
 
 ''' <summary>

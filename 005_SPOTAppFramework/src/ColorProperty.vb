@@ -9,14 +9,24 @@ Public Class ColorProperty
 
   Public Overrides Property ElementToDisplayConverter As ElementToDisplayConverter(Of Int32)
 
+  ''' <summary>
+  ''' Leaves no root value set. MetaStoreContainer.Initialize creates missing members with this.
+  ''' </summary>
+  Public Sub New()
+    MyBase.New()
+    Me.ElementToDisplayConverter = AddressOf ColorToDisplay
+  End Sub
+
   Public Sub New(ByVal rootValue As DALTETECColor, Optional ByVal caption As String = "", Optional isRequired As Boolean = False)
     MyBase.New(CInt(rootValue), caption, Nothing, "", PropertyTarget.All, isRequired)
-    ' For example, &HFF336699 displays as "#FF336699 (255,51,102,153)".
-    Me.ElementToDisplayConverter = Function(v) As String
-                                     Dim c = IntegerToColor(v)
-                                     Return $"#{c.A:X2}{c.R:X2}{c.G:X2}{c.B:X2} ({c.A},{c.R},{c.G},{c.B})"
-                                   End Function
+    Me.ElementToDisplayConverter = AddressOf ColorToDisplay
   End Sub
+
+  ' For example, &HFF336699 displays as "#FF336699 (255,51,102,153)".
+  Private Shared Function ColorToDisplay(v As Int32) As String
+    Dim c = IntegerToColor(v)
+    Return $"#{c.A:X2}{c.R:X2}{c.G:X2}{c.B:X2} ({c.A},{c.R},{c.G},{c.B})"
+  End Function
 
   Private Shared Function ColorToInteger(color As ColorValue) As Integer
     Return (color.A << 24) Or (color.R << 16) Or (color.G << 8) Or color.B

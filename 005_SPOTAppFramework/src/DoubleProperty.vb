@@ -20,6 +20,10 @@ Public Class DoubleProperty
         End Get
     End Property
 
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
     Public Sub New(caption As String)
         MyBase.New()
         Me.Caption = caption

@@ -486,7 +486,6 @@ Public Module Extensions
         Return tbuilder.ToString
     End Function
 
-    <Extension>
     Public Function CTypeDynamic(Of TTarget)(x As Object) As TTarget
         Try
             ' When the conversion throws, the function ends without a Return and yields the

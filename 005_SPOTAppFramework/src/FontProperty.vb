@@ -17,6 +17,14 @@ Public Class FontProperty
   End Property
 
   ''' <summary>
+  ''' Create a new instance of a FontProperty with no root element
+  ''' </summary>
+  Public Sub New()
+    MyBase.New()
+    Me.Init()
+  End Sub
+
+  ''' <summary>
   ''' Create a new instance of a FontProperty initializing the root-most element 
   ''' with a FontInfo object containing the specifed font face and size
   ''' </summary>

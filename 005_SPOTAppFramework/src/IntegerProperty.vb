@@ -17,6 +17,12 @@ Public Class IntegerProperty
   End Property
 
   ''' <summary>
+  ''' Initialize a new IntegerProperty with no root value
+  ''' </summary>
+  Public Sub New()
+  End Sub
+
+  ''' <summary>
   ''' Initialize a new IntegerProperty with the specified caption
   ''' </summary>
   Public Sub New(caption As String)

@@ -28,6 +28,7 @@ End Class
 
 Module PersistedValueExtensions
   ' This is declared public to support unit test usage. Its not part of the interface.
+  <Runtime.CompilerServices.Extension()>
   Public Function AllValuesAsString(target As IEnumerable(Of MetaStorePersistedValue), t As Topology) As AllValuesAsStringResult
     ' A missing topology or list gives "<Not Set>" with a Nothing ScriptsHash, and no entry is
     ' examined.
@@ -125,9 +126,14 @@ Module PersistedValueExtensions
   End Function
 
 
+  ''' <summary>
+  ''' The Base64 of the MD5 of the UTF-8 bytes, 24 characters, the same key the ESM root storage
+  ''' provider writes as VersionKey.
+  ''' </summary>
   Private Function StringMD5Hash(input As String) As String
-    Dim result As String = String.Empty
-    Return result
+    Using hasher = Security.Cryptography.MD5.Create()
+      Return Convert.ToBase64String(hasher.ComputeHash(Text.Encoding.UTF8.GetBytes(input)))
+    End Using
   End Function
 
   Friend Structure AllValuesAsStringResult

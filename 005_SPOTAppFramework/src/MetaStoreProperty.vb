@@ -449,7 +449,7 @@ Public MustInherit Class MetaStoreProperty(Of TValue)
                                                    .Tag = tag}
   End Function
 
-  Public Sub SetValue(ByVal level As ValueLevel, ByVal levelSpecifier As String, ByVal value As TValue, ByVal tag As String)
+  Public Sub SetValue(ByVal level As ValueLevel, ByVal levelSpecifier As String, ByVal value As TValue, Optional ByVal tag As String = "")
     Me.SetValue(NewValue(level, levelSpecifier, value, tag))
   End Sub
 

@@ -10,7 +10,11 @@ Public Class SQLConnectionProperty
 		End Get
 	End Property
 
-	Public Sub New(Optional ByVal caption As String = "", Optional isRequired As Boolean = False)
+	Public Sub New()
+		Me.New(String.Empty)
+	End Sub
+
+	Public Sub New(ByVal caption As String, Optional isRequired As Boolean = False)
 		Me.Caption = caption
 		Me.IsRequired = isRequired
 		' The display shows the masked string, so the password appears as "***". A missing value

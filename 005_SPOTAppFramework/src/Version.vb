@@ -144,6 +144,8 @@ Partial Public Class Version
             Return True
         ElseIf (Me.Major > version.Major) Then
             Return False ' ok, <
+        ElseIf (Me.Major < version.Major) Then
+            Return True
         End If
 
         ' major is less than or equal to other
@@ -155,6 +157,8 @@ Partial Public Class Version
             Return True
         ElseIf (Me.Minor > version.Minor) Then
             Return False ' ok, <
+        ElseIf (Me.Minor < version.Minor) Then
+            Return True
         End If
 
         'minor is less than or equal to other
@@ -166,6 +170,8 @@ Partial Public Class Version
             Return True
         ElseIf (Me.Build > version.Build) Then
             Return False ' ok, <
+        ElseIf (Me.Build < version.Build) Then
+            Return True
         End If
 
         'build is less than or equal to other
@@ -177,6 +183,8 @@ Partial Public Class Version
             Return True
         ElseIf (Me.Revision > version.Revision) Then
             Return False ' ok, <
+        ElseIf (Me.Revision < version.Revision) Then
+            Return True
         End If
 
         'reviston is less than or equal to others
@@ -207,6 +215,8 @@ Partial Public Class Version
         ElseIf (Me.Major IsNot Nothing AndAlso version.Major IsNot Nothing) Then
             If (Me.Major < version.Major) Then
                 Return False ' ok, <
+            ElseIf (Me.Major > version.Major) Then
+                Return True
             End If
         End If
 
@@ -218,6 +228,8 @@ Partial Public Class Version
         ElseIf (Me.Minor IsNot Nothing AndAlso version.Minor IsNot Nothing) Then
             If (Me.Minor < version.Minor) Then
                 Return False ' ok, <
+            ElseIf (Me.Minor > version.Minor) Then
+                Return True
             End If
         End If
 
@@ -229,6 +241,8 @@ Partial Public Class Version
         ElseIf (Me.Build IsNot Nothing AndAlso version.Build IsNot Nothing) Then
             If (Me.Build < version.Build) Then
                 Return False ' ok, <
+            ElseIf (Me.Build > version.Build) Then
+                Return True
             End If
         End If
 
@@ -240,6 +254,8 @@ Partial Public Class Version
         ElseIf (Me.Revision IsNot Nothing AndAlso version.Revision IsNot Nothing) Then
             If (Me.Revision < version.Revision) Then
                 Return False ' ok, <
+            ElseIf (Me.Revision > version.Revision) Then
+                Return True
             End If
         End If
 
@@ -286,7 +302,7 @@ Partial Public Class Version
 #End Region
 #Region " Operators "
 
-    Private Function Equals1(ByVal version As Version) As Boolean Implements IEquatable(Of Version).Equals
+    Private Function RefEquals(ByVal version As Version) As Boolean Implements IEquatable(Of Version).Equals
         If (version Is Nothing) Then
             Return False
         End If
@@ -333,7 +349,7 @@ Partial Public Class Version
         Return True
     End Function
 
-    Private Function Equals2(ByVal other As String) As Boolean Implements IEquatable(Of String).Equals
+    Private Function StringEquals(ByVal other As String) As Boolean Implements IEquatable(Of String).Equals
         ' A malformed string throws ArgumentOutOfRangeException from the constructor instead of
         ' returning False.
         Return Me.RefEquals(New Version(other))

@@ -1,7 +1,7 @@
 using System.Collections.Generic;
 using System.Threading.Tasks;
 using SPOT.App.Core;
-using SPOT.App.Core.APITChannel;
+using static SPOT.App.Core.APITChannel;
 using Telerik.XamarinForms.Input;
 using Xamarin.Essentials;
 using Xamarin.Forms;
@@ -81,7 +81,7 @@ namespace SPOT.App.Views.Inventory
             ZXScan.OnScanResult += (r) =>
                 Device.BeginInvokeOnMainThread(async () =>
                 {
-                    Vibration.Vibrate();
+                    DeviceServices.Current.Vibrate();
                     await OnScan(r.Text);
                 });
 
@@ -211,14 +211,14 @@ namespace SPOT.App.Views.Inventory
         protected override void OnAppearing()
         {
             base.OnAppearing();
-            DeviceDisplay.KeepScreenOn = true;//--This should only be set to true ON this page
+            DeviceServices.Current.KeepScreenOn = true;//--This should only be set to true ON this page
         }
 
         protected override async void OnDisappearing()
         {
             base.OnDisappearing();
 
-            DeviceDisplay.KeepScreenOn = false;
+            DeviceServices.Current.KeepScreenOn = false;
             await StopScanning();
         }
 

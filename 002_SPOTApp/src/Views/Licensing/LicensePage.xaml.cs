@@ -5,7 +5,7 @@ using System.Threading.Tasks;
 using SPOT.App.ViewModels;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
-using SPOT.App.Core.APITChannel;
+using static SPOT.App.Core.APITChannel;
 using SPOT.App.Core;
 using SPOT.App.Views.LoginPage;
 
@@ -192,6 +192,7 @@ namespace SPOT.App.Views.Licensing
             if (retrieveInfo.Failed)
             {
                 await SPOTApp.DisplayMessageAsync("License Check", retrieveInfo.Message ?? string.Empty, new[] { new PopupAction("Close", () => Application.Current.MainPage = new LoginPage.LoginPage(false)) });
+                return null;
             }
             else
             {
@@ -244,6 +245,8 @@ namespace SPOT.App.Views.Licensing
 
         void ShowOptions(List<LicenseInfo> licenseInfoList)
         {
+            if (licenseInfoList == null)
+                return;
             var licensePageModel = new LicensePageModel { Title = "", Items = new System.Collections.ObjectModel.ObservableCollection<LicenseRowInfoModel>(), LogoutCommand = new Command(() => Application.Current.MainPage = new LoginPage.LoginPage(false)) };
             BindingContext = licensePageModel;
             ListViewMenu.ItemsSource = licensePageModel.Items;

@@ -1,5 +1,4 @@
 using SPOT.App.Core;
-using SPOT.App.Resources;
 using System;
 using Xamarin.Forms;
 using Command = Xamarin.Forms.Command;

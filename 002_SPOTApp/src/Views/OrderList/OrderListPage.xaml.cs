@@ -16,7 +16,7 @@ namespace SPOT.App.Views.OrderList
         {
             InitializeComponent();
             Title = "Orders Scanned";
-            grid.ItemsSource = new ObservableCollection<ScannedInvoice>(SPOTApp.CurrentSession.Reverse());
+            grid.ItemsSource = new ObservableCollection<ScannedInvoice>(Enumerable.Reverse(SPOTApp.CurrentSession));
             grid.SelectionChanged += async (s, a) =>
                 {
                     if (a.AddedItems.Count() > 0)

@@ -1,5 +1,5 @@
 using SPOT.App.Core;
-using SPOT.App.Core.APITChannel;
+using static SPOT.App.Core.APITChannel;
 using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;

@@ -5,7 +5,6 @@ using System.Linq;
 using System.Threading.Tasks;
 using System.Windows.Input;
 using SPOT.App.Core;
-using SPOT.App.Core.Interface;
 using SPOT.App.Views.ModalWait;
 using Xamarin.Essentials;
 using Xamarin.Forms;
@@ -42,7 +41,7 @@ namespace SPOT.App.Views.Scan
             InitializeComponent();
 
             On<Xamarin.Forms.PlatformConfiguration.iOS>().SetUseSafeArea(true);
-            NavigationPage.SetHasNavigationBar(this, false);
+            Xamarin.Forms.NavigationPage.SetHasNavigationBar(this, false);
 
             this.list = list;
             OnLearn = onLearn;
@@ -52,7 +51,7 @@ namespace SPOT.App.Views.Scan
         protected override void OnAppearing()
         {
             base.OnAppearing();
-            DeviceDisplay.KeepScreenOn = true;
+            DeviceServices.Current.KeepScreenOn = true;
 
             var timer = new System.Timers.Timer(100) { AutoReset = false };
             timer.Elapsed += async (s, e) => { await StartScanning(); };
@@ -62,7 +61,7 @@ namespace SPOT.App.Views.Scan
         protected override void OnDisappearing()
         {
             StopScanning();
-            DeviceDisplay.KeepScreenOn = false;
+            DeviceServices.Current.KeepScreenOn = false;
             base.OnDisappearing();
         }
 
@@ -100,7 +99,7 @@ namespace SPOT.App.Views.Scan
             {
                 Device.BeginInvokeOnMainThread(() =>
                 {
-                    Vibration.Vibrate();
+                    DeviceServices.Current.Vibrate();
                 });
             };
 

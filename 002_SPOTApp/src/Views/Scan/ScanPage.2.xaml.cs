@@ -7,12 +7,10 @@ using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
 
 using SPOT.App.Core;
-using SPOT.App.Core.APITChannel;
-using SPOT.App.Core.Scanning;
+using static SPOT.App.Core.APITChannel;
 using SPOT.App.Models;
 using SPOT.App.Views.PriceLater;
 using ZXingScannerView = ZXing.Net.Mobile.Forms.ZXingScannerView;
-using SPOT.App.Core.Scanning.Scandit;
 using System.Diagnostics;
 
 namespace SPOT.App.Views.Scan
@@ -398,7 +396,7 @@ namespace SPOT.App.Views.Scan
                 {
                     Device.BeginInvokeOnMainThread(async () =>
                     {
-                        Vibration.Vibrate();
+                        DeviceServices.Current.Vibrate();
                         await HandleScanAsync(result.Text);
                     });
                 };
@@ -592,7 +590,7 @@ namespace SPOT.App.Views.Scan
             IEnumerable<SelectionItem> lexicalSource = storesResult.ResultObject.Select(s => new SelectionItem { LexicalKey = string.Format("{0}", s.InstanceID), Text = s.NodeNumber + " - " + s.Name, AutomationID = s.NodeNumber ?? "" });
             SPOTApp.SelectItem(masterPage, "Select Store", "Select Store", lexicalSource, async (s) =>
             {
-
+                await SwitchStoreAndScanAsync(masterPage, ps, storesResult, s);
             });
         }
 
@@ -665,7 +663,7 @@ namespace SPOT.App.Views.Scan
         protected override async void OnDisappearing()
         {
             base.OnDisappearing();
-            DeviceDisplay.KeepScreenOn = false;
+            DeviceServices.Current.KeepScreenOn = false;
             ((FlyoutPage)MasterPage).IsGestureEnabled = true;
             await StopScanningAsync();
         }
@@ -673,7 +671,7 @@ namespace SPOT.App.Views.Scan
         protected override async void OnAppearing()
         {
             base.OnAppearing();
-            DeviceDisplay.KeepScreenOn = true;
+            DeviceServices.Current.KeepScreenOn = true;
             if (ManualSubmitFlag)
             {
                 ManualSubmitFlag = false;

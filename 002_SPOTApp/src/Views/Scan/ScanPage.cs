@@ -12,7 +12,6 @@ using Xamarin.Forms;
 
 namespace SPOT.App.Views.Scan
 {
-    [global::Xamarin.Forms.Xaml.XamlFilePathAttribute("Views\\Scan\\ScanPage.xaml")]
     [global::Xamarin.Forms.Xaml.XamlCompilationAttribute(global::Xamarin.Forms.Xaml.XamlCompilationOptions.Compile)]
     public partial class ScanPage : global::Xamarin.Forms.ContentPage
     {

@@ -2,7 +2,6 @@ using System.Collections.ObjectModel;
 using Xamarin.Forms;
 
 using SPOT.App.ViewModels;
-using SPOT.App.Services;
 using Newtonsoft.Json;
 using System.Net.Http;
 using SPOT.App.Models;

@@ -7,12 +7,10 @@ using Telerik.XamarinForms.Primitives;
 
 namespace SPOT.App.Views.Settings
 {
-    [XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class SettingsPage : ContentPage
     {
-        public SettingsPage()
+        void InitializeGrids()
         {
-            InitializeComponent();
             AssignableBagGrid.CommandService.RegisterCommand(new CellTapUserCommand(AssignableBagGrid));
             AssignableBagGrid.CommandService.RemoveCommand(CommandIds.CellTapCommand);
 

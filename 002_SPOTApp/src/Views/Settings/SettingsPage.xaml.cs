@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using SPOT.App.Views.Scan;
+using SPOT.App.ViewModels.Settings;
 using Telerik.XamarinForms.Input;
 using Telerik.XamarinForms.DataGrid;
 using Xamarin.Forms;
@@ -19,6 +20,8 @@ namespace SPOT.App.Views.Settings
         public SettingsPage()
         {
             InitializeComponent();
+            InitializeGrids();
+            BindingContext = new SettingsPageVM();
 
             this.Title = "Settings";
 
@@ -100,7 +103,7 @@ namespace SPOT.App.Views.Settings
 
                     case 2:
                     {
-                        list.Add(new BarcodeSymbology(name, code, 3, 20, true, false));
+                        // The learn page has added it to the list already.
                         break;
                     }
                 }

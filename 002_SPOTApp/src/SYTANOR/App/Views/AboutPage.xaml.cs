@@ -1,13 +1,14 @@
 using System;
 using System.Threading.Tasks;
 using Plugin.DeviceInfo;
-using SYTANOR.App.Core;
+using SPOT.App.Core;
 using Telerik.XamarinForms.Input;
 using Xamarin.Essentials;
 using Xamarin.Forms;
 using Xamarin.Forms.Xaml;
+using SYTANORApp = SPOT.App.Core.SPOTApp;
 
-namespace SYTANOR.App.Views
+namespace SPOT.App.Views
 {
 	[XamlCompilation(XamlCompilationOptions.Compile)]
     public partial class AboutPage : ContentPage
@@ -29,7 +30,7 @@ namespace SYTANOR.App.Views
 
             HomePageButton.Clicked += async (s, e) =>
             {
-                await Launcher.OpenAsync("https://www.vendor-home.example");
+                await DeviceServices.Current.OpenAsync("https://www.vendor-home.example");
             };
 
             DiagnosticsButton.Clicked += async (s, e) =>

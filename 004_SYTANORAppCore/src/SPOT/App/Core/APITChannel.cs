@@ -7,6 +7,7 @@ using System.Net;
 using System.Net.Http;
 using System.Text;
 using System.Threading.Tasks;
+using DBTransactionResultType = SPOT.App.Core.DBResultStatus;
 
 using Newtonsoft.Json;
 

@@ -1,0 +1,7 @@
+namespace SPOT.App.Models
+{
+    public class SPOTMode
+    {
+        public string Name { get; set; }
+    }
+}
