@@ -14,8 +14,8 @@ using SPOT.Mobile.Client.Core.Data.Infrastructure;
 using SPOT.Mobile.Client.Core.Managers;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Core.Services.Clearent;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.Common;
 
 namespace SPOT.Mobile.Client.Core
@@ -70,6 +70,8 @@ namespace SPOT.Mobile.Client.Core
                     mapperConfigExpression.AddProfile(profile);
                 }
                 
+                // AutoMapper 8.0.0 binds Enumerable's extension methods for every collection source, which .NET 7+ refuses (MaxFloat); no map uses them
+                ((System.Collections.IList)typeof(AutoMapper.Profile).GetField("_sourceExtensionMethods", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(mapperConfigExpression)).Clear();
                 AutoMapper.Mapper.Initialize(mapperConfigExpression);
                 AutoMapper.Mapper.AssertConfigurationIsValid();
             }));

@@ -7,8 +7,8 @@ using SPOT.Mobile.Client.Core.Data;
 using SPOT.Mobile.Client.Core.Data.Entities;
 using SPOT.Mobile.Client.Core.Data.Infrastructure;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System.Threading.Tasks;
 
 namespace SPOT.Mobile.Client.Core.Managers

@@ -1,12 +1,12 @@
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core.Managers;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
-using static SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Common.Enums;
 
 namespace SPOT.Mobile.Client.Core.Services
 {

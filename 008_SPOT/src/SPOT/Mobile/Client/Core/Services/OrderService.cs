@@ -6,9 +6,8 @@ using AutoMapper;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Managers;
-using SPOT.Mobile.Client.Core.Services.Constants;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Order;
 
 namespace SPOT.Mobile.Client.Core.Services

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Text;
 using System.Text.RegularExpressions;
 
-namespace SYTANOR.Mobile.Client.Core.Common
+namespace SPOT.Mobile.Client.Core.Common
 {
     public static class BarcodeHelper
     {

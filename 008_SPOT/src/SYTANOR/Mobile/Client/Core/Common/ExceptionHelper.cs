@@ -1,7 +1,7 @@
 using System;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 
-namespace SYTANOR.Mobile.Client.Core.Common
+namespace SPOT.Mobile.Client.Core.Common
 {
     public static class ExceptionHelper
     {

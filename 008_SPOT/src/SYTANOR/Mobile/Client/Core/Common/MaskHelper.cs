@@ -4,7 +4,7 @@ using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
 
-namespace SYTANOR.Mobile.Client.Core.Common
+namespace SPOT.Mobile.Client.Core.Common
 {
 	public static class MaskHelper
 	{

@@ -2,7 +2,7 @@ using System;
 using System.Reflection;
 
 
-namespace SYTANOR.Mobile.Client.Core.Common
+namespace SPOT.Mobile.Client.Core.Common
 {
     public class ResourceHelper
     {

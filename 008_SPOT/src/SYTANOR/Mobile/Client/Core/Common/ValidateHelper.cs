@@ -1,7 +1,7 @@
 using System;
 using System.Text.RegularExpressions;
 
-namespace SYTANOR.Mobile.Client.Core.Common
+namespace SPOT.Mobile.Client.Core.Common
 {
     public static class ValidateHelper
     {

@@ -2,14 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Data.Infrastructure;
-using SYTANOR.Mobile.Client.Core.Managers;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
-using SYTANOR.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Data.Infrastructure;
+using SPOT.Mobile.Client.Core.Managers;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.AppFramework;
 
-namespace SYTANOR.Mobile.Client.Core.Services
+namespace SPOT.Mobile.Client.Core.Services
 {
     public class LocalityService
     {

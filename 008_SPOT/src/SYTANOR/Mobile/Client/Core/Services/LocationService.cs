@@ -2,11 +2,11 @@ using System;
 using System.Threading.Tasks;
 using Plugin.Geolocator;
 using Plugin.Geolocator.Abstractions;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Core.Data.Infrastructure;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Data.Infrastructure;
 
-namespace SYTANOR.Mobile.Client.Core.Services
+namespace SPOT.Mobile.Client.Core.Services
 {
     public class LocationService
     {

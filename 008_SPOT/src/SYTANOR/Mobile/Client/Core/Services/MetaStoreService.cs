@@ -1,10 +1,10 @@
 using System.Threading.Tasks;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Core.Data;
-using SYTANOR.Mobile.Client.Core.Data.Entities;
-using SYTANOR.Mobile.Client.Core.Data.Infrastructure;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Data;
+using SPOT.Mobile.Client.Core.Data.Entities;
+using SPOT.Mobile.Client.Core.Data.Infrastructure;
 
-namespace SYTANOR.Mobile.Client.Core.Services
+namespace SPOT.Mobile.Client.Core.Services
 {
     public class MetaStoreService
     {

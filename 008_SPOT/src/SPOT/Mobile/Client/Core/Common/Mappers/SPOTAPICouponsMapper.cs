@@ -1,7 +1,7 @@
 using AutoMapper;
 using SPOT.Mobile.Client.Core.Common.Extensions;
 using SPOT.Mobile.Client.Core.Data.Entities;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.AppFramework;
 
 namespace SPOT.Mobile.Client.Core.Common.Mappers

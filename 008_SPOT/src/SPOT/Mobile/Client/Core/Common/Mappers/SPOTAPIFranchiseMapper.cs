@@ -1,5 +1,5 @@
 using SPOT.Mobile.Client.Core.Common.Extensions;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.AppFramework;
 
 namespace SPOT.Mobile.Client.Core.Common.Mappers
@@ -9,12 +9,12 @@ namespace SPOT.Mobile.Client.Core.Common.Mappers
     {
         public SPOTAPIFranchiseMapper()
         {
-            CreateMap<GetFranchiseConstituentAppSettingsListReturnObjectItem, AppFramework.MetaStoreNodeInstance>()
+            CreateMap<GetFranchiseConstituentAppSettingsListReturnObjectItem, SPOT.AppFramework.MetaStoreNodeInstance>()
                 .Ignore(x => x.ValueNotLoaded)
                 .Ignore(x => x.RetrievedFromStorage)
                 .Ignore(x => x.OriginalValueKind);
 
-            CreateMap<AppFramework.MetaStoreNodeInstance, GetFranchiseConstituentAppSettingsListReturnObjectItem>();
+            CreateMap<SPOT.AppFramework.MetaStoreNodeInstance, GetFranchiseConstituentAppSettingsListReturnObjectItem>();
         }
     }
 }

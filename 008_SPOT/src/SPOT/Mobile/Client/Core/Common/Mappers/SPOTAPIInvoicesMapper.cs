@@ -1,6 +1,6 @@
 using SPOT.Mobile.Client.Core.Common.Extensions;
 using SPOT.Mobile.Client.Core.Data.Entities;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.AppFramework;
 
 namespace SPOT.Mobile.Client.Core.Common.Mappers

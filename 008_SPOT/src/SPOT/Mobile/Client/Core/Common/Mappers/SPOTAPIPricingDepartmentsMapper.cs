@@ -1,6 +1,6 @@
 namespace SPOT.Mobile.Client.Core.Common.Mappers
 {
-    using AppFramework;
+    using SPOT.AppFramework;
     using AutoMapper;
 
     using Common.Extensions;

@@ -2,7 +2,7 @@ using SPOT.AppFramework;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core.Common.Extensions;
 using SPOT.Mobile.Client.Core.Data.Entities;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System;
 
 namespace SPOT.Mobile.Client.Core.Common.Mappers

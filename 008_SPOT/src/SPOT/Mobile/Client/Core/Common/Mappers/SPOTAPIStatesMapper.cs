@@ -1,7 +1,7 @@
 using SPOT.AppFramework;
 using SPOT.Mobile.Client.Core.Common.Extensions;
 using SPOT.Mobile.Client.Core.Data.Entities;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 
 namespace SPOT.Mobile.Client.Core.Common.Mappers

@@ -2,8 +2,7 @@ using AutoMapper;
 
 using SPOT.Mobile.Client.Core.Common.Extensions;
 using SPOT.Mobile.Client.Core.Data.Entities;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
-using SPOT.Mobile.Client.Core.Services.SPOTVANDA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
 using SPOT.Mobile.Client.Core.UI.Profile.Models;

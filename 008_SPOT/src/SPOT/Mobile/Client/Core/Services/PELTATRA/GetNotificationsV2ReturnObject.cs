@@ -1,7 +1,7 @@
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System.Collections.Generic;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
 {
     public class GetNotificationsV2ReturnObject : ISPOTAPIReturnObject
     {

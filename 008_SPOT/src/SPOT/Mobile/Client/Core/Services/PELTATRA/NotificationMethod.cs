@@ -1,6 +1,6 @@
 using System;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
 {
     public class NotificationMethod
     {

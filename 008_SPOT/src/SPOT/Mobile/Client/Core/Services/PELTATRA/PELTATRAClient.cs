@@ -7,11 +7,11 @@ using System.Threading.Tasks;
 using Newtonsoft.Json;
 using SPOT.Mobile.Client.AppFramework;
 using System.Net;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
 {
-	public class PELTATRAClient
+	public class SPOTAPIClient
 	{
         private ISessionProvider _sessionManager;
         private IHttpWebRequestFactory _requestFactory;
@@ -32,7 +32,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
 
         Newtonsoft.Json.JsonSerializer _serializer = new JsonSerializer();
 
-        public PELTATRAClient(string userAgent, string osDescription)
+        public SPOTAPIClient(string userAgent, string osDescription)
         {
             UserAgent = userAgent != null ? userAgent : "SPOT VELRENIA MOBILE 3.0";
             OSDescription = osDescription;
@@ -42,7 +42,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             if (_eventLogger != null)
             {
-                _eventLogger.NotifyRequest((body as PELTATRABody)?.RequestType ?? url);
+                _eventLogger.NotifyRequest((body as SPOTAPIBody)?.RequestType ?? url);
             }
             var request = _requestFactory.Create(url);
 
@@ -151,9 +151,9 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             _eventLogger = eventLogger;
         }
 
-        PELTATRABody GetBody(string requestType, string sessionID, object args = null)
+        SPOTAPIBody GetBody(string requestType, string sessionID, object args = null)
         {
-            var body = new PELTATRABody(requestType, UserAgent);
+            var body = new SPOTAPIBody(requestType, UserAgent);
             body.AccountKey = AccountKey;
             if (sessionID != null)
             {
@@ -169,9 +169,9 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             return body;
         }
 
-        async Task<T> ErrorCheck<T>(Func<Task<PELTATRABaseResponseModel<T>>> func)
+        async Task<T> ErrorCheck<T>(Func<Task<SPOTAPIBaseResponseModel<T>>> func)
         {
-            PELTATRABaseResponseModel<T> loginReturnObject = null;
+            SPOTAPIBaseResponseModel<T> loginReturnObject = null;
 
             try
             {
@@ -181,7 +181,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             {
                 if (e is WebException || e is TaskCanceledException)
                 {
-                    throw new PELTATRANetworkConnectException();
+                    throw new SPOTAPINetworkConnectException();
                 }
                 else
                     throw;
@@ -189,17 +189,17 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
 
             if (loginReturnObject == null)
             {
-                throw new PELTATRAException("Data is NULL");
+                throw new SPOTAPIException("Data is NULL");
             }
             if (loginReturnObject.Failed)
             {
-                if (loginReturnObject is PELTATRABaseResponseModel<LoginReturnObject>)
+                if (loginReturnObject is SPOTAPIBaseResponseModel<LoginReturnObject>)
                 {
                     if (loginReturnObject.Message == LoginFailedMessage ||
                         loginReturnObject.Message == InvalidUserOrPasswordMessage ||
                         loginReturnObject.Message == UnableToVerifyAuthTokenMessage)
                     {
-                        throw new PELTATRALoginException()
+                        throw new SPOTAPILoginException()
                             {
                                 MessageDetails = loginReturnObject.Message.Equals(LoginFailedMessage) ? string.Empty : loginReturnObject.Message,
                                 MessageHtml = loginReturnObject.MessageHtml
@@ -207,7 +207,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
                     }
                 }
 
-				throw new PELTATRAException(loginReturnObject.Message)
+				throw new SPOTAPIException(loginReturnObject.Message)
 				{
 					MessageDetails = loginReturnObject.MessageDetails,
                     MessageHtml = loginReturnObject.MessageHtml
@@ -217,17 +217,17 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             return loginReturnObject.ReturnObject;
         }
 
-        internal async Task<PELTATRASessionModel> GetSession(string login, string password, string osDescription)
+        internal async Task<SPOTAPISessionModel> GetSession(string login, string password, string osDescription)
         {
             return await _sessionManager.GetSessionWithCredentials(login, password, osDescription);
         }
 
-        internal async Task<PELTATRASessionModel> GetSessionViaExternalAuth(string authProvider, string authToken, string osDescription)
+        internal async Task<SPOTAPISessionModel> GetSessionViaExternalAuth(string authProvider, string authToken, string osDescription)
         {
             return await _sessionManager.GetSessionWithAuthorization(authProvider, authToken, osDescription);
         }
 
-        internal async Task<PELTATRASessionModel> GetCurrentSession(string osDescription)
+        internal async Task<SPOTAPISessionModel> GetCurrentSession(string osDescription)
         {
             return await _sessionManager.GetSession(osDescription, false);
         }
@@ -241,7 +241,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var body = this.GetBody("GetToken", null);
             body.SecurityID = this.SecurityID;
-            var returnObject = await ErrorCheck<GetTokenReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetTokenReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetTokenReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetTokenReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -249,7 +249,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         public async Task<LoginReturnObject> Login(string login, string password, string sessionID, string osDescription)
         {
             var body = this.GetBody("Login", sessionID, new { Login = login, Password = password, OSDescription = osDescription });
-            var returnObject = await ErrorCheck<LoginReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<LoginReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<LoginReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<LoginReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -257,7 +257,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         public async Task<LoginReturnObject> LoginViaExternalAuth(string authProvider, string authToken, string sessionID, string osDescription)
         {
             var body = this.GetBody("Login", sessionID, new { AuthProvider = authProvider, AuthToken = authToken, OSDescription = osDescription });
-            var returnObject = await ErrorCheck<LoginReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<LoginReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<LoginReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<LoginReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -266,15 +266,15 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("Logoff", session.SessionID);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
 
-        public async Task<EmptyReturnObject> Ping(PELTATRASessionModel session)
+        public async Task<EmptyReturnObject> Ping(SPOTAPISessionModel session)
         {
             var body = this.GetBody("Ping", session.SessionID);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -283,7 +283,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("ChangePassword", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -292,7 +292,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RememberPasswordRequest", session.SessionID, args);
-            var returnObject = await ErrorCheck<PasswordReminderReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<PasswordReminderReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<PasswordReminderReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<PasswordReminderReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -301,7 +301,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RememberPasswordFinish", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -311,7 +311,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             _sessionManager.ClearSessionAndCredentials();
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GenerateMobileLoginCode", session.SessionID, args);
-            var returnObject = await ErrorCheck<GenerateMobileLoginCodeReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GenerateMobileLoginCodeReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GenerateMobileLoginCodeReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GenerateMobileLoginCodeReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -320,7 +320,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("ValidateMobileLoginCode", session.SessionID, args);
-            var returnObject = await ErrorCheck<ValidateMobileLoginCodeReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<ValidateMobileLoginCodeReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<ValidateMobileLoginCodeReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<ValidateMobileLoginCodeReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -329,7 +329,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("ResetWithMobileLoginCode", session.SessionID, args);
-            var returnObject = await ErrorCheck<ResetWithMobileLoginCodeReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<ResetWithMobileLoginCodeReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<ResetWithMobileLoginCodeReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<ResetWithMobileLoginCodeReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -338,7 +338,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetLocalitySettings", session.SessionID, args);
-            var returnObject = await ErrorCheck<LocalitySettingsReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<LocalitySettingsReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<LocalitySettingsReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<LocalitySettingsReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -347,7 +347,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, true);
             var body = this.GetBody("ConvertToDelivery", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -366,7 +366,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
                     ForceAlternateAddress = true
                 });
 
-            var returnObject = await ErrorCheck<AddressAndLocation>(async () => await ExecuteCall<PELTATRABaseResponseModel<AddressAndLocation>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<AddressAndLocation>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<AddressAndLocation>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -375,7 +375,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, true);
             var body = this.GetBody("CheckEmail", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -384,7 +384,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, true);
             var body = this.GetBody("ValidateEmail", session.SessionID, args);
-            var returnObject = await ErrorCheck<ValidateEmailReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<ValidateEmailReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<ValidateEmailReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<ValidateEmailReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -393,7 +393,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, true);
             var body = this.GetBody("ValidatePhoneNumber", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -402,7 +402,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, true);
             var body = this.GetBody("ReferralExists", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -411,7 +411,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CreateReferralRequest", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -420,7 +420,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("IssueAward", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -429,7 +429,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetCoupons", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetCouponsListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetCouponsListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetCouponsListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetCouponsListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -438,7 +438,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetRedeemedCouponsHistory", session.SessionID);
-            var returnObject = await ErrorCheck<GetRedeemedCouponsListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetRedeemedCouponsListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetRedeemedCouponsListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetRedeemedCouponsListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -447,7 +447,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetNotifications", session.SessionID);
-            var returnObject = await ErrorCheck<GetNotificationsListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetNotificationsListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetNotificationsListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetNotificationsListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -456,7 +456,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetNotificationsV2", session.SessionID);
-            var returnObject = await ErrorCheck<GetNotificationsV2ReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetNotificationsV2ReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetNotificationsV2ReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetNotificationsV2ReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -465,7 +465,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetCouponImage", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetCouponImageReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetCouponImageReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetCouponImageReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetCouponImageReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -474,7 +474,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, true);
             var body = this.GetBody(string.IsNullOrEmpty(session.CustomerID) ? "Signup_VELRENIA" : "SaveCustomer", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -483,7 +483,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CustomerDetailNoBarcodes", session.SessionID);
-            var returnObject = await ErrorCheck<GetCustomerReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetCustomerReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetCustomerReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetCustomerReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -492,7 +492,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CustomerDetail", session.SessionID);
-            var returnObject = await ErrorCheck<GetCustomerReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetCustomerReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetCustomerReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetCustomerReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -501,7 +501,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetPreferences", session.SessionID);
-            var returnObject = await ErrorCheck<GetPreferencesListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetPreferencesListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetPreferencesListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetPreferencesListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -510,7 +510,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetSettings", session.SessionID);
-            var returnObject = await ErrorCheck<GetSettingsReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetSettingsReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetSettingsReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetSettingsReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -519,7 +519,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetStates", session.SessionID);
-            var returnObject = await ErrorCheck<GetStatesListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetStatesListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetStatesListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetStatesListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -534,7 +534,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
                 Location = args.Location,
                 TypeToReturn = 0
             });
-            var returnObject = await ErrorCheck<Guid?>(async () => await ExecuteCall<PELTATRABaseResponseModel<Guid?>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<Guid?>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<Guid?>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -549,7 +549,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
                 Location = args.Location,
                 TypeToReturn = 1
             });
-            var returnObject = await ErrorCheck<RouteInfo>(async () => await ExecuteCall<PELTATRABaseResponseModel<RouteInfo>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<RouteInfo>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<RouteInfo>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -558,7 +558,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("NotifyPickup", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -567,7 +567,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetCreditCardSettings", session.SessionID);
-            var returnObject = await ErrorCheck<GetCreditCardSettingsReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetCreditCardSettingsReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetCreditCardSettingsReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetCreditCardSettingsReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -576,7 +576,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("SaveSignupAttempt", session.SessionID, args);
-            var returnObject = await ErrorCheck<SaveSignUpAttemptReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<SaveSignUpAttemptReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<SaveSignUpAttemptReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<SaveSignUpAttemptReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -586,7 +586,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             var session = sessionID ?? (await _sessionManager.GetSession(OSDescription, false)).SessionID;
 
             var body = this.GetBody("StoreList", session);
-            var returnObject = await ErrorCheck<GetStoreListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetStoreListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetStoreListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetStoreListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -595,7 +595,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetFranchiseStoreList", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetStoreListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetStoreListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetStoreListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetStoreListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -604,7 +604,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetFranchiseConstituentAppSettings", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetFranchiseConstituentAppSettingsListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetFranchiseConstituentAppSettingsListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetFranchiseConstituentAppSettingsListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetFranchiseConstituentAppSettingsListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -613,7 +613,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetPriceTable", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetPriceTableReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetPriceTableReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetPriceTableReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetPriceTableReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -622,7 +622,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetDeliveryZones", session.SessionID);
-            var returnObject = await ErrorCheck<GetRouteDeliveryZonesReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetRouteDeliveryZonesReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetRouteDeliveryZonesReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetRouteDeliveryZonesReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -631,7 +631,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RetrieveServicePlanCustomers", session.SessionID, args);
-            var returnObject = await ErrorCheck<List<ServicePlanStopMultiCustomer>>(async () => await ExecuteCall<PELTATRABaseResponseModel<List<ServicePlanStopMultiCustomer>>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<List<ServicePlanStopMultiCustomer>>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<List<ServicePlanStopMultiCustomer>>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -640,7 +640,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("SaveServicePlanCustomer", session.SessionID, args);
-            var returnObject = await ErrorCheck<Guid>(async () => await ExecuteCall<PELTATRABaseResponseModel<Guid>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<Guid>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<Guid>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -649,7 +649,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RetrieveMultiCustomerStopsByAddress", session.SessionID, address);
-            var returnObject = await ErrorCheck<List<MultiCustomerStop>>(async () => await ExecuteCall<PELTATRABaseResponseModel<List<MultiCustomerStop>>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<List<MultiCustomerStop>>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<List<MultiCustomerStop>>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -658,7 +658,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("InvoicesList", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetInvoiceListReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetInvoiceListReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetInvoiceListReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetInvoiceListReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -670,7 +670,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
                 {
                     InvoiceId = invoiceId
                 });
-            var returnObject = await ErrorCheck<GetInvoiceDetailsReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetInvoiceDetailsReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetInvoiceDetailsReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetInvoiceDetailsReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -679,7 +679,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("InvoicesByGarment", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetInvoiceListGarmentReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetInvoiceListGarmentReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetInvoiceListGarmentReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetInvoiceListGarmentReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -688,7 +688,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CloseInvoice", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -697,7 +697,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CheckScheduleDelivery", session.SessionID, args);
-            var returnObject = await ErrorCheck<CheckScheduleDeliveryReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<CheckScheduleDeliveryReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<CheckScheduleDeliveryReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<CheckScheduleDeliveryReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -706,7 +706,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GetReadyOrdersSummary", session.SessionID, args);
-            var returnObject = await ErrorCheck<GetReadyOrdersSummaryResponse>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetReadyOrdersSummaryResponse>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetReadyOrdersSummaryResponse>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetReadyOrdersSummaryResponse>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -715,7 +715,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("SendEmail", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -724,7 +724,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GiftCardRedeem", session.SessionID, new { GiftCardNumber = giftCardNumber });
-            var returnObject = await ErrorCheck<GiftCardInfoReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GiftCardInfoReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GiftCardInfoReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GiftCardInfoReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -733,7 +733,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GiftCardBalance", session.SessionID, new { GiftCardNumber = giftCardNumber });
-            var returnObject = await ErrorCheck<GiftCardInfoReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GiftCardInfoReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GiftCardInfoReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GiftCardInfoReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -742,7 +742,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RetrieveGiftCards", session.SessionID);
-            var returnObject = await ErrorCheck<RetrieveGiftCardsReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<RetrieveGiftCardsReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<RetrieveGiftCardsReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<RetrieveGiftCardsReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -751,7 +751,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RequestVisits", session.SessionID, new { AddressTypeID_Visit = addressTypeId});
-            var returnObject = await ErrorCheck<GetProspectiveRouteVisitsReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetProspectiveRouteVisitsReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<GetProspectiveRouteVisitsReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetProspectiveRouteVisitsReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -760,7 +760,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("PickupRequest", session.SessionID, args);
-            var returnObject = await ErrorCheck<SaveRouteVisitRequestReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<SaveRouteVisitRequestReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<SaveRouteVisitRequestReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<SaveRouteVisitRequestReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -769,7 +769,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("DeliveryRequest", session.SessionID, args);
-            var returnObject = await ErrorCheck<SaveRouteDeliveryRequestReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<SaveRouteDeliveryRequestReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<SaveRouteDeliveryRequestReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<SaveRouteDeliveryRequestReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -785,7 +785,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
                 RouteVisitDate = date,
                 SpecialInstructions = instructions
             });
-            var returnObject = await ErrorCheck<string>(async () => await ExecuteCall<PELTATRABaseResponseModel<string>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<string>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<string>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -794,7 +794,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CancellationRequest", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -803,7 +803,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("SetPushToken", session.SessionID, args);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -812,7 +812,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("PartialAddressLookup", session.SessionID, args);
-            var returnObject = await ErrorCheck<List<AddressAndLocation>>(async () => await ExecuteCall<PELTATRABaseResponseModel<List<AddressAndLocation>>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<List<AddressAndLocation>>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<List<AddressAndLocation>>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -822,7 +822,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("AddressLookup", session.SessionID, args);
 
-            var returnObject =await ErrorCheck<AddressAndLocation>(async () => await ExecuteCall<PELTATRABaseResponseModel<AddressAndLocation>>(this.QRequestAPIURL, "POST", body));
+            var returnObject =await ErrorCheck<AddressAndLocation>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<AddressAndLocation>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -833,7 +833,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GoogleAddressLookupAutocomplete", session.SessionID, args);
             
-            var returnObject = await ErrorCheck<List<AutocompletePrediction>>(async () => await ExecuteCall<PELTATRABaseResponseModel<List<AutocompletePrediction>>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<List<AutocompletePrediction>>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<List<AutocompletePrediction>>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -844,7 +844,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("GoogleAddressLookupPlaceDetails", session.SessionID, args);
             
-            var returnObject = await ErrorCheck<AddressAndLocation>(async () => await ExecuteCall<PELTATRABaseResponseModel<AddressAndLocation>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<AddressAndLocation>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<AddressAndLocation>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -853,7 +853,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("SaveCustomerFeedback", session.SessionID, feedbackParams);
-            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -862,7 +862,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("CheckPaymentStatus", session.SessionID, args);
-            var returnObject = await ErrorCheck<CustomerPaymentStatus>(async () => await ExecuteCall<PELTATRABaseResponseModel<CustomerPaymentStatus>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<CustomerPaymentStatus>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<CustomerPaymentStatus>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -871,7 +871,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
         {
             var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("PayCustomerOrders", session.SessionID, args);
-            var returnObject = await ErrorCheck<List<CustomerPaymentData>>(async () => await ExecuteCall<PELTATRABaseResponseModel<List<CustomerPaymentData>>>(this.QRequestAPIURL, "POST", body));
+            var returnObject = await ErrorCheck<List<CustomerPaymentData>>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<List<CustomerPaymentData>>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }
@@ -880,7 +880,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
 		{
 			var session = await _sessionManager.GetSession(OSDescription, false);
 			var body = this.GetBody("RetrieveLockerBanks", session.SessionID, args);
-			var returnObject = await ErrorCheck<GetLockerBanksReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetLockerBanksReturnObject>>(this.QRequestAPIURL, "POST", body));
+			var returnObject = await ErrorCheck<GetLockerBanksReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetLockerBanksReturnObject>>(this.QRequestAPIURL, "POST", body));
 
 			return returnObject;
 		}
@@ -889,7 +889,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
 		{
 			var session = await _sessionManager.GetSession(OSDescription, false);
             var body = this.GetBody("RetrieveLockerBank", session.SessionID, args);
-			var returnObject = await ErrorCheck<GetLockerBankReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetLockerBankReturnObject>>(this.QRequestAPIURL, "POST", body));
+			var returnObject = await ErrorCheck<GetLockerBankReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetLockerBankReturnObject>>(this.QRequestAPIURL, "POST", body));
 
 			return returnObject;
 		}
@@ -898,7 +898,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
 		{
 			var session = await _sessionManager.GetSession(OSDescription, false);
 			var body = this.GetBody("PostLockerEvent", session.SessionID, args);
-		    var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
+		    var returnObject = await ErrorCheck<EmptyReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<EmptyReturnObject>>(this.QRequestAPIURL, "POST", body));
 
 		    return returnObject;
 		}
@@ -907,7 +907,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
 		{
 			var session = await _sessionManager.GetSession(OSDescription, false);
 			var body = this.GetBody("RetrieveLockerOrders2", session.SessionID);
-			var returnObject = await ErrorCheck<LockerOrders>(async () => await ExecuteCall<PELTATRABaseResponseModel<LockerOrders>>(this.QRequestAPIURL, "POST", body));
+			var returnObject = await ErrorCheck<LockerOrders>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<LockerOrders>>(this.QRequestAPIURL, "POST", body));
 
 			return returnObject;
 		}
@@ -918,7 +918,7 @@ namespace SPOT.Mobile.Client.Core.Services.PELTATRA
             body.SecurityID = this.SecurityID;
 
             var returnObject =
-                await ErrorCheck<GetWidgetMetadataReturnObject>(async () => await ExecuteCall<PELTATRABaseResponseModel<GetWidgetMetadataReturnObject>>(this.QRequestAPIURL, "POST", body));
+                await ErrorCheck<GetWidgetMetadataReturnObject>(async () => await ExecuteCall<SPOTAPIBaseResponseModel<GetWidgetMetadataReturnObject>>(this.QRequestAPIURL, "POST", body));
 
             return returnObject;
         }

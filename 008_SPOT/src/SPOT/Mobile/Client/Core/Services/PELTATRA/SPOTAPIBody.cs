@@ -1,4 +1,4 @@
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
 {
     public class SPOTAPIBody
     {

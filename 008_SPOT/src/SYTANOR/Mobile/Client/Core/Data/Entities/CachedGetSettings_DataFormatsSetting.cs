@@ -1,6 +1,6 @@
 using SQLite;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [PreserveAttribute(AllMembers = true)]
     public class CachedGetSettings_DataFormatsSetting

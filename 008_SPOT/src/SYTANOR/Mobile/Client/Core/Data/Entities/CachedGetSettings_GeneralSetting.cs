@@ -1,7 +1,7 @@
 using SQLite;
 using SQLiteNetExtensions.Attributes;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [PreserveAttribute(AllMembers = true)]
     public class CachedGetSettings_GeneralSetting

@@ -2,7 +2,7 @@ using System;
 using SQLite;
 using SQLiteNetExtensions.Attributes;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [Preserve(AllMembers = true)]
     public class CachedGetStatesItem

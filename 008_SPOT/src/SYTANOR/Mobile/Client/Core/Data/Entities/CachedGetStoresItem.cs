@@ -3,7 +3,7 @@ using SQLiteNetExtensions.Attributes;
 using System;
 using System.Collections.Generic;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [Preserve(AllMembers = true)]
     public class CachedGetStoresItem

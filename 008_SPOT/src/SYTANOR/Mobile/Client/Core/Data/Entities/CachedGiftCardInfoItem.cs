@@ -1,6 +1,6 @@
 using SQLite;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [Preserve(AllMembers = true)]
     public class CachedGiftCardInfoItem

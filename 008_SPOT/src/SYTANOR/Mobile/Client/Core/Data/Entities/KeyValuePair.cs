@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using SQLite;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [Preserve(AllMembers = true)]
     public class KeyValuePair

@@ -1,9 +1,9 @@
 using System;
 using SQLite;
 using SQLiteNetExtensions.Attributes;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [Preserve(AllMembers = true)]
     public class LocalStorage

@@ -1,11 +1,11 @@
-using SYTANOR.AppFramework;
+using SPOT.AppFramework;
 using SQLite;
 using SQLiteNetExtensions.Attributes;
 using System.Collections.Generic;
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
-    [Preserve(AllMembers = true)]
+    [SPOT.AppFramework.Preserve(AllMembers = true)]
     public class MetaStoreCache
     {
         [PrimaryKey]

@@ -2,7 +2,7 @@ using SQLite;
 using System;
 
 
-namespace SYTANOR.Mobile.Client.Core.Data.Entities
+namespace SPOT.Mobile.Client.Core.Data.Entities
 {
     [Preserve(AllMembers = true)]
     public class SessionStorage

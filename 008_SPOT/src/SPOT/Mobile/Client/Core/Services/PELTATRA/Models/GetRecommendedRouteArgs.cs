@@ -1,4 +1,4 @@
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class GetRecommendedRouteArgs
     {

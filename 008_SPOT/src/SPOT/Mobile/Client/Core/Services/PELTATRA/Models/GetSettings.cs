@@ -1,6 +1,6 @@
 using Newtonsoft.Json;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
 	/// <summary>
 	/// SPOT API GetSettings object

@@ -1,4 +1,4 @@
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
 	/// <summary>
 	/// Arguments to the GoogleAddressLookupAutocomplete SPOT API command

@@ -1,6 +1,6 @@
 using System;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class InvoiceSummary
     {

@@ -1,8 +1,7 @@
-using SPOT.AppFramework.Core;
 using System;
 using System.Collections.Generic;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
 	/// <summary>
 	/// SPOT API locality settings return object

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
 	/// <summary>
 	/// An entry in a locker bank. The container to a locker.

@@ -1,8 +1,8 @@
 using System;
 using System.Linq;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class MultiCustomerStop
     {

@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class GetProspectiveRouteVisitsReturnObject : ISPOTAPIReturnObject
     {

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class RouteInfo
     {

@@ -1,7 +1,7 @@
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class SaveRouteVisitRequestArgs
 	{

@@ -1,7 +1,7 @@
 using System;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 
-namespace SPOT.Mobile.Client.Core.Services.PELTATRA.Models
+namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
     public class SaveRouteVisitRequestReturnObject
 	{

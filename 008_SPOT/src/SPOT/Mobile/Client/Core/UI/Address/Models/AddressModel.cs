@@ -5,7 +5,7 @@ using AutoMapper;
 using Newtonsoft.Json;
 using SPOT.Mobile.Client.Core.Common;
 using SPOT.Mobile.Client.Core.Common.Validation;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 namespace SPOT.Mobile.Client.Core.UI.Address.Models
 {

@@ -4,7 +4,7 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 namespace SPOT.Mobile.Client.Core.UI.Stores.Helpers
 {

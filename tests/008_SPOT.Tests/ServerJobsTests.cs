@@ -1,0 +1,457 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading.Tasks;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.Clearent;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.Address.Models;
+using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
+using SPOT.Mobile.Client.Core.UI.GiftCard.Models;
+using SPOT.Mobile.Client.Core.UI.Order;
+using SPOT.Mobile.Client.Core.UI.Password.Models;
+using SPOT.Mobile.Client.Core.UI.Profile.Models;
+using SPOT.Mobile.Client.Core.UI.SignUp.Models;
+using Xunit;
+
+namespace SPOT.Mobile.Client.Core.Tests
+{
+    /// <summary>
+    /// The customer jobs through 008's services, as VELRENIAApp joins them, against the server stand-in (stubs/SPOTServer and its data.json).
+    /// </summary>
+    [Collection(AppCollection.Name)]
+    public class ServerJobsTests
+    {
+        private const string Jane = "jane@example.test";
+        private const string JanePassword = "Secret123";
+        private static readonly Guid JaneID = new Guid("c0000000-0000-0000-0000-000000000001");
+        private static readonly Guid MainStore = new Guid("5a000000-0000-0000-0000-000000000001");
+        private static readonly Guid NorthRoute = new Guid("70000000-0000-0000-0000-000000000001");
+
+        private readonly AppFixture _f;
+        private readonly SPOTServer.Server _server;
+        private readonly CustomerService _customers;
+
+        public ServerJobsTests(AppFixture fixture)
+        {
+            _f = fixture;
+            _server = fixture.Server;
+            _f.App.ClearentAPIClient.APISecretKey = _server.Data["Clearent"]["ApiKey"].ToString();
+            _f.App.ClearentAPIClient.APIPublicKey = _server.Data["Clearent"]["PublicKey"].ToString();
+            _customers = fixture.App.Services.Customer;
+            // each job starts as a fresh start of the app does: with no session stored
+            _f.DB.SessionStorage.ClearAllCachedData();
+        }
+
+        /// <summary>Runs a call whose handler may fire twice (cached, then actual) and returns the last result.</summary>
+        private static async Task<T> Last<T>(Func<Action<T>, Task> call)
+        {
+            var results = new List<T>();
+            await call(results.Add);
+            return results.Last();
+        }
+
+        private Task LoginJane() => _customers.Login(Jane, JanePassword);
+
+        [Fact]
+        public async Task Login_and_logout()
+        {
+            var session = await _customers.Login(Jane, JanePassword);
+
+            Assert.True(session.IsAuthenticated);
+            Assert.True(await _customers.IsAuthenticated());
+            Assert.Equal(JaneID.ToString(), _customers.GetCustomerID());
+            Assert.Equal("Jane", _customers.GetCustomerFirstName());
+            Assert.Equal(MainStore, _customers.GetCustomerStoreID());
+
+            await _customers.Logout(Guid.Empty);
+            Assert.False(await _customers.IsAuthenticated());
+            Assert.Null(_customers.GetCustomerID());
+        }
+
+        [Fact]
+        public async Task Login_by_sms_code()
+        {
+            GenerateMobileLoginCodeReturnObject sent = null;
+            await _customers.GenerateMobileLoginCode(new GenerateMobileLoginCodeParams { PhoneNumber = "(217) 555-0111" }, r => sent = r);
+            Assert.True(sent.Success);
+            var code = _server.Outbox.Last().Split(' ').Last();
+
+            var args = new ValidateMobileLoginCodeParams { PhoneNumber = "2175550111", MobileLoginCode = "000000", GenerateAuthorizationToken = true };
+            var wrong = await Last<ValidateMobileLoginCodeReturnObject>(h => _customers.ValidateMobileLoginCode(args, h));
+            Assert.False(wrong.Success);
+
+            args.MobileLoginCode = code;
+            var valid = await Last<ValidateMobileLoginCodeReturnObject>(h => _customers.ValidateMobileLoginCode(args, h));
+            Assert.True(valid.Success);
+            Assert.Equal(JaneID, valid.CustomerInfo.CustomerID);
+
+            var session = await _customers.LoginViaExternalAuth("SPOT", valid.AuthorizationToken);
+            Assert.Equal(JaneID.ToString(), session.CustomerID);
+        }
+
+        [Fact]
+        public async Task Password_reminder_and_change()
+        {
+            const string john = "john@example.test";
+            await _customers.RememberPasswordRequest(new RememberPasswordModel { EmailAddress = john, ResetFinishURL = "https://reset.test/finish" });
+            var key = _server.Outbox.Last().Split("key=").Last();
+
+            Assert.True(await _customers.ChangePasswordRequest(new ChangePasswordModel { Guid = key, Password = "NewPass99" }));
+            await Assert.ThrowsAsync<SPOTAPILoginException>(() => _customers.Login(john, "Pass4567"));
+            Assert.Equal("c0000000-0000-0000-0000-000000000002", (await _customers.Login(john, "NewPass99")).CustomerID);
+
+            // a reset key is good once
+            await Assert.ThrowsAsync<SPOTAPIException>(() => _customers.ChangePasswordRequest(new ChangePasswordModel { Guid = key, Password = "Again123" }));
+        }
+
+        [Fact]
+        public async Task Sign_up()
+        {
+            const string email = "nia@example.test";
+            var attempt = await Last<SaveSignUpAttemptReturnObject>(h => _customers.SaveSignUpAttempt(new SaveSignUpAttemptArgs { EmailAddress = email, SignupType = "M" }, h));
+            Assert.NotEqual(Guid.Empty, attempt.SignupAttemptID);
+            await _customers.CheckEmail(email);
+
+            var lakeside = new Guid("5a000000-0000-0000-0000-000000000002");
+            var model = new SignUpModel();
+            model.UserInfo.FirstName = "Nia";
+            model.UserInfo.LastName = "New";
+            model.UserInfo.Email = email;
+            model.UserInfo.Password = "Start123";
+            model.UserInfo.Phones.Add(new PhoneModel { Number = "217-555-0444", PhoneType = "Mobile" });
+            model.ServiceSelector.CleaningServiceType = CleaningServiceType.Stores;
+            model.HomeStore.StoreId = lakeside;
+            model.BillingInfo.PrimaryAddress = new AddressModel { Address1 = "9 Lake Rd", City = "Springfield", State = "IL", Zip = "62704" };
+            model.BillingInfo.CardNumber = "4111111111111111";
+            model.BillingInfo.CardExpiration = "12/30";
+            await _customers.SignUp(model);
+
+            await Assert.ThrowsAsync<SPOTAPIException>(() => _customers.CheckEmail(email));
+            await _customers.Login(email, "Start123");
+            var customer = await Last<GetCustomerReturnObject>(h => _customers.GetCustomer(h, CachePolicy.OnlyActualData));
+            Assert.Equal("New, Nia", customer.Name);
+            Assert.Equal(lakeside, customer.AccountNodeID);
+            Assert.Equal("Visa *1111", customer.CreditCards.Single().CardInfo);
+        }
+
+        [Fact]
+        public async Task Profile_read_and_save_notifications_and_preferences()
+        {
+            await LoginJane();
+            ProfileModel profile = null;
+            List<PreferenceModel> preferences = null;
+            await _customers.GetProfile((p, list) => { profile = p; preferences = list; }, CachePolicy.OnlyActualData);
+
+            Assert.Equal("Doe", profile.LastName);
+            Assert.Equal("Main Street", profile.StoreName);
+            Assert.Contains(profile.Phones, p => p.PhoneType == "Business");
+            Assert.Equal(new[] { "None", "Light" }, preferences.Single(p => p.Name == "Starch").Values);
+
+            profile.CleaningInstructions = "Hang everything";
+            profile.Preferences.Single(p => p.Name == "Starch").Value = "None";
+            await _customers.SaveProfile(profile);
+            var saved = await Last<GetCustomerReturnObject>(h => _customers.GetCustomer(h, CachePolicy.OnlyActualData));
+            Assert.Equal("Hang everything", saved.CleaningInstructions);
+            Assert.Equal("None", saved.Preferences.Single(p => p.Name == "Starch").Value);
+            Assert.Equal(NorthRoute, saved.RouteID);
+
+            var notifications = await Last<GetNotificationsListReturnObject>(h => _customers.GetNotifications(h, CachePolicy.OnlyActualData));
+            Assert.Equal(3, notifications.Count);
+            var byType = await Last<GetNotificationsV2ReturnObject>(h => _customers.GetNotificationsV2(h, CachePolicy.OnlyActualData));
+            Assert.Equal(new[] { "Email", "SMS" }, byType.NotificationTypes.Single(t => t.Name == "OrderReady").AllowedMethods);
+        }
+
+        [Fact]
+        public async Task Credit_cards_with_tokenisation()
+        {
+            await LoginJane();
+            var settings = await Last<GetCreditCardSettingsReturnObject>(h => _customers.GetCreditCardSettings(h));
+            var creditCards = _f.App.Services.CreditCard;
+            var token = await Last<CreditCardToken>(h => creditCards.GetToken(settings.ProcessorName,
+                new CreditCardTokenArgs { CardNumber = "5555555555554444", CardCSC = "123", ExpiryMonth = 1, ExpiryYear = DateTime.Today.Year + 2 }, h));
+            Assert.Equal("MasterCard", token.CardType);
+            Assert.Equal("4444", token.Last4Digits);
+
+            var refused = await Assert.ThrowsAsync<ClearentAPIException>(() => creditCards.GetToken(settings.ProcessorName,
+                new CreditCardTokenArgs { CardNumber = "5555555555554445", ExpiryMonth = 1, ExpiryYear = DateTime.Today.Year + 2 }, t => { }));
+            Assert.Equal("Card number is invalid.", refused.Message);
+
+            var cards = await Last<List<CreditCardModel>>(h => _customers.GetCreditCards(h));
+            cards.ForEach(c => c.SetPrimary = false);
+            cards.Add(new CreditCardModel { IsNewCard = true, CardNumber = "MasterCard *4444", CardToken = token.TokenId, CardExpiration = "01/30", SetPrimary = true });
+            await _customers.SaveCreditCards(cards);
+
+            var saved = await Last<List<CreditCardModel>>(h => _customers.GetCreditCards(h));
+            Assert.Equal("MasterCard *4444", saved.Single(c => c.SetPrimary).CardNumber);
+            Assert.Equal(cards.Count, saved.Count);
+        }
+
+        [Fact]
+        public async Task Orders_by_state_and_order_detail()
+        {
+            await LoginJane();
+            var orders = _f.App.Services.Order;
+            Func<InvoiceFilterType, Task<List<OrderItem>>> byState = async filter =>
+                (await Last<List<OrderByStore>>(h => orders.GetOrderByStoresAsync(filter, h))).SelectMany(s => s.OrderItems).ToList();
+
+            var inProcess = (await byState(InvoiceFilterType.Processing)).Single();
+            Assert.Equal("100201", inProcess.InvoiceKey);
+            Assert.Equal("100150", (await byState(InvoiceFilterType.SoldClosed)).Single().InvoiceKey);
+            var ready = await Last<List<OrderByStore>>(h => orders.GetOrderByStoresAsync(InvoiceFilterType.ReadyDelivery, h));
+            Assert.Equal(new[] { "Main Street", "Lakeside" }, ready.Select(s => s.Name));
+
+            var detail = await Last<GetInvoiceDetailsReturnObject>(h => orders.GetOrderDetails(inProcess.InvoiceID, h));
+            Assert.Equal(3, detail.PieceCount);
+            Assert.Equal(new[] { "Shirt", "Jacket" }, detail.Items.Select(i => i.Description));
+
+            // another customer's order is not Jane's to see
+            await Assert.ThrowsAsync<SPOTAPIException>(() => orders.GetOrderDetails(new Guid("1e000000-0000-0000-0000-000000000005"), d => { }));
+        }
+
+        [Fact]
+        public async Task Ready_orders_summary_schedule_delivery_pay_and_convert_to_delivery()
+        {
+            await LoginJane();
+            var orders = _f.App.Services.Order;
+            var summary = await Last<GetReadyOrdersSummaryResponse>(h => orders.GetReadyOrdersSummary(h, CachePolicy.OnlyActualData));
+            var ready = summary.Invoices.Invoices.Single();
+            Assert.Equal("100202", ready.InvoiceKey);
+            Assert.True(summary.Delivery.CanScheduleDelivery);
+            Assert.Equal("Station Lockers", summary.Lockers.Summary.Single().LockerBankKey);
+
+            var check = await Last<CheckScheduleDeliveryReturnObject>(h => orders.CheckScheduleDelivery(new CheckScheduleDeliveryParams { ReturnOrders = true }, h));
+            Assert.Equal(ready.InvoiceID, check.Invoices.Single().InvoiceID);
+
+            var status = await Last<CustomerPaymentStatus>(h => _customers.CheckPaymentStatus(new CheckPaymentStatusParams { Amount = 18m }, h));
+            Assert.True(status.AmountWillClear);
+            var paid = await Last<List<CustomerPaymentData>>(h => _customers.PayCustomerOrders(
+                new PayCustomerOrdersParams { StoreID = ready.SPAccountNodeID, OrderIDList = ready.InvoiceID.ToString(), Amount = 18m, Context = "Delivery", Origin = "M" }, h));
+            Assert.Equal(18m, paid.Single().Amount);
+
+            await _customers.ConvertToDelivery(new ConvertToDeliveryArgs { RouteID = NorthRoute, PickupType = 1, DeliveryType = 1 });
+            summary = await Last<GetReadyOrdersSummaryResponse>(h => orders.GetReadyOrdersSummary(h, CachePolicy.OnlyActualData));
+            Assert.Empty(summary.Invoices.Invoices);
+            var detail = await Last<GetInvoiceDetailsReturnObject>(h => orders.GetOrderDetails(ready.InvoiceID, h));
+            Assert.Equal("D", detail.ServiceType);
+            Assert.Equal("0.00", detail.Balance);
+        }
+
+        [Fact]
+        public async Task Locker_banks_and_drop_off()
+        {
+            await LoginJane();
+            var lockers = _f.App.Services.Locker;
+            var nearby = await Last<List<LockerBankEntry>>(h => lockers.GetLockerBanks(new GetLockerBanksParams
+                { RequestType = "Nearby", Latitude = 39.80, Longitude = -89.64, MaximumDistance = 2000, IncludeLockers = true }, h));
+            var bank = nearby.Single();
+            var free = bank.Lockers.First(u => !u.Occupied);
+
+            var dropOff = new PostLockerEventParams { LockerID = free.ID, EventType = "D", Comments = "Two shirts" };
+            await lockers.PostLockerEvent(dropOff);
+            var orders = await Last<LockerOrders>(h => lockers.GetLockerOrders(h));
+            Assert.Contains(orders.Orders, o => o.LockerKey == free.LocalNodeKey && o.CustomerID == JaneID);
+            var after = await Last<GetLockerBankReturnObject>(h => lockers.GetLockerBank(new GetLockerBankParams { LockerID = bank.ID }, h));
+            Assert.True(after.Lockers.Single(u => u.ID == free.ID).Occupied);
+
+            await Assert.ThrowsAsync<SPOTAPIException>(() => lockers.PostLockerEvent(dropOff));
+        }
+
+        [Fact]
+        public async Task Coupons_redeemed_coupons_and_coupon_image()
+        {
+            await LoginJane();
+            var coupons = _f.App.Services.Coupon;
+            var current = await Last<GetCouponsListReturnObject>(h => coupons.GetCoupons(new GetCouponsArgs(), h));
+            Assert.Contains(current, c => c.Name == "Ten Off");
+            Assert.DoesNotContain(current, c => c.Name == "Old Offer" || c.Name == "Shirt Special");
+            var redeemed = await Last<GetRedeemedCouponsListReturnObject>(h => coupons.GetRedeemedCoupons(h));
+            Assert.Equal("Shirt Special", redeemed.Single().Name);
+
+            var id = current.Single(c => c.Name == "Ten Off").ID;
+            var image = await Last<GetCouponImageReturnObject>(h => coupons.GetCouponImage(new GetCouponImageArgs { CouponInstanceID = id }, h));
+            // the image travels as ImageBase64, the name the coupon screens read
+            Assert.Contains("\"iVBORw0KGgo", Newtonsoft.Json.JsonConvert.SerializeObject(image));
+        }
+
+        [Fact]
+        public async Task Gift_cards_list_and_add()
+        {
+            await LoginJane();
+            Assert.Equal("GC1000", (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Single().GiftCardBarcode);
+
+            var added = await _customers.AddGiftCards(new AddGiftCardModel { Number = "GC2000" });
+            Assert.Equal("50.00", added.Balance);
+            Assert.Equal(2, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Count);
+        }
+
+        [Fact]
+        public async Task Referral()
+        {
+            await LoginJane();
+            const string friend = "fay@example.test";
+            await _customers.CheckEmail(friend);
+            await _customers.CheckReferral(friend);
+
+            await _customers.CreateReferralRequest(new CreateReferralRequestArgs { ReferralCode = "JANE10", EmailAddress = friend, FirstName = "Fay", LastName = "Friend", SendEmail = true });
+            Assert.Contains(_server.Outbox, m => m.StartsWith("To " + friend) && m.Contains("JANE10"));
+            await Assert.ThrowsAsync<SPOTAPIException>(() => _customers.CheckReferral(friend));
+        }
+
+        [Fact]
+        public async Task On_my_way()
+        {
+            await LoginJane();
+            await _customers.NotifyPickup(MainStore, 15);
+
+            var notice = _server.Data["PickupNotices"].AsArray().Last();
+            Assert.Equal(JaneID.ToString(), notice["CustomerID"].ToString());
+            Assert.Equal(MainStore.ToString(), notice["StoreID"].ToString());
+            Assert.NotNull(notice["ExpectedDateTime"]);
+        }
+
+        [Fact]
+        public async Task States_settings_and_locality_settings()
+        {
+            var states = await Last<List<StateModel>>(h => _customers.GetStates(h, CachePolicy.OnlyActualData));
+            Assert.Contains(states, s => s.Key == "IL" && s.Name == "Illinois");
+
+            var settings = await Last<GetSettingsReturnObject>(h => _customers.GetSettings(h, CachePolicy.OnlyActualData));
+            Assert.Equal("Springfield Cleaners", settings.CustomerConnectSettings.General.BrandName);
+            Assert.Equal("Free Cleaning", settings.CustomerConnectSettings.General.CustomerReferral.ReferralCoupon);
+            Assert.Equal("True", settings.CustomerConnectSettings.CreditCards.EnableTokens);
+
+            var locality = await Last<LocalitySettingsReturnObject>(h => _f.App.Services.Locality.GetLocalitySettings(h));
+            Assert.Equal("US", locality.LocalityNameShort);
+            Assert.Equal("$", locality.CurrencySymbol);
+        }
+
+        [Fact]
+        public async Task Stores()
+        {
+            var stores = await Last<GetStoreListReturnObject>(h => _customers.GetStores(h));
+            Assert.Equal(new[] { "Main Street", "Lakeside" }, stores.Select(s => s.StoreName));
+            Assert.Contains(stores[0].HoursOfOperationList, h => h.Day == "Sunday" && !h.IsOpen);
+            Assert.Equal("62701", stores[0].PhysicalAddress.Zip);
+        }
+
+        [Fact]
+        public async Task Route_info_and_multi_customer_stops()
+        {
+            await LoginJane();
+            var route = await _customers.GetRouteInfo(new Address { Address1 = "12 Oak St", City = "Springfield", State = "IL", Zip = "62702" });
+            Assert.Equal(NorthRoute, route.RouteID);
+            Assert.Equal("Main Street", route.DropStoreName);
+            Assert.Null(await _customers.GetRouteID(new GeoLocation { Latitude = 39.76, Longitude = -89.68 }));
+
+            var stop = (await Last<List<MultiCustomerStop>>(h => _customers.RetrieveMultiCustomerStopsByAddress(
+                new AddressModel { Address1 = "200 Tower Ave", City = "Springfield", State = "IL", Zip = "62702" }, h))).Single();
+            var id = await _customers.SaveServicePlanCustomer(new ServicePlanStopMultiCustomer { ServicePlanStopID = stop.RouteStopID, CustomerAddress2 = "Suite 9" });
+            var onStop = await Last<List<ServicePlanStopMultiCustomer>>(h => _customers.RetrieveServicePlanCustomers(
+                new ServicePlanCustomerIDParams { ServicePlanStopID = stop.RouteStopID.ToString() }, h));
+            Assert.Contains(onStop, c => c.ID == id && c.CustomerID == JaneID && c.CustomerAddress2 == "Suite 9");
+            Assert.Equal(2, onStop.Count);
+        }
+
+        [Fact]
+        public async Task Push_token()
+        {
+            await LoginJane();
+            var application = Guid.NewGuid();
+            await _customers.SetPushToken("push-token-1", application);
+
+            var saved = _server.Data["PushTokens"].AsArray().Single(p => p["ApplicationID"].ToString() == application.ToString());
+            Assert.Equal("push-token-1", saved["PushToken"].ToString());
+            Assert.Equal("Android", saved["Platform"].ToString());
+            Assert.Equal("push-token-1", _f.DB.SessionStorage.GetSessionOrNull().PushToken);
+        }
+
+        [Fact]
+        public async Task Widget_metadata()
+        {
+            var client = new SPOTAPIClient(_f.App.UserAgent, _f.App.OSDescription)
+            {
+                QRequestAPIURL = _f.App.SPOTAPIClient.QRequestAPIURL,
+                AccountKey = _f.App.SPOTAPIClient.AccountKey,
+                SecurityID = _f.App.SPOTAPIClient.SecurityID
+            };
+            client.SetRequestFactory(_f.App.HTTPWebRequestFactory);
+
+            var widget = await client.GetWidgetMetadata(new GetWidgetMetadataArgs
+            {
+                Login = new LoginArgs { User = Jane, Password = JanePassword },
+                Params = new GetInvoiceListArgs { FilterTypeID = (int)InvoiceFilterType.ReadyDelivery }
+            });
+            Assert.Equal("Doe, Jane", widget.LoginResult.CustomerName);
+            Assert.Contains(MainStore, widget.StoreIDs);
+        }
+
+        [Fact]
+        public async Task Address_lookup_autocomplete_and_check()
+        {
+            var addresses = _f.App.Services.Address;
+            var oak = (await addresses.GetAddress("oak st")).Single();
+            Assert.Equal("62702", oak.Zip);
+            Assert.Equal(39.81, oak.Latitude);
+
+            Assert.Equal("200 Tower Ave", (await addresses.GetAutocomplete("tower")).Single().Address.Address1);
+            Assert.Equal("9 Lake Rd", (await addresses.GetAddress(new AutocompletePrediction { PlaceID = "place-lake-9" })).Address1);
+
+            oak.Address2 = "Apt 1";
+            var checkedAddress = await addresses.CheckAddress(oak, false);
+            Assert.Equal("Apt 1", checkedAddress.Address2);
+            Assert.Equal(-89.65, checkedAddress.Longitude);
+
+            // the route check refuses an address outside every route zone
+            var lake = new AddressModel { Address1 = "9 Lake Rd", City = "Springfield", State = "IL", Zip = "62704" };
+            await Assert.ThrowsAsync<SPOTAPIException>(() => addresses.CheckAddress(lake, false));
+            Assert.Equal(-89.68, (await addresses.CheckAddress(lake, true)).Longitude);
+        }
+
+        [Fact]
+        public async Task Wrong_password_or_token_is_a_login_exception()
+        {
+            var wrong = await Assert.ThrowsAsync<SPOTAPILoginException>(() => _customers.Login(Jane, "wrong"));
+            Assert.Equal("Invalid user or password", wrong.MessageDetails);
+            var badToken = await Assert.ThrowsAsync<SPOTAPILoginException>(() => _customers.LoginViaExternalAuth("facebook", "stale-token"));
+            Assert.Equal("Unable to verify auth token.", badToken.MessageDetails);
+            Assert.False(await _customers.IsAuthenticated());
+        }
+
+        [Fact]
+        public async Task Failed_reply_is_an_api_exception_with_the_server_message()
+        {
+            await LoginJane();
+            var failed = await Assert.ThrowsAsync<SPOTAPIException>(() => _customers.AddGiftCards(new AddGiftCardModel { Number = "NO-SUCH-CARD" }));
+            Assert.Equal("Gift card not found", failed.Message);
+        }
+
+        [Fact]
+        public async Task Server_down_gives_cached_data_or_a_network_exception()
+        {
+            await Last<List<StateModel>>(h => _customers.GetStates(h, CachePolicy.CachedAndActualData));
+            var url = _f.App.SPOTAPIClient.QRequestAPIURL;
+            var probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            _f.App.SPOTAPIClient.QRequestAPIURL = $"http://127.0.0.1:{((IPEndPoint)probe.LocalEndpoint).Port}/q";
+            probe.Stop();
+            try
+            {
+                var results = new List<List<StateModel>>();
+                await _customers.GetStates(results.Add, CachePolicy.CachedAndActualData);
+                Assert.Contains(results.Single(), s => s.Key == "IL");
+
+                _f.App.SPOTAPIManager.ClearCache();
+                await Assert.ThrowsAsync<SPOTAPINetworkConnectException>(() => _customers.GetStates(s => { }, CachePolicy.CachedAndActualData));
+            }
+            finally
+            {
+                _f.App.SPOTAPIClient.QRequestAPIURL = url;
+            }
+        }
+    }
+}
