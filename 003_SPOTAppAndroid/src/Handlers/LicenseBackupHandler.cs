@@ -12,7 +12,7 @@ using Android.Runtime;
 using AndroidX.Core.Content;
 using Newtonsoft.Json;
 using SPOT.App.Core;
-using SPOT.App.Core.APITChannel;
+using static SPOT.App.Core.APITChannel;
 
 namespace SPOT.App.Android.Handlers
 {
@@ -163,6 +163,10 @@ namespace SPOT.App.Android.Handlers
         {
             var prefs = global::Android.App.Application.Context.GetSharedPreferences(ShareName, FileCreationMode.Private);
             var edit = prefs.Edit();
+            foreach (var key in prefs.All.Keys.Where(k => !cachedPreferences.ContainsKey(k)))
+            {
+                edit.Remove(key);
+            }
             foreach(var pref in cachedPreferences)
             {
                 //check for existence

@@ -68,7 +68,7 @@ Namespace SPOT.Mobile.Client.AppFramework
                 If bi Is Nothing Then
                     SyncLock InitObject
                         If bi Is Nothing Then
-                            Dim d = Extensions.ExtractResourceBytes(GetType(App).GetTypeInfo().Assembly, "SPOT.Mobile.Client.AppFramework.buildinfo.json")
+                            Dim d = Global.SPOT.AppFramework.Extensions.ExtractResourceBytes(GetType(App).GetTypeInfo().Assembly, "SPOT.Mobile.Client.AppFramework.buildinfo.json")
                             ' The resource is decoded as UTF-8 before JSON parsing.
                             Dim s = Encoding.UTF8.GetString(d, 0, d.Length)
                             bi = JsonConvert.DeserializeObject(Of BuildInfo)(s)
@@ -251,7 +251,7 @@ Namespace SPOT.Mobile.Client.AppFramework
             ' assigns Context before calling this method for that reason.
             Me.Settings.Initialize(Me.Context, Me.Settings, Nothing, removeNonRootValues)
             ' --------------------------------------------------------------------------------------------------------------------------------------------------------
-            Dim bytesDefaultInstanceOverrides = Extensions.ExtractResourceBytes(GetType(App).GetTypeInfo().Assembly, "SPOT.Mobile.Client.AppFramework.metastorecache.json")
+            Dim bytesDefaultInstanceOverrides = Global.SPOT.AppFramework.Extensions.ExtractResourceBytes(GetType(App).GetTypeInfo().Assembly, "SPOT.Mobile.Client.AppFramework.metastorecache.json")
             Dim defaultInstancesOverridesJson = Encoding.UTF8.GetString(bytesDefaultInstanceOverrides, 0, bytesDefaultInstanceOverrides.Length)
             ' An embedded file holding only "null" deserializes to Nothing, and the loop below
             ' would then throw.
@@ -307,11 +307,12 @@ Namespace SPOT.Mobile.Client.AppFramework
 
         ''' <summary>
         ''' Only properties holding a primitive value are overwritten; any other kind is left
-        ''' untouched. The value is written at instance level, keyed by AppInstance.AppID.
+        ''' untouched. The value is written at instance level, keyed by AppInstance.InstanceID as
+        ''' settings reads resolve that level.
         ''' </summary>
         Private Sub SetOverrideIfApplicable(Of TValue)(prop As MetaStoreProperty(Of TValue), value As TValue)
             If prop.MetaStoreValue.Kind = ValueKind.PRIMITIVE Then
-                prop.SetValue(ValueLevel.INSTANCE, Me.Context.AppInstance.AppID.ToString(), value, String.Empty)
+                prop.SetValue(ValueLevel.INSTANCE, Me.Context.AppInstance.InstanceID.ToString(), value, String.Empty)
             End If
         End Sub
 
@@ -420,6 +421,8 @@ Namespace SPOT.Mobile.Client.AppFramework
                     .InstanceID = newApp.BuildInfo.AppInstanceID,
                     .CurrentVersion = New Global.SPOT.AppFramework.Version(newApp.BuildInfo.Version)
                 }
+                ' App-level values are written under AppInstance.AppID and resolved through AppInfo.
+                .AppInfo = New AppInfo With {.InstanceID = newApp.InstanceID}
                 ' Tags start empty on every new context, so only DPI and LANG are present.
                 .ValueTags = New SortedDictionary(Of String, String)
                 ' Any scaling factor the platform reports outside Low, Medium and High falls back

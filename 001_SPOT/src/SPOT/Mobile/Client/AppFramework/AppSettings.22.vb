@@ -22,7 +22,7 @@ Namespace SPOT.Mobile.Client.AppFramework
                 ''' new one.
                 ''' </summary>
                 <OrdinalAttribute(27), ID("{8E0A0FD9-18ED-479B-8DBF-812CF88157AC}"), Caption("Hide Item Prices"), Access(AccessLevel.Configuration)>
-                Public Property HideItemPrices As BooleanProperty
+                Public Property HideItemPrices As BooleanProperty = New BooleanProperty(False, "")
 
             End Class
 

@@ -115,36 +115,6 @@ Partial Public Class AppSettings
         Partial Public Class ViewSettingsRoutePickupNode
             Inherits MetaStoreContainer
 
-            ''' <summary>
-            ''' Only backing fields are declared here, none with an initializer, so every field
-            ''' starts as Nothing. Code reading them must handle that until values are assigned.
-            ''' </summary>
-            Private _ViewTitle As StringProperty
-            Private _ViewDeliveryTitle As StringProperty
-            Private _TableHeaderPickup As StringProperty
-            Private _TableHeaderDelivery As StringProperty
-            Private _TableEntryUncheckedIcon As ImageProperty
-            Private _TableEntryCheckedIcon As ImageProperty
-            Private _TableEntryEnRouteIcon As ImageProperty
-            Private _TableEntryDateIcon As ImageProperty
-            Private _TableEntryDateFormat As StringProperty
-            Private _TableEntryTimeIcon As ImageProperty
-            Private _TableEntryTimeFormat As StringProperty
-            Private _TableEntryTimeSeparator As StringProperty
-            Private _TableEntryTimeCase As StringProperty
-            Private _TableEntryTimeRounding As StringProperty
-            Private _TableEntrySubtitleAlreadyScheduled As StringProperty
-            Private _TableEntrySubtitleRegularlyScheduled As StringProperty
-            Private _TableEntrySubtitleServiceSuspended As StringProperty
-            Private _TableEntrySubtitleExpediteFee As StringProperty
-            Private _TableEntrySubtitleSeparator As StringProperty
-            Private _SpecialInstructionsTitle As StringProperty
-            Private _SubmitButtonCaption As StringProperty
-            Private _CancelButtonCaption As StringProperty
-            Private _SubmitDeliveryButtonCaption As StringProperty
-            Private _CancelDeliveryButtonCaption As StringProperty
-            Private _OptionsButtonCaption As StringProperty
-
         End Class
 
     End Class

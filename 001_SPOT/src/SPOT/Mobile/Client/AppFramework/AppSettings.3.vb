@@ -89,7 +89,7 @@ Namespace SPOT.Mobile.Client.AppFramework
             <IDAttribute("{BE9C0283-9B68-4B1C-B384-AEAC28F5EFF1}"), CaptionAttribute("Welcome")>
             Public Property Welcome As ViewSettingsWelcomeNode
 
-            <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)>
+            <Global.System.ComponentModel.EditorBrowsable(Global.System.ComponentModel.EditorBrowsableState.Never)>
             Partial Public Class ViewSettingsCouponsNode
                 Inherits MetaStoreContainer
 

@@ -6,6 +6,10 @@ Public Enum ImageScalingFactor
     Low = 0
     Medium = 1
     High = 2
+    ' The platform handlers name the same three values SMALL, MED and LARGE.
+    SMALL = Low
+    MED = Medium
+    LARGE = High
 End Enum
 
 Public Interface IHttpWebRequestFactory

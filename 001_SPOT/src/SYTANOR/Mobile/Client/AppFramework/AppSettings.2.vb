@@ -1,6 +1,6 @@
-Imports SYTANOR.AppFramework
+Imports SPOT.AppFramework
 
-Namespace SYTANOR.Mobile.Client.AppFramework
+Namespace SPOT.Mobile.Client.AppFramework
     Partial Public Class AppSettings
         Inherits SYTANOR.AppFramework.MetaStoreContainer
 

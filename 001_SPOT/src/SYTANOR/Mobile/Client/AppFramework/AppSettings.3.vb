@@ -1,6 +1,6 @@
-Imports SYTANOR.AppFramework
+Imports SPOT.AppFramework
 
-Namespace SYTANOR.Mobile.Client.AppFramework
+Namespace SPOT.Mobile.Client.AppFramework
 
 
     Partial Public Class AppSettings
@@ -413,23 +413,6 @@ Namespace SYTANOR.Mobile.Client.AppFramework
                 Partial Public Class ViewSettingsGeneralValidationErrorNode
 
                     Inherits MetaStoreContainer
-
-                    Private _StateRequiredError As StringProperty
-                    Private _StateInvalidError As StringProperty
-                    Private _ZipRequiredError As StringProperty
-                    Private _GuidRequiredError As StringProperty
-                    Private _GiftCardNumberRequiredError As StringProperty
-                    Private _GiftCardNumberInvalidError As StringProperty
-                    ''' <summary>
-                    ''' Only the gift card number has all three kinds of message: Required, Invalid
-                    ''' and Length.
-                    ''' </summary>
-                    Private _GiftCardNumberLengthError As StringProperty
-                    Private _ConfirmationCodeRequiredError As StringProperty
-                    Private _ConfirmationCodeInvalidError As StringProperty
-                    Private _HomeStoreRequiredError As StringProperty
-                    Private _DateRangeRequiredError As StringProperty
-                    Private _PromoCodeRequiredError As StringProperty
 
                 End Class
 

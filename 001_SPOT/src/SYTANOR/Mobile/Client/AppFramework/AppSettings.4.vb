@@ -1,5 +1,5 @@
-Imports SYTANOR.AppFramework
-Namespace SYTANOR.Mobile.Client.AppFramework
+Imports SPOT.AppFramework
+Namespace SPOT.Mobile.Client.AppFramework
     Partial Public Class AppSettings
         Inherits MetaStoreContainer
 

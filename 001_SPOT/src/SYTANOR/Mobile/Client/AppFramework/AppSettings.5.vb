@@ -1,7 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Namespace SYTANOR.Mobile.Client.AppFramework
+Namespace SPOT.Mobile.Client.AppFramework
 Partial Public Class AppSettings
     Inherits SYTANOR.AppFramework.MetaStoreContainer
 
@@ -549,8 +549,6 @@ Partial Public Class AppSettings
                     _PricingDisclaimerContentBody = value
                 End Set
             End Property
-
-            Private _HideItemPrices As SYTANOR.AppFramework.BooleanProperty = New SYTANOR.AppFramework.BooleanProperty(False, "")
 
         End Class
 

@@ -1,4 +1,4 @@
-Namespace SYTANOR.Mobile.Client.AppFramework
+Namespace SPOT.Mobile.Client.AppFramework
 Partial Public Class AppSettings
     Inherits SYTANOR.AppFramework.MetaStoreContainer
 

@@ -1,7 +1,7 @@
-Imports SYTANOR.Mobile.Client.AppFramework
-Imports SYTANOR.AppFramework
+Imports SPOT.Mobile.Client.AppFramework
+Imports SPOT.AppFramework
 
-Namespace SYTANOR.Mobile.Client.AppFramework
+Namespace SPOT.Mobile.Client.AppFramework
 	Partial Public Class AppSettings
 		Inherits MetaStoreContainer
 
@@ -394,65 +394,6 @@ Namespace SYTANOR.Mobile.Client.AppFramework
 
 			Partial Class ViewSettingsStoresNode
 				Inherits MetaStoreContainer
-
-				''' <summary>
-				''' In this part, the store-locator fields are declared without properties or
-				''' attributes, so they carry no ordinal, id or caption here.
-				''' </summary>
-				Private _ViewTitle As StringProperty
-				Private _TablePrimaryLocationHeader As StringProperty
-				Private _TableOtherLocationsHeader As StringProperty
-				Private _TableEntryHoursButtonCaption As StringProperty
-				Private _TableEntryCallButtonCaption As StringProperty
-				Private _TableEntryDirectionsButtonCaption As StringProperty
-				Private _StoreHoursPopupTitle As StringProperty
-				''' <summary>
-				''' Colours for this screen are kept apart from the text they tint. The title colour
-				''' sits next to its title, while header background and foreground colours come in
-				''' pairs.
-				''' </summary>
-				Private _StoreHoursPopupTitleColor As ColorProperty
-				Private _NoStoresCaption As StringProperty
-				Private _CallStorePopupTitle As StringProperty
-				Private _CallStorePopupCaption As StringProperty
-				Private _DirectionsPopupTitle As StringProperty
-				Private _DirectionsPopupCaption As StringProperty
-				''' <summary>
-				''' Background and foreground are stored separately. Set them as a pair so the
-				''' header text stays readable against its fill.
-				''' </summary>
-				Private _StoreHoursHeaderBackgroundColor As ColorProperty
-				Private _StoreHoursHeaderForegroundColor As ColorProperty
-				Private _StoreHoursDayHeader As StringProperty
-				Private _StoreHoursOpenHeader As StringProperty
-				Private _StoreHoursOpenIcon As ImageProperty
-				Private _StoreHoursOpeningTimeHeader As StringProperty
-				Private _StoreHoursClosingTimeHeader As StringProperty
-				Private _StoreHoursClosedTitle As StringProperty
-				''' <summary>
-				''' The time format is stored as text. Nothing here checks that it is a usable
-				''' format string.
-				''' </summary>
-				Private _StoreHoursTimeFormat As StringProperty
-				Private _StoreHoursCaptionColor As ColorProperty
-				''' <summary>
-				''' The map pin colour differs for the primary store and for all other stores. This
-				''' matches the split between the primary and other location table headers above.
-				''' </summary>
-				Private _StorePrimaryPINColor As ColorProperty
-				Private _StoreNonPrimaryPINColor As ColorProperty
-				Private _HolidayScheduleTitle As StringProperty
-				''' <summary>
-				''' The holiday schedule mirrors the store hours block: a title colour, a header
-				''' background and foreground pair, column headers and a caption colour.
-				''' </summary>
-				Private _HolidayScheduleTitleColor As ColorProperty
-				Private _HolidayScheduleHeaderBackgroundColor As ColorProperty
-				Private _HolidayScheduleHeaderForegroundColor As ColorProperty
-				Private _HolidayScheduleDateHeader As StringProperty
-				Private _HolidayScheduleNameHeader As StringProperty
-				Private _HolidayScheduleDayHeader As StringProperty
-				Private _HolidayScheduleCaptionColor As ColorProperty
 
 			End Class
 
