@@ -371,20 +371,14 @@ Public Enum ValueLevel
     [Agent] = 12
     ''' <summary>
     ''' Other names of the levels above. Default, Model and Development name the root defaults,
-    ''' Application the app and Device or Instance the app instance. Each carries the code of its
-    ''' level, so EnumValue gives the same code whichever name GetName returns.
+    ''' Application the app and Device or Instance the app instance. They carry no code of their
+    ''' own: EnumValue reads the code of the level they name.
     ''' </summary>
-    <EnumMember(Value:="R")>
     [Default] = Root
-    <EnumMember(Value:="R")>
     Model = Root
-    <EnumMember(Value:="R")>
     Development = Root
-    <EnumMember(Value:="A")>
     Application = App
-    <EnumMember(Value:="I")>
     Device = AppInstance
-    <EnumMember(Value:="I")>
     Instance = AppInstance
 End Enum
 ''' <summary>
@@ -418,7 +412,6 @@ Public Enum ValueKind
     <EnumMember(Value:="X")>
     [Deleted] = 4
     ''' A plain specified value, not a script, root reference or empty entry.
-    <EnumMember(Value:="V")>
     Primitive = SpecifiedValue
 End Enum
 ''' <summary>

@@ -406,8 +406,12 @@ Public Module Extensions
     Public Function EnumValue(Of T)(target As T) As String
         If GetType(T).GetTypeInfo.IsEnum Then
             ' GetName gives the member name, and the field with that name is read for its
-            ' EnumMemberAttribute. A Nothing Value comes back as an empty string.
-            Return GetType(T).GetTypeInfo.GetField([Enum].GetName(GetType(T), target)).GetAttribute(Of EnumMemberAttribute).Value.ValueOrEmpty
+            ' EnumMemberAttribute. A Nothing Value comes back as an empty string. GetName may
+            ' give a second name of the value, which carries no EnumMemberAttribute; the field
+            ' of that value which carries one is read instead.
+            Dim field As FieldInfo = GetType(T).GetTypeInfo.GetField([Enum].GetName(GetType(T), target))
+            If field.GetAttribute(Of EnumMemberAttribute) Is Nothing Then field = If(GetType(T).GetTypeInfo.DeclaredFields.FirstOrDefault(Function(f) f.IsStatic AndAlso target.Equals(f.GetValue(Nothing)) AndAlso f.GetAttribute(Of EnumMemberAttribute) IsNot Nothing), field)
+            Return field.GetAttribute(Of EnumMemberAttribute).Value.ValueOrEmpty
         Else
             Return String.Empty
         End If

@@ -61,12 +61,14 @@ Public Class JobInfo
                                        Function(t, x)
                                          Dim result = x.AsScheduleSummary(t)
                                          If result.ErrorText <> String.Empty Then
-                                           tree.IncludeError("Schedule", result.ErrorText, Nothing)
                                            Return $"Error - {result.ErrorText}"
                                          Else
                                            Return result.Summary
                                          End If
                                        End Function, False)
+    ' Recorded once, for the current job only, under a name the Schedule entry does not use.
+    Dim schedule = Me.AsScheduleSummary(currentTopology)
+    If schedule.ErrorText <> String.Empty Then tree.IncludeError("Schedule Error", schedule.ErrorText, Nothing)
   End Sub
 
 

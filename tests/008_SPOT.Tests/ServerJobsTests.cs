@@ -274,8 +274,7 @@ namespace SPOT.Mobile.Client.Core.Tests
 
             var id = current.Single(c => c.Name == "Ten Off").ID;
             var image = await Last<GetCouponImageReturnObject>(h => coupons.GetCouponImage(new GetCouponImageArgs { CouponInstanceID = id }, h));
-            // the image travels as ImageBase64, the name the coupon screens read
-            Assert.Contains("\"iVBORw0KGgo", Newtonsoft.Json.JsonConvert.SerializeObject(image));
+            Assert.StartsWith("iVBORw0KGgo", image.ImageBase64);
         }
 
         [Fact]
