@@ -1,8 +1,7 @@
 Imports System.Runtime.Serialization
 
 ''' <summary>
-''' The app method a job action runs: the type that declares it, its name and its parameters with
-''' their values.
+''' The app method a job action runs: its name and its parameters with their values.
 ''' </summary>
 Public Class AppMethodInfo
   Inherits CrossAppDomainObject
@@ -10,7 +9,6 @@ Public Class AppMethodInfo
 
 #Region " Properties "
 
-  <DataMember(Name:="TN")> Public Property TypeName As String
   <DataMember(Name:="N")> Public Property [Name] As String
   <DataMember(Name:="D")> Public Property [DisplayName] As String
   <DataMember(Name:="P")> Public Property Parameters As New List(Of AppMethodParameterInfo)
@@ -31,7 +29,6 @@ Public Class AppMethodInfo
 #Region " Change Tree "
 
   Public Sub AddToChangeTree(currentTopology As Topology, previousTopology As Topology, ByRef root As ChangeTree, previous As AppMethodInfo) Implements IChangeTreeGenerator(Of Topology, AppMethodInfo).AddToChangeTree
-    root.Compare(currentTopology, previousTopology, "Type", Me, previous, Function(t, x) x.TypeName.ValueOrEmpty, False)
     root.Compare(currentTopology, previousTopology, "Name", Me, previous, Function(t, x) x.Name.ValueOrEmpty, False)
     root.Compare(currentTopology, previousTopology, "Display Name", Me, previous, Function(t, x) x.DisplayName.ValueOrEmpty, False)
     ' Parameters are keyed by name, so a renamed parameter shows as one removed and one added.

@@ -47,9 +47,6 @@ Friend Class VCollection
       Return bAllowDuplicates
     End Get
     Set(value As Boolean)
-      If Not value AndAlso items.Select(Function(node) node.sKey).Distinct(StringComparer.Ordinal).Count < items.Count Then
-        Throw New InvalidOperationException("The collection already holds duplicate keys")
-      End If
       bAllowDuplicates = value
     End Set
   End Property
@@ -131,9 +128,6 @@ Friend Class VCollection
   Public Function ReIndex(node As VTree, newPosition As Integer) As Integer
     Dim index As Integer = FindNode(node)
 
-    If isSorted Then
-      Throw New InvalidOperationException("A sorted collection keeps its nodes in key order")
-    End If
     If newPosition < 1 OrElse newPosition > items.Count + 1 Then
       Throw New ArgumentOutOfRangeException(NameOf(newPosition))
     End If

@@ -54,8 +54,6 @@ namespace Android.OS
 
     public enum BuildVersionCodes
     {
-        P = 28,
-        Q = 29,
         R = 30
     }
 

@@ -30,11 +30,9 @@ namespace Android.Graphics
         public PorterDuffColorFilter(Color color, PorterDuff.Mode mode)
         {
             Color = color;
-            Mode = mode;
         }
 
         public Color Color { get; }
-        public PorterDuff.Mode Mode { get; }
     }
 
     public struct Rect

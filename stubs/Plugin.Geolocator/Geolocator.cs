@@ -7,8 +7,6 @@ namespace Plugin.Geolocator.Abstractions
 {
     public class Position
     {
-        public Position() { }
-
         public Position(double latitude, double longitude)
         {
             Latitude = latitude;
@@ -25,20 +23,9 @@ namespace Plugin.Geolocator.Abstractions
         public bool AllowBackgroundUpdates { get; set; }
     }
 
-    public enum GeolocationError
-    {
-        PositionUnavailable,
-        Unauthorized
-    }
-
     public class GeolocationException : Exception
     {
-        public GeolocationException(GeolocationError error) : base("A geolocation error occured: " + error)
-        {
-            Error = error;
-        }
-
-        public GeolocationError Error { get; private set; }
+        public GeolocationException(string message) : base(message) { }
     }
 
     public interface IGeolocator
@@ -68,7 +55,7 @@ namespace Plugin.Geolocator
         public Task<Position> GetPositionAsync(TimeSpan? timeout = null)
         {
             if (Position == null)
-                throw new GeolocationException(GeolocationError.PositionUnavailable);
+                throw new GeolocationException("The position is unavailable.");
             last = new Position(Position.Latitude, Position.Longitude);
             return Task.FromResult(last);
         }

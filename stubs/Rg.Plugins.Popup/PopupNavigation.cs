@@ -31,11 +31,7 @@ namespace Rg.Plugins.Popup.Services
             public Task PushAsync(PopupPage page, bool animate = true)
             {
                 lock (stack)
-                {
-                    if (stack.Contains(page))
-                        throw new InvalidOperationException("The page has been pushed already.");
                     stack.Add(page);
-                }
                 page.SendAppearing();
                 return Task.CompletedTask;
             }
@@ -46,7 +42,7 @@ namespace Rg.Plugins.Popup.Services
                 lock (stack)
                 {
                     if (stack.Count == 0)
-                        throw new IndexOutOfRangeException("No Page in PopupStack");
+                        throw new IndexOutOfRangeException("There is no popup to close.");
                     page = stack[stack.Count - 1];
                     stack.RemoveAt(stack.Count - 1);
                 }

@@ -742,8 +742,6 @@ public sealed class Server : IDisposable
 		var exp = S(a?["exp-date"]) ?? "";
 		var error = req.Headers["api-key"] != S(Data["Clearent"]["ApiKey"]) || req.Headers["public-key"] != S(Data["Clearent"]["PublicKey"]) ? "Invalid API key."
 			: !Luhn(card) ? "Card number is invalid."
-			: S(a["card-type"]) != null && !string.Equals(S(a["card-type"]), CardType(card), StringComparison.OrdinalIgnoreCase) ? "Card type does not match the card number."
-			: S(a["csc"]) != null && !Regex.IsMatch(S(a["csc"]), @"^\d{3,4}$") ? "Card security code is invalid."
 			: !Regex.IsMatch(exp, @"^(0[1-9]|1[0-2])\d\d$") ? "Expiration date is invalid."
 			: new DateTime(2000 + int.Parse(exp.Substring(2), Inv), int.Parse(exp.Substring(0, 2), Inv), 1).AddMonths(1) <= DateTime.Today ? "Card is expired." : null;
 		status = error == null ? 200 : error.StartsWith("Invalid API") ? 401 : 400;

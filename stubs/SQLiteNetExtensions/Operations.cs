@@ -38,12 +38,6 @@ namespace SQLiteNetExtensions.Extensions
             TextBlobs.Write(element);
             conn.InsertOrReplace(element);
         }
-
-        public static void InsertWithChildren(this SQLiteConnection conn, object element)
-        {
-            TextBlobs.Write(element);
-            conn.Insert(element);
-        }
     }
 
     static class TextBlobs

@@ -1,13 +1,12 @@
 // Stand-in for the commands of Telerik.XamarinForms.DataGrid (Telerik UI for Xamarin, not served here):
 // user commands replace the grid's built-in handling of an action; the built-in CellTap selects the row.
 using System.Collections.Generic;
-using System.Linq;
 
 namespace Telerik.XamarinForms.DataGrid.Commands
 {
-    public enum DataGridCommandId { CellTap, BeginEdit, CommitEdit, CancelEdit }
+    public enum DataGridCommandId { CellTap, BeginEdit }
 
-    public enum ActionTrigger { Tap, DoubleTap, Programmatic }
+    public enum ActionTrigger { Tap }
 
     public abstract class DataGridCommand
     {
@@ -22,14 +21,7 @@ namespace Telerik.XamarinForms.DataGrid.Commands
     {
         public EditContext(DataGridCellInfo cellInfo, ActionTrigger triggerAction, object parameter)
         {
-            CellInfo = cellInfo;
-            TriggerAction = triggerAction;
-            Parameter = parameter;
         }
-
-        public DataGridCellInfo CellInfo { get; }
-        public ActionTrigger TriggerAction { get; }
-        public object Parameter { get; }
     }
 
     public class DataGridCommandService
@@ -42,38 +34,16 @@ namespace Telerik.XamarinForms.DataGrid.Commands
             this.owner = owner;
         }
 
-        /// <summary>The cell being edited, set by the built-in BeginEdit.</summary>
-        public DataGridCellInfo EditedCell { get; private set; }
-
         public void RegisterCommand(DataGridCommand command) => owner.Commands.Add(command);
 
         /// <summary>Drops the grid's built-in handling of the action.</summary>
         public void RemoveCommand(DataGridCommandId id) => builtIn.Remove(id);
 
-        /// <summary>Runs an action: the user commands with its id, else the built-in handling.</summary>
-        public void ExecuteCommand(DataGridCommandId id, object parameter)
-        {
-            var commands = owner.Commands.Where(c => c.Id == id).ToList();
-            foreach (var command in commands.Where(c => c.CanExecute(parameter)))
-                command.Execute(parameter);
-            if (commands.Count == 0)
-                ExecuteDefaultCommand(id, parameter);
-        }
-
         public void ExecuteDefaultCommand(DataGridCommandId id, object parameter)
         {
-            if (!builtIn.Contains(id))
-                return;
-            switch (id)
-            {
-                case DataGridCommandId.CellTap:
-                    owner.SelectItem((parameter as DataGridCellInfo)?.Item);
-                    break;
-                case DataGridCommandId.BeginEdit:
-                    if (owner.UserEditMode != DataGridUserEditMode.None)
-                        EditedCell = (parameter as EditContext)?.CellInfo;
-                    break;
-            }
+            // Editing is off in every grid (UserEditMode None): only a tap has built-in handling.
+            if (builtIn.Contains(id) && id == DataGridCommandId.CellTap)
+                owner.SelectItem((parameter as DataGridCellInfo)?.Item);
         }
     }
 }

@@ -10,19 +10,16 @@ using Xamarin.Forms;
 
 namespace Telerik.XamarinForms.DataGrid
 {
-    public enum DataGridUserEditMode { None, Cell }
-    public enum DataGridSelectionUnit { Row, Cell }
-    public enum DataGridSelectionMode { None, Single, Multiple }
-    public enum DataGridUserGroupMode { Auto, Enabled, Disabled }
+    public enum DataGridUserEditMode { None }
+    public enum DataGridSelectionUnit { Row }
+    public enum DataGridSelectionMode { None, Single }
+    public enum DataGridUserGroupMode { Disabled }
 
     [ContentProperty(nameof(Columns))]
     public class RadDataGrid : View
     {
         public static readonly BindableProperty ItemsSourceProperty =
-            BindableProperty.Create(nameof(ItemsSource), typeof(IEnumerable), typeof(RadDataGrid), null,
-                propertyChanged: (b, o, n) => ((RadDataGrid)b).selectedItems.Clear());
-
-        readonly List<object> selectedItems = new List<object>();
+            BindableProperty.Create(nameof(ItemsSource), typeof(IEnumerable), typeof(RadDataGrid), null);
 
         public RadDataGrid()
         {
@@ -54,36 +51,28 @@ namespace Telerik.XamarinForms.DataGrid
         {
             if (SelectionMode == DataGridSelectionMode.None || ItemsSource == null || !ItemsSource.Cast<object>().Contains(item))
                 return;
-            var removed = SelectionMode == DataGridSelectionMode.Single ? selectedItems.ToList() : new List<object>();
-            foreach (var r in removed)
-                selectedItems.Remove(r);
-            selectedItems.Add(item);
-            SelectionChanged?.Invoke(this, new DataGridSelectionChangedEventArgs(new[] { item }, removed));
+            SelectionChanged?.Invoke(this, new DataGridSelectionChangedEventArgs(new[] { item }));
         }
     }
 
     public class DataGridSelectionChangedEventArgs : EventArgs
     {
-        public DataGridSelectionChangedEventArgs(IEnumerable<object> addedItems, IEnumerable<object> removedItems)
+        public DataGridSelectionChangedEventArgs(IEnumerable<object> addedItems)
         {
             AddedItems = addedItems;
-            RemovedItems = removedItems;
         }
 
         public IEnumerable<object> AddedItems { get; }
-        public IEnumerable<object> RemovedItems { get; }
     }
 
     public class DataGridCellInfo
     {
-        public DataGridCellInfo(object item, DataGridColumn column)
+        public DataGridCellInfo(object item)
         {
             Item = item;
-            Column = column;
         }
 
         public object Item { get; }
-        public DataGridColumn Column { get; }
     }
 
     public abstract class DataGridColumn

@@ -4,7 +4,7 @@ using Xamarin.Forms;
 
 namespace Telerik.XamarinForms.Primitives
 {
-    public enum ExpandCollapseIndicatorLocation { Start, End }
+    public enum ExpandCollapseIndicatorLocation { End }
 
     public class RadExpander : RadBorder
     {

@@ -11,9 +11,9 @@ namespace AndroidX.Core.View
 
 namespace AndroidX.Core.Content
 {
+    // 003 names this namespace in a using line and calls nothing in it.
     public static class ContextCompat
     {
-        public static global::Android.Content.PM.Permission CheckSelfPermission(Context context, string permission) => context.CheckSelfPermission(permission);
     }
 }
 

@@ -9,8 +9,6 @@ namespace Xamarin.Forms.Platform.Android
 {
     public interface IVisualElementRenderer : IRegisterable
     {
-        VisualElement Element { get; }
-        AView View { get; }
         void SetElement(VisualElement element);
     }
 
@@ -33,8 +31,6 @@ namespace Xamarin.Forms.Platform.Android
         }
 
         public TElement Element { get; private set; }
-        VisualElement IVisualElementRenderer.Element => Element;
-        AView IVisualElementRenderer.View => this;
 
         void IVisualElementRenderer.SetElement(VisualElement element) => SetElement((TElement)element);
 

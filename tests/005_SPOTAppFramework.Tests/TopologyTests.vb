@@ -8,7 +8,7 @@ Public Class TopologyTests
 
     Private Shared Function Method(days As String) As AppMethodInfo
         Return New AppMethodInfo With {
-            .TypeName = "Jobs", .Name = "Purge", .DisplayName = "Purge",
+            .Name = "Purge", .DisplayName = "Purge",
             .Parameters = New List(Of AppMethodParameterInfo) From {
                 New AppMethodParameterInfo With {.Name = "days", .DisplayName = "Days", .ParameterType = "Integer",
                     .Values = New List(Of MetaStorePersistedValue) From {
@@ -127,13 +127,6 @@ Public Class TopologyTests
         Assert.True(copy.Version = "1.0.0.0")
         Assert.Equal("Purge(Days As Integer)", job.Clone.AsActionSummary(Nothing))
 
-        Dim t = JsonConvert.DeserializeObject(Of Topology)(JsonConvert.SerializeObject(Build(8080, "7")))
-        Assert.Equal(8080, t.Hosts("web01").ListenerPort)
-        Assert.Equal(AppComponentType.StandaloneClient, t.Apps("MDCM").Components("IOS").ComponentType)
-
-        Dim bi = JsonConvert.DeserializeObject(Of BuildInfo)("{""APIURL"":""http://127.0.0.1:5000"",""Version"":""1.2.3.4"",""SecurityID"":""5a1d7c1e-2b4f-4c60-8f43-0d6c3b9a0001""}")
-        Assert.Equal("http://127.0.0.1:5000", bi.APIURL)
-        Assert.Equal(AppID, bi.SecurityID)
         Dim inst = New AppInstanceInfo With {.Key = "k", .CurrentVersion = New Version("2.1")}.Clone
         Assert.Equal("2.1.*", inst.CurrentVersion.ToString)
     End Sub

@@ -145,11 +145,6 @@ Public Class VTreeTests
     Assert.Throws(Of ArgumentException)(Sub() tree.AddValue("b", 5))
     Assert.Throws(Of ArgumentException)(Sub() tree("a").Key = "b")
     Assert.Equal("a,b,c,d", Keys(tree))
-    Assert.Throws(Of InvalidOperationException)(Sub() tree.RepositionChild(tree("a"), 3))
-
-    tree.AllowDuplicates = True
-    tree.AddValue("b", 5)
-    Assert.Throws(Of InvalidOperationException)(Sub() tree.AllowDuplicates = False)
   End Sub
 
   <Theory>

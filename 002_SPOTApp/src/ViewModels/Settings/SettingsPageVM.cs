@@ -31,11 +31,6 @@ namespace SPOT.App.ViewModels.Settings
         public RadButton InvoiceDisableAllButton { get; set; }
 
         public RadButton SaveSettingsButton { get; set; }
-
-        public SettingsPageVM()
-        {
-            Title = "Settings";
-        }
     }
 
     /// <summary>

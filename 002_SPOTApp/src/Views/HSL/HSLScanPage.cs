@@ -34,7 +34,7 @@ namespace SPOT.App.Views.HSL
             switch (SPOTApp.BarcodeScanningProvider)
             {
                 case BarcodeScanningProvider.Scandit:
-                    SPOTApp.ScanditHandler?.InjectIntoPage(BarcodeArea, SymbologySet.All);
+                    SPOTApp.ScanditHandler?.InjectIntoPage(BarcodeArea, SymbologySet.HighSpeed);
                     break;
 
                 case BarcodeScanningProvider.ZXing:

@@ -246,7 +246,9 @@ namespace SPOT.App.Views.Licensing
         void ShowOptions(List<LicenseInfo> licenseInfoList)
         {
             if (licenseInfoList == null)
+            {
                 return;
+            }
             var licensePageModel = new LicensePageModel { Title = "", Items = new System.Collections.ObjectModel.ObservableCollection<LicenseRowInfoModel>(), LogoutCommand = new Command(() => Application.Current.MainPage = new LoginPage.LoginPage(false)) };
             BindingContext = licensePageModel;
             ListViewMenu.ItemsSource = licensePageModel.Items;

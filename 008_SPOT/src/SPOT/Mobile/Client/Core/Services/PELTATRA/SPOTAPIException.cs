@@ -7,8 +7,6 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
     /// </summary>
     public class SPOTAPIException : Exception
     {
-        public SPOTAPIException() { }
-
         public SPOTAPIException(string message) : base(message) { }
 
         public string MessageDetails { get; set; }
