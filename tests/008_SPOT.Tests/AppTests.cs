@@ -37,6 +37,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal(app.BuildInfo.SecurityID.ToString(), app.SPOTAPIClient.SecurityID);
             Assert.Equal("Android VELRENIA 3.0", app.SPOTAPIClient.UserAgent);
             Assert.Equal(_f.Settings.System.CreditCard.ClearentAPIRootURL.Value, app.ClearentAPIClient.APIRootURL);
+            Assert.Equal("http://127.0.0.1:5099", _f.Settings.System.CreditCard.ClearentAPIRootURL.Value);
             Assert.NotNull(app.SPOTAPIManager);
             Assert.NotNull(app.Services.Address);
             Assert.NotNull(app.Services.Customer);

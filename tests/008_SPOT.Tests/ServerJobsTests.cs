@@ -40,8 +40,6 @@ namespace SPOT.Mobile.Client.Core.Tests
         {
             _f = fixture;
             _server = fixture.Server;
-            _f.App.ClearentAPIClient.APISecretKey = _server.Data["Clearent"]["ApiKey"].ToString();
-            _f.App.ClearentAPIClient.APIPublicKey = _server.Data["Clearent"]["PublicKey"].ToString();
             _customers = fixture.App.Services.Customer;
             // each job starts as a fresh start of the app does: with no session stored
             _f.DB.SessionStorage.ClearAllCachedData();
