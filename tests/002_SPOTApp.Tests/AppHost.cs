@@ -173,13 +173,6 @@ namespace SPOT.App.Tests
             }
         }
 
-        /// <summary>Adds a process step to the store settings the server hands out.</summary>
-        public void AddStep(string name, string locationType, string internalStatus = "In Process") =>
-            Server.Data["TracStoreSettings"]["ProcessSteps"].AsArray().Add(new JsonObject
-            {
-                ["InstanceID"] = Guid.NewGuid().ToString(), ["Name"] = name, ["LocationType"] = locationType, ["InternalStatusName"] = internalStatus
-            });
-
         /// <summary>A tap on a view.</summary>
         public static async Task Tap(View view)
         {

@@ -54,7 +54,6 @@ namespace SPOT.App.Tests
         public async Task Rack_ScansAnInvoiceThenALocation_AndCommits_ThenTheOrderListShowsIt()
         {
             using var host = await AppHost.StartAsync();
-            host.AddStep("Rack", "Rack", "Ready");
             await host.LoginToMenuAsync();
             await host.Select("Rack Orders");
             await AppHost.Until(() => host.Top is ScanPage);
@@ -86,7 +85,6 @@ namespace SPOT.App.Tests
         public async Task Rack_RefusesABagTagWhereAnInvoiceOrLocationIsExpected()
         {
             using var host = await AppHost.StartAsync();
-            host.AddStep("Rack", "Rack", "Ready");
             await host.LoginToMenuAsync();
             await host.Select("Rack Orders");
             await AppHost.Until(() => host.Top is ScanPage);
@@ -130,7 +128,6 @@ namespace SPOT.App.Tests
         public async Task Wholesale_CommitsTheInvoiceToTheChosenWholesaler()
         {
             using var host = await AppHost.StartAsync();
-            host.AddStep("To Wholesale", "Wholesaler");
             await host.LoginToMenuAsync();
             var page = await OpenStepAsync(host, "To Wholesale", "Valley Wholesale");
 
@@ -145,7 +142,6 @@ namespace SPOT.App.Tests
         public async Task Route_CommitsTheInvoiceOnTheChosenRoute()
         {
             using var host = await AppHost.StartAsync();
-            host.AddStep("Delivery", "Route");
             var route = host.Server.Data["Routes"].AsArray().First(r => (string)r["RouteStoreID"] == "5a000000-0000-0000-0000-000000000001");
             await host.LoginToMenuAsync();
             var page = await OpenStepAsync(host, "Delivery", (string)route["RouteName"]);
@@ -159,7 +155,6 @@ namespace SPOT.App.Tests
         public async Task SpecifiedStore_SwitchesTheStoreForTheScan_AndBackRestoresIt()
         {
             using var host = await AppHost.StartAsync();
-            host.AddStep("Transfer", "Account Node (Specify)");
             await host.LoginToMenuAsync();
             var page = await OpenStepAsync(host, "Transfer", "2 - Lakeside");
 

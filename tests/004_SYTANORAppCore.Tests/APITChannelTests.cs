@@ -62,7 +62,7 @@ namespace SPOT.App.Core.Tests
             var stores = await SPOTApp.APIT.LoadStores(true);
             Assert.True(stores.ResultObject, stores.Message);
             Assert.Equal("Main Street", SPOTApp.CurrentStore.Name);
-            Assert.Contains(SPOTApp.CurrentStoreSettings.ProcessSteps, p => p.Name == "Racked");
+            Assert.Contains(SPOTApp.CurrentStoreSettings.ProcessSteps, p => p.Name == "Rack");
             var cached = await SPOTApp.APIT.GetStoreList(CachePolicy.CacheElseGetFreshAndCache);
             Assert.True(cached.FromCache);
             Assert.Equal(2, cached.ResultObject.Count);
@@ -78,14 +78,14 @@ namespace SPOT.App.Core.Tests
             await SPOTApp.APIT.LoadStores();
             var user = SPOTApp.CurrentUserInfo.UserID;
 
-            var racked = await SPOTApp.APIT.UpdateProductionStatus("Racked", "100201", "0043", null, user);
+            var racked = await SPOTApp.APIT.UpdateProductionStatus("Rack", "100201", "0043", null, user);
             Assert.True(racked.ResultObject.Success, racked.Message);
             var priceLater = Assert.Single(racked.ResultObject.PriceLaterItems);
             Assert.False((await SPOTApp.APIT.InsertPriceLaterScan(priceLater.ItemInstanceID, 12.50m)).Failed);
-            Assert.Empty((await SPOTApp.APIT.UpdateProductionStatus("Racked", "100201", "0043", null, user)).ResultObject.PriceLaterItems);
+            Assert.Empty((await SPOTApp.APIT.UpdateProductionStatus("Rack", "100201", "0043", null, user)).ResultObject.PriceLaterItems);
 
             var invoice = (await SPOTApp.APIT.LookupInvoiceAsync("100201")).ResultObject;
-            Assert.Equal((129, "Racked"), (invoice.InternalStatusID, invoice.ProductionStatusName));
+            Assert.Equal((129, "Rack"), (invoice.InternalStatusID, invoice.ProductionStatusName));
             var history = (await SPOTApp.APIT.LookupInvoiceHistoryAsync("100201")).ResultObject;
             Assert.Equal(new[] { "0043", "0043" }, history.Items.Select(i => i.RackLocation));
 
