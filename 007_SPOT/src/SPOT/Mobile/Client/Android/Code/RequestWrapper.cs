@@ -10,7 +10,7 @@ using SPOT.AppFramework;
 using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.UI.Widget;
 using SPOT.Mobile.Client.AppFramework;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 
 namespace SPOT.Mobile.Client.Android.Code
 {

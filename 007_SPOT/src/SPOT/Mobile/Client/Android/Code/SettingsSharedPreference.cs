@@ -1,7 +1,7 @@
 using System;
 using Android.Content;
 using Newtonsoft.Json;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Java.Lang;
 
 namespace SPOT.Mobile.Client.Android.Code

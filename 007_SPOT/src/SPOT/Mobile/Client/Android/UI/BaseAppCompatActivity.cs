@@ -17,7 +17,7 @@ using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using SPOT.Mobile.Client.Android.UI.AppWidget.Pickup;
 using SPOT.Mobile.Client.Android.UI.Home;
 using SPOT.Mobile.Client.Android.UI.Login;

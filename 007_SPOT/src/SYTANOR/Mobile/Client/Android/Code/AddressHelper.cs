@@ -1,10 +1,10 @@
-using SYTANOR.Mobile.Client.Core;
-using SYTANOR.Mobile.Client.Core.UI.Address.Models;
+using SPOT.Mobile.Client.Core;
+using SPOT.Mobile.Client.Core.UI.Address.Models;
 using System;
 using System.Linq;
 using System.Threading.Tasks;
 
-namespace SYTANOR.Mobile.Client.Android.Code
+namespace SPOT.Mobile.Client.Android.Code
 {
     public class AddressHelper
     {

@@ -1,13 +1,13 @@
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Core;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.CreditCard.Models;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 
-namespace SYTANOR.Mobile.Client.Android.Code
+namespace SPOT.Mobile.Client.Android.Code
 {
     public class CreditCardTokenizator
     {

@@ -4,18 +4,18 @@ using Android.Media;
 using Android.OS;
 using Android.Support.V4.App;
 using Firebase.Messaging;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.Intro;
-using SYTANOR.Mobile.Client.Android.UI.LockerDrop;
-using SYTANOR.Mobile.Client.Android.UI.OnMyWay;
-using SYTANOR.Mobile.Client.Android.UI.Route;
-using SYTANOR.Mobile.Client.Core;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.Intro;
+using SPOT.Mobile.Client.Android.UI.LockerDrop;
+using SPOT.Mobile.Client.Android.UI.OnMyWay;
+using SPOT.Mobile.Client.Android.UI.Route;
+using SPOT.Mobile.Client.Core;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System;
 using System.Linq;
 
-namespace SYTANOR.Mobile.Client.Android.Services
+namespace SPOT.Mobile.Client.Android.Services
 {
     [Service(Enabled = true, Exported = false)]
     [IntentFilter(new String[] { "com.google.firebase.MESSAGING_EVENT" }, Priority = 100)]

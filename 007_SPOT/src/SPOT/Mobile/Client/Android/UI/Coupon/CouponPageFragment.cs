@@ -20,8 +20,8 @@ using SPOT.Mobile.Client.Android.UI.Coupon.Model;
 using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Core;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 namespace SPOT.Mobile.Client.Android.UI.Coupon
 {

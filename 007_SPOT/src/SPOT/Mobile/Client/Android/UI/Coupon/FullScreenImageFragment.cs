@@ -7,7 +7,7 @@ using Android.Widget;
 using ImageViews.Photo;
 using SPOT.AppFramework;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 
 namespace SPOT.Mobile.Client.Android.UI.Coupon

@@ -9,8 +9,8 @@ using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
 
 namespace SPOT.Mobile.Client.Android.UI.FreeCleaning

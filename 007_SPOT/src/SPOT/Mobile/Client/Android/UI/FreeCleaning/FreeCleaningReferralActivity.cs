@@ -7,7 +7,7 @@ using Android.Widget;
 using Newtonsoft.Json;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Helper;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 namespace SPOT.Mobile.Client.Android.UI.FreeCleaning
 {

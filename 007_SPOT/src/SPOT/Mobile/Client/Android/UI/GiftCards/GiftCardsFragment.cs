@@ -9,7 +9,7 @@ using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.Android.UI.GiftCards.Adapter;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using SPOT.Mobile.Client.Core.UI.GiftCard.Models;
 using Exception = System.Exception;
 

@@ -28,7 +28,7 @@ using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core;
 using SPOT.Mobile.Client.Core.Data.Entities;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Validators;
 using SPOT.Mobile.Client.Android.UI.LockerDrop;

@@ -22,7 +22,7 @@ using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core;
 using SPOT.Mobile.Client.Core.Common;
 using SPOT.Mobile.Client.Core.Common.Enums;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 using SPOT.Settings.Store.Keys.Sections.LockerDropOff;
 using System;

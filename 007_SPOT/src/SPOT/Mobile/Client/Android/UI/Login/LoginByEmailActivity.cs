@@ -15,7 +15,7 @@ using SPOT.Mobile.Client.Android.UI.Home;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Data.Entities;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using SPOT.Mobile.Client.Android.UI.Helper;
 
 namespace SPOT.Mobile.Client.Android.UI.Login

@@ -13,8 +13,8 @@ using SPOT.AppFramework;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Common.Validation;
 using SPOT.Mobile.Client.Core.UI.Profile.Models;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using Android.Text;
 using Android.Text.Method;
 

@@ -8,7 +8,7 @@ using Android.Support.V4.View;
 using Android.Widget;
 using Android.Runtime;
 using Android.Graphics;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using ElapsedEventArgs = System.Timers.ElapsedEventArgs;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core;

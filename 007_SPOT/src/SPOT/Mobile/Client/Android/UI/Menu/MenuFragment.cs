@@ -20,7 +20,7 @@ using SPOT.Mobile.Client.Android.UI.Pricing;
 using SPOT.Mobile.Client.Android.UI.Profile;
 using SPOT.Mobile.Client.Android.UI.Route;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
 using SPOT.Mobile.Client.Core.UI.Menu.Models;
 using SPOT.Mobile.Client.Android.Extension;

@@ -15,8 +15,8 @@ using SPOT.Mobile.Client.Android.UI.OrderDetail.Adapter;
 using SPOT.Mobile.Client.Android.UI.OrderDetail.Model;
 using SPOT.Mobile.Client.Android.UI.Widget.Extension;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 
 namespace SPOT.Mobile.Client.Android.UI.OrderDetail

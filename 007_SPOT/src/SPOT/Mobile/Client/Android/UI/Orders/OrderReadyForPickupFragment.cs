@@ -17,7 +17,7 @@ using SPOT.Mobile.Client.Android.UI.ProductsCatalog;
 using SPOT.Mobile.Client.Android.UI.Widget.Adapter;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Common.Enums;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Order;
 
 namespace SPOT.Mobile.Client.Android.UI.Orders

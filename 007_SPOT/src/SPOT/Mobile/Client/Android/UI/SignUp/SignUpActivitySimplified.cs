@@ -7,7 +7,7 @@ using Android.Webkit;
 using Android.Widget;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Newtonsoft.Json;
 
 namespace SPOT.Mobile.Client.Android.UI.SignUp

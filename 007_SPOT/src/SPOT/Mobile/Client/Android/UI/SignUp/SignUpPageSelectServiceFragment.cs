@@ -12,7 +12,7 @@ using SPOT.Mobile.Client.Android.UI.SignUp.Model;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.SignUp.Models;
 using SPOT.Mobile.Client.Core.UI.SignUp.Responses;
 using SPOT.Mobile.Client.Core.UI.SignUp.Validators;

@@ -11,7 +11,7 @@ using Android.Content;
 using SPOT.AppFramework;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Android.Code;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.Common;
 
 namespace SPOT.Mobile.Client.Android.UI.Stores

@@ -5,22 +5,22 @@ using Android.OS;
 using Android.Runtime;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.Common.Validation;
-using SYTANOR.Mobile.Client.Core.UI.Address.Models;
-using SYTANOR.Mobile.Client.Core.UI.Address.Validators;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.Common.Validation;
+using SPOT.Mobile.Client.Core.UI.Address.Models;
+using SPOT.Mobile.Client.Core.UI.Address.Validators;
 using System;
 using System.Linq;
 using System.Threading.Tasks;
-using AddressHelper = SYTANOR.Mobile.Client.Android.Code.AddressHelper;
-using DelayAutoCompleteTextView = SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase.DelayAutoCompleteTextView;
-using Button = SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase.Button;
+using AddressHelper = SPOT.Mobile.Client.Android.Code.AddressHelper;
+using DelayAutoCompleteTextView = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.DelayAutoCompleteTextView;
+using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
 using ProgressBar = Android.Widget.ProgressBar;
-using AddressAutoCompleteAdapter = SYTANOR.Mobile.Client.Android.UI.Address.Adapter.AddressAutoCompleteAdapter;
+using AddressAutoCompleteAdapter = SPOT.Mobile.Client.Android.UI.Address.Adapter.AddressAutoCompleteAdapter;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Address
+namespace SPOT.Mobile.Client.Android.UI.Address
 {
     public class AddressFragment : RestoreFragment<AddressFragmentModel>
     {

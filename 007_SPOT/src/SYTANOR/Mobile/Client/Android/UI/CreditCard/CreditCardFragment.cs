@@ -10,17 +10,17 @@ using Android.Text.Style;
 using Android.Text;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.CreditCard.Adapter;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.UI.CreditCard.Models;
-using SYTANOR.Mobile.Client.Core.UI.CreditCard.Validators;
-using Button = SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase.Button;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.CreditCard.Adapter;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
+using SPOT.Mobile.Client.Core.UI.CreditCard.Validators;
+using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
 using Java.Lang;
 
-namespace SYTANOR.Mobile.Client.Android.UI.CreditCard
+namespace SPOT.Mobile.Client.Android.UI.CreditCard
 {
     public class CreditCardFragment : RestoreFragment<JavaList<CreditCardModel>>
     {

@@ -3,15 +3,15 @@ using Android.OS;
 using Android.Views;
 using Android.Widget;
 
-using SYTANOR.AppFramework;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Core.Services;
+using SPOT.AppFramework;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Services;
 using System;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Help
+namespace SPOT.Mobile.Client.Android.UI.Help
 {
     public class HelpAboutDialogFragment : DialogFragment
     {

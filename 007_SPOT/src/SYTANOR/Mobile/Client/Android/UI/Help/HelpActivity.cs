@@ -1,11 +1,11 @@
 using Android.App;
 using Android.OS;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
-using SYTANOR.Mobile.Client.Android.UI.Menu;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Android.UI.Menu;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Help
+namespace SPOT.Mobile.Client.Android.UI.Help
 {
     [Activity(Label = "HelpActivity", Theme = "@style/MyThemeNoTitle")]
     public class HelpActivity : AuthorizeActivity

@@ -8,22 +8,22 @@ using Android.Widget;
 
 using Newtonsoft.Json;
 
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.ContactUs;
-using SYTANOR.Mobile.Client.Android.UI.Help.Model;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
-using SYTANOR.Mobile.Client.Android.UI.Menu;
-using SYTANOR.Mobile.Client.Android.UI.Stores;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.ContactUs;
+using SPOT.Mobile.Client.Android.UI.Help.Model;
+using SPOT.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Android.UI.Menu;
+using SPOT.Mobile.Client.Android.UI.Stores;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System;
 using System.Linq;
 using Uri = Android.Net.Uri;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Help
+namespace SPOT.Mobile.Client.Android.UI.Help
 {
     public class HelpFragment : RestoreFragment<HelpModel>
     {

@@ -4,7 +4,7 @@ using Android.Views.Animations;
 using Android.Animation;
 using System;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Helper
+namespace SPOT.Mobile.Client.Android.UI.Helper
 {
     public class ProgressLineHelper : IDisposable
     {

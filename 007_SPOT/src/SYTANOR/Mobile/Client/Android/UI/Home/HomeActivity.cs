@@ -5,15 +5,15 @@ using Android.OS;
 using Android.Widget;
 using Firebase.Iid;
 
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Services;
-using SYTANOR.Mobile.Client.Android.UI.AppWidget.Pickup;
-using SYTANOR.Mobile.Client.Android.UI.Menu;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Services;
+using SPOT.Mobile.Client.Android.UI.AppWidget.Pickup;
+using SPOT.Mobile.Client.Android.UI.Menu;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Services;
 using System;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Home
+namespace SPOT.Mobile.Client.Android.UI.Home
 {
 
     [Activity(Label = "Home", Theme = "@style/MyThemeNoTitle")]

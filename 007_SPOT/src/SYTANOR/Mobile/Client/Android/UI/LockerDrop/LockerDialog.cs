@@ -4,10 +4,10 @@ using Android.App;
 using Android.Content;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Android.Code;
 
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 {
     public class LockerDialog
     {

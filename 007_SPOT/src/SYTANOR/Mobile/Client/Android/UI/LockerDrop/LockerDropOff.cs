@@ -9,18 +9,18 @@ using Android.Views;
 using Android.Widget;
 using AndroidApp;
 using Newtonsoft.Json;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System;
 using System.Linq;
 using System.Text;
 using ZXing;
 
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 {
     public class LockerDropOffModel
     {

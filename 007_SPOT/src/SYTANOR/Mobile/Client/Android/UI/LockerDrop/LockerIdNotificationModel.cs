@@ -1,4 +1,4 @@
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 {
     public class LockerIdNotificationModel
     {

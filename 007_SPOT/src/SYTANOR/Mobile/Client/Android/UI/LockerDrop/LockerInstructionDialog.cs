@@ -6,9 +6,9 @@ using Android.Support.V4.View;
 using Android.Views;
 using Android.Webkit;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code;
 
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 {
     public class LockerInstructionDialog
     {

@@ -5,10 +5,10 @@ using Android.OS;
 using Android.Runtime;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 {
     public class LockerSelectBankDialog : Dialog
     {

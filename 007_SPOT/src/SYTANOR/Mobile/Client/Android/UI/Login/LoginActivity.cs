@@ -10,23 +10,23 @@ using Android.Widget;
 using Xamarin.Facebook;
 using Xamarin.Facebook.Login;
 
-using SYTANOR.Mobile.Client.Android.UI.AppWidget.Pickup;
-using SYTANOR.Mobile.Client.Android.UI.Franchise;
-using SYTANOR.Mobile.Client.Android.UI.Home;
-using SYTANOR.Mobile.Client.Android.UI.SignUp;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Android.UI.AppWidget.Pickup;
+using SPOT.Mobile.Client.Android.UI.Franchise;
+using SPOT.Mobile.Client.Android.UI.Home;
+using SPOT.Mobile.Client.Android.UI.SignUp;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.Services.Extensions;
-using SYTANOR.Mobile.Client.Core.Data.Entities;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Models;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Services.Extensions;
+using SPOT.Mobile.Client.Core.Data.Entities;
+using SPOT.Mobile.Client.Core.UI.SignUp.Models;
+using SPOT.Mobile.Client.Android.UI.Helper;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Login
+namespace SPOT.Mobile.Client.Android.UI.Login
 {
     [Activity(Theme = "@style/MyThemeNoTitle", Label = "LoginActivity", ScreenOrientation = global::Android.Content.PM.ScreenOrientation.Portrait)]
     public class LoginActivity : BaseAppCompatActivity

@@ -5,18 +5,18 @@ using Android.OS;
 using Android.Views;
 using Android.Widget;
 using Newtonsoft.Json;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.UI.Password.Models;
-using SYTANOR.Mobile.Client.Core.UI.Profile.Models;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.UI.Password.Models;
+using SPOT.Mobile.Client.Core.UI.Profile.Models;
 using System;
 using System.Collections.Generic;
 using System.Threading.Tasks;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Login
+namespace SPOT.Mobile.Client.Android.UI.Login
 {
   [Activity(Label = "LoginEnterEmailActivity", Theme = "@style/MyThemeNoTitle", ScreenOrientation = ScreenOrientation.Portrait)]
   public class LoginEnterEmailActivity : BaseAppCompatActivity

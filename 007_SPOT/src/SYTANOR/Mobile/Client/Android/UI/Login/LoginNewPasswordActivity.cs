@@ -4,19 +4,19 @@ using Android.Content.PM;
 using Android.OS;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.AppFramework;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Common.Validation;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.Password.Models;
-using SYTANOR.Mobile.Client.Core.UI.Password.Validators;
+using SPOT.AppFramework;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Common.Validation;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.Password.Models;
+using SPOT.Mobile.Client.Core.UI.Password.Validators;
 using System;
 using System.Linq;
 using System.Threading.Tasks;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Login
+namespace SPOT.Mobile.Client.Android.UI.Login
 {
   [Activity(Label = "VELRENIA Change Password", WindowSoftInputMode = SoftInput.AdjustResize | SoftInput.StateUnchanged, ScreenOrientation = ScreenOrientation.Portrait)]
   [IntentFilter(new[] { Intent.ActionView }, AutoVerify = true, DataScheme = "https", DataHost = "app.example", DataPathPrefix = "/action/changepassword/", Categories = new[] { Intent.CategoryBrowsable, Intent.CategoryDefault })]

@@ -4,9 +4,9 @@ using Android.Content;
 using Android.OS;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Login
+namespace SPOT.Mobile.Client.Android.UI.Login
 {
     [Activity(Label = "LoginResetPassword", ScreenOrientation = global::Android.Content.PM.ScreenOrientation.Portrait, WindowSoftInputMode = SoftInput.StateUnchanged | SoftInput.AdjustResize)]
     public class LoginResetPasswordActivity : BaseAppCompatActivity

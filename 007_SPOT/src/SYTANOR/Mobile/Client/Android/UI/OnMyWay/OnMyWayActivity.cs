@@ -3,11 +3,11 @@ using System;
 using Android.App;
 using Android.Content;
 using Android.OS;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.AppHome;
-using SYTANOR.Mobile.Client.Android.UI.Home;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.AppHome;
+using SPOT.Mobile.Client.Android.UI.Home;
 
-namespace SYTANOR.Mobile.Client.Android.UI.OnMyWay
+namespace SPOT.Mobile.Client.Android.UI.OnMyWay
 {
     [Activity(Label = "OnMyWayActivity")]
     public class OnMyWayActivity : AuthorizeActivity

@@ -16,21 +16,21 @@ using Android.Widget;
 using Android.Gms.Maps;
 using Android.Gms.Maps.Model;
 using Java.Lang.Reflect;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.AppWidget.Pickup;
-using SYTANOR.Mobile.Client.Android.UI.CreditCard;
-using SYTANOR.Mobile.Client.Android.UI.Orders;
-using SYTANOR.Mobile.Client.Android.UI.Stores;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.MapView;
-using SYTANOR.Mobile.Client.Core.UI.Order;
-using Button = SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase.Button;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.AppWidget.Pickup;
+using SPOT.Mobile.Client.Android.UI.CreditCard;
+using SPOT.Mobile.Client.Android.UI.Orders;
+using SPOT.Mobile.Client.Android.UI.Stores;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.MapView;
+using SPOT.Mobile.Client.Core.UI.Order;
+using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
 
-namespace SYTANOR.Mobile.Client.Android.UI.OnMyWay
+namespace SPOT.Mobile.Client.Android.UI.OnMyWay
 {
     public class OnMyWayFragment : RestoreFragment<ReadyOrdersSummaryInfo>, IOnMapReadyCallback
     {

@@ -4,11 +4,11 @@ using Android.Content.PM;
 using Android.OS;
 using Android.Runtime;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.LockerDrop;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.LockerDrop;
 using Newtonsoft.Json;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Orders
+namespace SPOT.Mobile.Client.Android.UI.Orders
 {
     [Activity(Label = "LockerDropActivity")]
     public class LockerDropActivity : AuthorizeActivity

@@ -6,11 +6,11 @@ using Android.Runtime;
 using Android.Support.V4.View;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.Widget.Adapter;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewPagerIndicator;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.Widget.Adapter;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewPagerIndicator;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Orders
+namespace SPOT.Mobile.Client.Android.UI.Orders
 {
     [Activity(Label = "OrderActivity")]
     public class OrderActivity : AuthorizeActivity

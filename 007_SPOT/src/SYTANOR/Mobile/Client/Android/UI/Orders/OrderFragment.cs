@@ -1,24 +1,24 @@
 using Android.OS;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
-using SYTANOR.Mobile.Client.Android.UI.OrderDetail;
-using SYTANOR.Mobile.Client.Android.UI.Orders.Adapter;
-using SYTANOR.Mobile.Client.Android.UI.Orders.Model;
-using SYTANOR.Mobile.Client.Android.UI.Widget.Adapter;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.Order;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Android.UI.OrderDetail;
+using SPOT.Mobile.Client.Android.UI.Orders.Adapter;
+using SPOT.Mobile.Client.Android.UI.Orders.Model;
+using SPOT.Mobile.Client.Android.UI.Widget.Adapter;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.Order;
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Threading.Tasks;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Orders
+namespace SPOT.Mobile.Client.Android.UI.Orders
 {
     public abstract class OrderFragment : RestoreFragment<List<IListRowItem>>
     {

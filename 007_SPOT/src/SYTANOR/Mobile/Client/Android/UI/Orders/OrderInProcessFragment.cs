@@ -2,13 +2,13 @@ using System;
 using System.Collections.Generic;
 using Android.Runtime;
 using Android.Views;
-using SYTANOR.Mobile.Client.Android.UI.Widget.Adapter;
-using SYTANOR.Mobile.Client.Android.UI.Orders.Model;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.UI.Order;
+using SPOT.Mobile.Client.Android.UI.Widget.Adapter;
+using SPOT.Mobile.Client.Android.UI.Orders.Model;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.UI.Order;
 using System.Linq;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Orders
+namespace SPOT.Mobile.Client.Android.UI.Orders
 {
     public class OrderInProcessFragment : OrderFragment
     {

@@ -11,18 +11,18 @@ using Android.Support.V7.Widget;
 using Android.Views;
 using Android.Widget;
 using Newtonsoft.Json;
-using SYTANOR.AppFramework;
-using SYTANOR.AppFramework.Mobile;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
-using SYTANOR.Mobile.Client.Android.UI.Profile.Adapter;
-using SYTANOR.Mobile.Client.Android.UI.Profile.Model;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.UI.Profile.Models;
+using SPOT.AppFramework;
+using SPOT.AppFramework.Mobile;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Android.UI.Profile.Adapter;
+using SPOT.Mobile.Client.Android.UI.Profile.Model;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.UI.Profile.Models;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Profile
+namespace SPOT.Mobile.Client.Android.UI.Profile
 {
     public class ProfileNotificationGroupFragment : RestoreFragment<ProfileNotificationGroupListModel>
     {

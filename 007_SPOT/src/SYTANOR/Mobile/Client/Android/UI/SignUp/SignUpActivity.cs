@@ -9,24 +9,24 @@ using Android.OS;
 using Android.Runtime;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.SignUp.Model;
-using SYTANOR.Mobile.Client.Android.UI.TermsOfUse;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.Clearent;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Models;
-using SYTANOR.Mobile.Client.Core.UI.Address.Validators;
-using SYTANOR.Mobile.Client.Core.UI.AppGlobals;
-using SYTANOR.Mobile.Client.Core.UI.CreditCard.Models;
-using SYTANOR.Mobile.Client.Core.UI.Profile.Models;
-using Button = SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase.Button;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.SignUp.Model;
+using SPOT.Mobile.Client.Android.UI.TermsOfUse;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.Clearent;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.SignUp.Models;
+using SPOT.Mobile.Client.Core.UI.Address.Validators;
+using SPOT.Mobile.Client.Core.UI.AppGlobals;
+using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
+using SPOT.Mobile.Client.Core.UI.Profile.Models;
+using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
 
-namespace SYTANOR.Mobile.Client.Android.UI.SignUp
+namespace SPOT.Mobile.Client.Android.UI.SignUp
 {
     [Activity(Theme = "@style/MyThemeNoTitle", WindowSoftInputMode = SoftInput.AdjustPan, ScreenOrientation = ScreenOrientation.Portrait, Label = "SignUpActivity")]
     public class SignUpActivity : BaseAppCompatActivity

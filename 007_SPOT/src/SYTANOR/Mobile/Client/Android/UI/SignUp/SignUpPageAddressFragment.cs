@@ -5,16 +5,16 @@ using Android.Widget;
 using Android.App;
 using Android.Content;
 using Android.OS;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.UI.Address.Models;
-using SYTANOR.Mobile.Client.Core.UI.Address.Validators;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.UI.Address.Models;
+using SPOT.Mobile.Client.Core.UI.Address.Validators;
 using Android.Views;
 using Android.Text;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.SignUp.Model;
-using SYTANOR.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.SignUp.Model;
+using SPOT.Mobile.Client.Core.Common;
 
-namespace SYTANOR.Mobile.Client.Android.UI.SignUp
+namespace SPOT.Mobile.Client.Android.UI.SignUp
 {
 	[Activity(Theme = "@style/MyThemeNoTitle", Label = "SignUpAddressActivity", WindowSoftInputMode = SoftInput.AdjustPan)]
 	public class SignUpPageAddressFragment : SignUpPageFragment

@@ -4,29 +4,29 @@ using Android.App;
 using System.Drawing;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Core.Common.Exceptions;
-using SYTANOR.Mobile.Client.Core.Common.Extensions;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Address;
-using SYTANOR.Mobile.Client.Android.UI.CreditCard;
-using SYTANOR.Mobile.Client.Android.UI.Profile;
-using SYTANOR.Mobile.Client.Android.UI.Profile.Phone;
-using SYTANOR.Mobile.Client.Android.UI.SignIn;
-using SYTANOR.Mobile.Client.Android.UI.TermsOfUse;
-using SYTANOR.Mobile.Client.Android.UI.Widget;
-using SYTANOR.Mobile.Client.Android.UI.Widget.ViewBase;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models.RequestModels;
-using SYTANOR.Mobile.Client.Core.UI.Address.Models;
-using SYTANOR.Mobile.Client.Core.UI.CreditCard.Models;
-using SYTANOR.Mobile.Client.Core.UI.Profile.Models;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Models;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Validators;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Core.Common.Exceptions;
+using SPOT.Mobile.Client.Core.Common.Extensions;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Address;
+using SPOT.Mobile.Client.Android.UI.CreditCard;
+using SPOT.Mobile.Client.Android.UI.Profile;
+using SPOT.Mobile.Client.Android.UI.Profile.Phone;
+using SPOT.Mobile.Client.Android.UI.SignIn;
+using SPOT.Mobile.Client.Android.UI.TermsOfUse;
+using SPOT.Mobile.Client.Android.UI.Widget;
+using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models.RequestModels;
+using SPOT.Mobile.Client.Core.UI.Address.Models;
+using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
+using SPOT.Mobile.Client.Core.UI.Profile.Models;
+using SPOT.Mobile.Client.Core.UI.SignUp.Models;
+using SPOT.Mobile.Client.Core.UI.SignUp.Validators;
 using ZXing.Mobile;
 
-namespace SYTANOR.Mobile.Client.Android.UI.SignUp
+namespace SPOT.Mobile.Client.Android.UI.SignUp
 {
     public class SignUpPageConfirmFragment : SignUpPageFragment
     {

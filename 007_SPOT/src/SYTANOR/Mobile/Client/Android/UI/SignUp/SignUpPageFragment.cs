@@ -3,15 +3,15 @@ using System.Threading.Tasks;
 using Android.OS;
 using Android.Views;
 using Newtonsoft.Json;
-using SYTANOR.Mobile.Client.Android.UI.SignUp.Interface;
-using SYTANOR.Mobile.Client.Android.UI.SignUp.Model;
-using SYTANOR.Mobile.Client.Core.Common;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Models;
+using SPOT.Mobile.Client.Android.UI.SignUp.Interface;
+using SPOT.Mobile.Client.Android.UI.SignUp.Model;
+using SPOT.Mobile.Client.Core.Common;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.SignUp.Models;
 
-namespace SYTANOR.Mobile.Client.Android.UI.SignUp
+namespace SPOT.Mobile.Client.Android.UI.SignUp
 {
     public abstract class SignUpPageFragment : FragmentWithContextProperty
     {

@@ -5,16 +5,16 @@ using Android.Content;
 using Android.Runtime;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.UI.SignUp.Model;
-using SYTANOR.Mobile.Client.Android.UI.Stores;
-using SYTANOR.Mobile.Client.Core.Common.Exceptions;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.UI.Routes.Models;
+using SPOT.Mobile.Client.Android.UI.SignUp.Model;
+using SPOT.Mobile.Client.Android.UI.Stores;
+using SPOT.Mobile.Client.Core.Common.Exceptions;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.UI.Routes.Models;
 using ZXing.Mobile;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Models;
-using SYTANOR.Mobile.Client.Core.UI.SignUp.Validators;
+using SPOT.Mobile.Client.Core.UI.SignUp.Models;
+using SPOT.Mobile.Client.Core.UI.SignUp.Validators;
 
-namespace SYTANOR.Mobile.Client.Android.UI.SignUp
+namespace SPOT.Mobile.Client.Android.UI.SignUp
 {
     public class SignUpPageSelectStoreFragment : SignUpPageFragment
     {

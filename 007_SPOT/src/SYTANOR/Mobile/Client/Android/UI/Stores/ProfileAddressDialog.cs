@@ -6,12 +6,12 @@ using Android.OS;
 using Android.Views;
 using Android.Widget;
 
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.General;
-using SYTANOR.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.General;
+using SPOT.Mobile.Client.AppFramework;
 
 
-namespace SYTANOR.Mobile.Client.Android.UI.Stores
+namespace SPOT.Mobile.Client.Android.UI.Stores
 {
     class ProfileAddressDialog
     {

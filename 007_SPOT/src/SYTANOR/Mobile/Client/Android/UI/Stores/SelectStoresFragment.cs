@@ -12,24 +12,24 @@ using Android.Graphics;
 using Android.Content.PM;
 using Android.Support.V4.Content;
 using Android.Support.V4.App;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.AppFramework.AppSettings.SystemSettingsNode.LocalitySettingsNode;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.AppFramework.AppSettings.SystemSettingsNode.LocalitySettingsNode;
 using System.Collections.Generic;
 using System.Linq;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
-using SYTANOR.Mobile.Client.Android.UI.Stores.Adapter;
-using SYTANOR.Mobile.Client.Android.UI.Stores.Model;
-using SYTANOR.Mobile.Client.Core.Common.Extensions;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Android.UI.Stores.Adapter;
+using SPOT.Mobile.Client.Android.UI.Stores.Model;
+using SPOT.Mobile.Client.Core.Common.Extensions;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 
-using SYTANOR.Mobile.Client.Core.UI.MapView;
-using SYTANOR.Mobile.Client.Core.UI.Stores.Helpers;
+using SPOT.Mobile.Client.Core.UI.MapView;
+using SPOT.Mobile.Client.Core.UI.Stores.Helpers;
 using System.Threading.Tasks;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Stores
+namespace SPOT.Mobile.Client.Android.UI.Stores
 {
 	public class SelectStoresFragment : FragmentWithContextProperty, IOnMapReadyCallback, GoogleMap.IOnMyLocationChangeListener
 	{

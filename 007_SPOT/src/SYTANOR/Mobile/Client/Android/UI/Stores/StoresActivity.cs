@@ -5,16 +5,16 @@ using Android.OS;
 using Android.Views;
 using Android.Widget;
 
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.UI.General;
-using SYTANOR.Mobile.Client.Core.Code;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.General;
+using SPOT.Mobile.Client.Core.Code;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Java.Lang;
 using Plugin.CurrentActivity;
 using Newtonsoft.Json;
-using SYTANOR.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.AppFramework;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Stores
+namespace SPOT.Mobile.Client.Android.UI.Stores
 {
     [Activity(Label = "StoresActivity")]
     public class StoresActivity : AuthorizeActivity

@@ -6,7 +6,7 @@ using Android.Widget;
 using Newtonsoft.Json;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Home;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Android.Code.Extension;
 
 namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerInstruction

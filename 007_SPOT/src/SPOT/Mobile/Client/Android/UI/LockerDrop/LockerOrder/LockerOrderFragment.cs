@@ -19,7 +19,7 @@ using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Common;
 using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Android.Support.V7.Widget;
 using AppSecurities = Android.Content.PM.Permission;
 using Android.Support.V4.Content;

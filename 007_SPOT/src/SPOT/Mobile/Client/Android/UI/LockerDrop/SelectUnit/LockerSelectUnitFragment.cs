@@ -15,7 +15,7 @@ using SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Models;
 using SPOT.Mobile.Client.Android.UI.LockerDrop.SelectUnit.Models;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Common;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
 
 namespace SPOT.Mobile.Client.Android.UI.LockerDrop.SelectUnit

@@ -1,6 +1,6 @@
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Help.Model
+namespace SPOT.Mobile.Client.Android.UI.Help.Model
 {
     public class HelpModel
     {

@@ -7,17 +7,17 @@ using Android.OS;
 using Android.Widget;
 using Android.Content;
 using Newtonsoft.Json;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
 using Color = Android.Graphics.Color;
-using SYTANOR.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SYTANOR.Mobile.Client.Core.Common;
-using ContextConstants = SYTANOR.Mobile.Client.Android.Code.Constants;
-using SYTANOR.Mobile.Client.Core.Common.Enums;
-using SYTANOR.Mobile.Client.Core.Services;
-using SYTANOR.Mobile.Client.Android.UI.Helper;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
+using SPOT.Mobile.Client.Core.Common;
+using ContextConstants = SPOT.Mobile.Client.Android.Code.Constants;
+using SPOT.Mobile.Client.Core.Common.Enums;
+using SPOT.Mobile.Client.Core.Services;
+using SPOT.Mobile.Client.Android.UI.Helper;
 
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop.LockerInstruction
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerInstruction
 {
     public class LockerInstructionFragment : FragmentWithContextProperty
     {

@@ -4,9 +4,9 @@ using Android.Content.PM;
 using Android.Runtime;
 using Android.Widget;
 using Newtonsoft.Json;
-using SYTANOR.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code;
 
-namespace SYTANOR.Mobile.Client.Android.UI.LockerDrop.SelectBank
+namespace SPOT.Mobile.Client.Android.UI.LockerDrop.SelectBank
 {
     [Activity(Label = "LockerSelectBankActivity")]
     public class LockerSelectBankActivity : AuthorizeActivity

@@ -4,13 +4,13 @@ using System.Linq;
 using Android.Content;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Menu;
-using SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Menu;
+using SPOT.Mobile.Client.Android.UI.OrderDetail.Model;
 
-namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Adapter
+namespace SPOT.Mobile.Client.Android.UI.OrderDetail.Adapter
 {
     public class OrderDetailAdapter
     {

@@ -2,9 +2,9 @@ using System.Collections.Generic;
 
 using Java.Lang;
 
-using SYTANOR.Mobile.Client.Android.UI.Menu;
+using SPOT.Mobile.Client.Android.UI.Menu;
 
-namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+namespace SPOT.Mobile.Client.Android.UI.OrderDetail.Model
 {
     public class OrderDetail
     {

@@ -1,6 +1,6 @@
 using Java.Lang;
 
-namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+namespace SPOT.Mobile.Client.Android.UI.OrderDetail.Model
 {
 	public class OrderDiscount
 	{

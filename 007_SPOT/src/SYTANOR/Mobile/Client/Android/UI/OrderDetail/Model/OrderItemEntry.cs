@@ -2,7 +2,7 @@ using System.Collections.Generic;
 
 using Java.Lang;
 
-namespace SYTANOR.Mobile.Client.Android.UI.OrderDetail.Model
+namespace SPOT.Mobile.Client.Android.UI.OrderDetail.Model
 {
     public class OrderItemEntry : Object
     {

@@ -9,12 +9,12 @@ using Android.Text;
 using Android.Text.Style;
 using Android.Views;
 using Android.Widget;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.Orders.Model;
-using SYTANOR.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.Orders.Model;
+using SPOT.Mobile.Client.AppFramework;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Orders.Adapter
+namespace SPOT.Mobile.Client.Android.UI.Orders.Adapter
 {
 	public class OrderAdapter : BaseAdapter
 	{

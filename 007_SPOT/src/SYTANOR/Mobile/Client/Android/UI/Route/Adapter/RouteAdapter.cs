@@ -5,17 +5,17 @@ using Android.Runtime;
 using Android.Widget;
 using Android.Views;
 using Android.Content;
-using SYTANOR.Mobile.Client.Android.Code;
-using SYTANOR.Mobile.Client.Android.Code.Extension;
-using SYTANOR.Mobile.Client.Android.UI.General;
-using SYTANOR.Mobile.Client.Android.UI.Route.Model;
-using SYTANOR.Mobile.Client.Core.Code;
-using SYTANOR.Mobile.Client.Core.Code.Extension;
-using SYTANOR.Mobile.Client.AppFramework;
-using SYTANOR.Mobile.Client.Core.Model;
+using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
+using SPOT.Mobile.Client.Android.UI.General;
+using SPOT.Mobile.Client.Android.UI.Route.Model;
+using SPOT.Mobile.Client.Core.Code;
+using SPOT.Mobile.Client.Core.Code.Extension;
+using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Model;
 using Square.TimesSquare;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Route.Adapter
+namespace SPOT.Mobile.Client.Android.UI.Route.Adapter
 {
     public class RouteAdapter : BaseAdapter
     {

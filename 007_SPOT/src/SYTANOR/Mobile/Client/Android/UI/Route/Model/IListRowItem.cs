@@ -1,6 +1,6 @@
 using System;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Route.Model
+namespace SPOT.Mobile.Client.Android.UI.Route.Model
 {
     public abstract class IListRowItem : Java.Lang.Object
     {

@@ -1,4 +1,4 @@
-namespace SYTANOR.Mobile.Client.Android.UI.Route.Model
+namespace SPOT.Mobile.Client.Android.UI.Route.Model
 {
     public class ListRowItem : IListRowItem
     {

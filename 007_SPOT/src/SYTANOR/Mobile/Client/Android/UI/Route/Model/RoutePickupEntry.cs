@@ -1,10 +1,10 @@
 using Android.Content;
 using Android.Widget;
 using Android.Views;
-using SYTANOR.Mobile.Client.Android.UI.General;
-using SYTANOR.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.UI.General;
+using SPOT.Mobile.Client.Android.Code;
 
-namespace SYTANOR.Mobile.Client.Android.UI.Route.Model
+namespace SPOT.Mobile.Client.Android.UI.Route.Model
 {
 	public class RoutePickupEntry
 	{

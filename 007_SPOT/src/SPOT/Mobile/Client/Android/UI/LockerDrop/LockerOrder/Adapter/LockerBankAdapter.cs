@@ -12,7 +12,7 @@ using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Models;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Core.Common;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Adapter
 {

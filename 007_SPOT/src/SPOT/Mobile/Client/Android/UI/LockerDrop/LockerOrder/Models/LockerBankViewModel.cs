@@ -4,7 +4,7 @@ using System.Text;
 using Android.Content.Res;
 using Android.Text;
 using SPOT.Mobile.Client.Android.Code;
-using SPOT.Mobile.Client.Core.Services.PELTATRA.Models;
+using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 
 namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Models
 {

@@ -1,0 +1,27 @@
+#pragma warning disable 1591
+// Made by Resources/designer.py from the resources (aapt's R.java); do not edit.
+
+namespace SPOT.Mobile.Client.Android
+{
+	[global::System.CodeDom.Compiler.GeneratedCodeAttribute("aapt", "1")]
+	public partial class Resource
+	{
+		public partial class Attribute
+		{
+		}
+
+		public partial class String
+		{
+			public const int application_name = 0x7f020000;
+			public const int error = 0x7f020001;
+			public const int pickup_widget_name = 0x7f020002;
+		}
+
+		public partial class Style
+		{
+			public const int MyTheme_Base = 0x7f030000;
+			public const int MyThemeNoTitle = 0x7f030001;
+		}
+	}
+}
+#pragma warning restore 1591
