@@ -10,17 +10,31 @@ namespace SPOT.Mobile.Client.Android
 		{
 		}
 
+		public partial class Id
+		{
+			public const int header_app = 0x7f050000;
+			public const int header_app_back = 0x7f050001;
+			public const int header_app_right = 0x7f050003;
+			public const int header_app_right_image = 0x7f050004;
+			public const int header_app_title = 0x7f050002;
+		}
+
+		public partial class Layout
+		{
+			public const int header_app = 0x7f020000;
+		}
+
 		public partial class String
 		{
-			public const int application_name = 0x7f020000;
-			public const int error = 0x7f020001;
-			public const int pickup_widget_name = 0x7f020002;
+			public const int application_name = 0x7f030000;
+			public const int error = 0x7f030001;
+			public const int pickup_widget_name = 0x7f030002;
 		}
 
 		public partial class Style
 		{
-			public const int MyTheme_Base = 0x7f030000;
-			public const int MyThemeNoTitle = 0x7f030001;
+			public const int MyTheme_Base = 0x7f040000;
+			public const int MyThemeNoTitle = 0x7f040001;
 		}
 	}
 }
