@@ -159,6 +159,100 @@ Namespace SPOT.Mobile.Client.AppFramework
 
                 <Ordinal(44), ID("{4510FF3E-66B5-4223-A3C5-350FB5ACD364}"), Caption("Confirm Title"), Access(AccessLevel.None)>
                 Public Property ConfirmTitle As StringProperty
+
+                ''' <summary>
+                ''' The Android layout and view ids of the Almost Done sign-up page. The defaults are the numbers that the
+                ''' app's resources fix for them (values/public.xml).
+                ''' </summary>
+                <Ordinal(73), ID("{1C9D7084-E361-48A5-A895-B2493356EE86}"), Caption("Almost Done Layout ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneLayoutID As IntegerProperty
+
+                <Ordinal(74), ID("{AFF7A4EC-1A9D-43BF-B1B6-C462A96F5FD6}"), Caption("Almost Done Title Layout ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneTitleLayoutID As IntegerProperty
+
+                <Ordinal(75), ID("{15FDD6DC-71D1-4E7A-8AA6-0851506ABBB4}"), Caption("Almost Done Title ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneTitleID As IntegerProperty
+
+                <Ordinal(76), ID("{B7625180-6506-479A-94EE-CFE9909ADD16}"), Caption("Almost Done Additional Information Text Label ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneAdditionalInformationTextLabelID As IntegerProperty
+
+                <Ordinal(77), ID("{4AC4F209-F329-4AF5-B30C-EAEAD84F349C}"), Caption("Address Route Validation Progress Bar Layout ID"), Access(AccessLevel.None)>
+                Public Property AddressRouteValidationProgressBarLayoutID As IntegerProperty
+
+                <Ordinal(78), ID("{1C197A18-B49E-4C3F-91A4-D704A51A110A}"), Caption("Almost Done Address Container ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneRLAddressContainerID As IntegerProperty
+
+                <Ordinal(79), ID("{FCEA5793-BE34-4553-A708-D90DFC379C00}"), Caption("Almost Done Address Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneAddressInputFieldID As IntegerProperty
+
+                <Ordinal(80), ID("{FD196D87-CB9B-4589-93EE-E2C46639932B}"), Caption("Almost Done Address Input Field Icon ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneAddressInputFieldIconID As IntegerProperty
+
+                <Ordinal(81), ID("{27C92E2E-512D-49E3-9B59-2D0E12FFCA4C}"), Caption("Almost Done Address Input Mask ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneAddressInputMask As IntegerProperty
+
+                <Ordinal(82), ID("{59BE73C4-8608-4C02-A4FF-419AE1C817D6}"), Caption("Almost Done Address 2 Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneAddress2InputFieldID As IntegerProperty
+
+                <Ordinal(83), ID("{A628201E-A7D0-4652-982D-F57CDED83F8A}"), Caption("Almost Done Building Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneBuildingInputFileldID As IntegerProperty
+
+                <Ordinal(84), ID("{D973D4E2-EF73-4582-853A-412188A89197}"), Caption("Almost Done Route Validation Container ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneRouteValidationContainerID As IntegerProperty
+
+                <Ordinal(85), ID("{F35883FC-5F22-416E-92B1-915A8D56D792}"), Caption("Almost Done Route Service Input Field Icon ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneRouteServiceInputFieldIconID As IntegerProperty
+
+                <Ordinal(86), ID("{136793D1-C07C-4DB7-8BA1-905C5AA5DBB7}"), Caption("Almost Done Route Service Input Field Hint ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneRouteServiceInputFieldHintID As IntegerProperty
+
+                <Ordinal(87), ID("{9C608C49-4444-4E8E-B806-14ACC7AE2E69}"), Caption("Almost Done Route Service Input Field Text ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneRouteServiceInputFieldTextID As IntegerProperty
+
+                <Ordinal(88), ID("{3B7921A5-10D1-4297-8DCC-248B0B5903E0}"), Caption("Almost Done Route Validation Button ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneRouteValidationButtonID As IntegerProperty
+
+                <Ordinal(89), ID("{F7CFDBC2-9891-4F95-8BA2-058A0A7D4134}"), Caption("Almost Done Benefits ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneBenefitsID As IntegerProperty
+
+                <Ordinal(90), ID("{FA7B9CCF-B401-40D4-8F7E-2A11D4A2D987}"), Caption("Almost Done Notes Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneNotesInputFieldID As IntegerProperty
+
+                <Ordinal(91), ID("{8CB08776-AAD4-459C-ABA7-4B5F12187EB4}"), Caption("Almost Done Locker Container ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneLockerContainerID As IntegerProperty
+
+                <Ordinal(92), ID("{07DE6E97-EA43-4F5F-8470-B587A386F4A8}"), Caption("Almost Done Locker PIN Container ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneLockerFramePinContainerID As IntegerProperty
+
+                <Ordinal(93), ID("{5A87BF9C-2F63-4374-9795-873CECE52611}"), Caption("Almost Done Locker Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneLockerInputFieldID As IntegerProperty
+
+                <Ordinal(94), ID("{8841A58A-4015-4CF2-874D-8DE62C12F205}"), Caption("Almost Done Credit Card Number Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneCreditCardNumberInputFieldID As IntegerProperty
+
+                <Ordinal(95), ID("{5DAD8CE8-33C6-4482-8037-9B000288B0CA}"), Caption("Almost Done Credit Card Number Input Field Icon ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneCreditCardNumberInputFieldIconID As IntegerProperty
+
+                <Ordinal(96), ID("{E0690735-7FDF-42F1-9DA3-0866630F33E0}"), Caption("Almost Done Credit Card Camera Icon ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneCreditCardCameraIconMenuID As IntegerProperty
+
+                <Ordinal(97), ID("{2A9398CF-A384-48D6-9D37-C6F1880140FB}"), Caption("Almost Done Payment Expiration Date Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDonePaymentExpirationDateInputFieldID As IntegerProperty
+
+                <Ordinal(98), ID("{36E1908C-925E-4998-BEA7-1D68B9F7AE86}"), Caption("Almost Done Credit Card Billing Zip Input Field ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneCreditCardBillingZipInputFieldID As IntegerProperty
+
+                <Ordinal(99), ID("{54A36FA3-96D2-4AE0-A3E8-D3903D6BB06B}"), Caption("Almost Done Text Notification Switch ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneTextNotificationSwitchID As IntegerProperty
+
+                <Ordinal(100), ID("{C9DD01D7-A744-41B3-B7DD-5E90A2AB315F}"), Caption("Almost Done Text Notification Switch Text ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneTextNotificationSwitchTextViewID As IntegerProperty
+
+                <Ordinal(101), ID("{4CE595B5-FC99-45B2-BCFB-DF9498455D63}"), Caption("Almost Done Text Notification Switch Icon ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneTextNotificationSwitchIconID As IntegerProperty
+
+                <Ordinal(102), ID("{2069A310-B27B-4599-9882-72AB76E0B3FB}"), Caption("Almost Done Text Notification Separator ID"), Access(AccessLevel.None)>
+                Public Property AlmostDoneTextSwitchSeparatorID As IntegerProperty
             End Class
         End Class
     End Class
