@@ -867,7 +867,7 @@ Imports System.Xml
 
   Public Function CopyTree() As VTree
     Dim newVT As New VTree With {
-      .sKey = sKey
+      .sKey = sKey, .isSorted = isSorted, .bAllowDuplicates = bAllowDuplicates
     }
 
     If TypeOf (v) Is Byte() Then
@@ -1223,7 +1223,7 @@ Imports System.Xml
 
       Case "SBYTE"
         binaryStream.Append(16)
-        binaryStream.Append(CByte(CSByte(obj)))
+        binaryStream.Append(CByte(CSByte(obj) And 255))
 
       Case "SINGLE"
         binaryStream.Append(4)
@@ -1231,7 +1231,7 @@ Imports System.Xml
 
       Case "STRING", "GUID"
         binaryStream.Append(8)
-        SerializeStringBinary(binaryStream, CStr(obj))
+        SerializeStringBinary(binaryStream, obj.ToString)
 
       Case "BYTE()", "BYTE[]"
         binaryStream.Append(8)
@@ -1653,7 +1653,7 @@ Imports System.Xml
         Dim bType As Byte = data(offset)
         offset += 1
 
-        Return CSByte(bType)
+        Return CSByte(If(bType > 127, bType - 256, bType))
       Case 4
 
         Dim result As Single = BitConverter.ToSingle(data, offset)
@@ -2158,13 +2158,9 @@ Imports System.Xml
           Dim content As StringBuilder = New StringBuilder
 
           If bytes(1) = 0 Then
-            For loopVar As Integer = 0 To bytes.Length - 1 Step 2
-              content.Append(ChrW(bytes(loopVar)))
-            Next loopVar
+            content.Append(Encoding.Unicode.GetString(bytes.ToByteArray))
           Else
-            For loopVar As Integer = 0 To bytes.Length - 1
-              content.Append(ChrW(bytes(loopVar)))
-            Next loopVar
+            content.Append(Encoding.UTF8.GetString(bytes.ToByteArray))
           End If
 
           offset = 0
@@ -2172,9 +2168,7 @@ Imports System.Xml
         ElseIf (bytes(0) = 255) And (bytes(1) = 254) And (bytes(2) = AscW("<"c)) Then
           Dim content As StringBuilder = New StringBuilder
 
-          For loopVar As Integer = 2 To bytes.Length - 1 Step 2
-            content.Append(ChrW(bytes(loopVar)))
-          Next loopVar
+          content.Append(Encoding.Unicode.GetString(bytes.ToByteArray, 2, bytes.Length - 2))
 
           offset = 0
           DeserializeNodeXML(content.ToString, offset, Me, 0)
@@ -2219,13 +2213,9 @@ Imports System.Xml
           Dim content As StringBuilder = New StringBuilder
 
           If bytes(1) = 0 Then
-            For loopVar As Integer = 0 To bytes.Length - 1 Step 2
-              content.Append(ChrW(bytes(loopVar)))
-            Next loopVar
+            content.Append(Encoding.Unicode.GetString(bytes.ToByteArray))
           Else
-            For loopVar As Integer = 0 To bytes.Length - 1
-              content.Append(ChrW(bytes(loopVar)))
-            Next loopVar
+            content.Append(Encoding.UTF8.GetString(bytes.ToByteArray))
           End If
 
           offset = 0
@@ -2307,7 +2297,7 @@ Imports System.Xml
         b.Insert(False)
         pos = byteCount
         cppos = 0
-        While (pos < Bin.Length) AndAlso (cppos < 16) And (((Bin(pos) >= 48) And (Bin(pos) <= 57)) Or ((Bin(pos) >= 65) And (Bin(pos) <= 70)))
+        While (pos < Bin.Length) AndAlso (cppos < 16) AndAlso (((Bin(pos) >= 48) And (Bin(pos) <= 57)) Or ((Bin(pos) >= 65) And (Bin(pos) <= 70)))
           pos += 1
           cppos += 1
         End While

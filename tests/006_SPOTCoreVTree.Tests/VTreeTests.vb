@@ -9,7 +9,8 @@ Imports Xunit
 Public Class VTreeTests
 
   Private Shared Function Sample() As VTree
-    Dim tree As New VTree("order")
+    ' a name outside Latin-1, which the XML forms carry as written
+    Dim tree As New VTree("заказ")
     tree.AttributeValue("id") = "A-17"
     tree.AddValue("customer", "Zoë Müller & Co <€>")
     tree.AddValue("count", 3)
@@ -145,6 +146,11 @@ Public Class VTreeTests
     Assert.Throws(Of ArgumentException)(Sub() tree.AddValue("b", 5))
     Assert.Throws(Of ArgumentException)(Sub() tree("a").Key = "b")
     Assert.Equal("a,b,c,d", Keys(tree))
+
+    Dim copy As VTree = tree.CopyTree
+    copy.AddValue("bb", 6)
+    Assert.Equal("a,b,bb,c,d", Keys(copy))
+    Assert.Throws(Of ArgumentException)(Sub() copy.AddValue("b", 7))
   End Sub
 
   <Theory>
@@ -178,6 +184,7 @@ Public Class VTreeTests
     tree.AddValue("price", 12.25D)
     tree.AddValue("blob", New Byte() {1, 2, 3, 0, 255})
     tree.AddValue("long", New String("x"c, 100))
+    tree.AddValue("signed", CSByte(-100))
     tree.AddValue("nested", Sample())
     Dim strict As VTree = tree.AddValue("strict", Nothing)
     strict.AllowDuplicates = False
@@ -191,6 +198,9 @@ Public Class VTreeTests
     Assert.Equal(tree("when").DateTimeValue, readBack("when").DateTimeValue)
     Assert.Equal(Of Object)(12.25D, readBack("price").Value)
     Assert.Equal(New Byte() {1, 2, 3, 0, 255}, readBack("blob").ByteArrayValue)
+    Assert.Equal(Of Object)(CSByte(-100), readBack("signed").Value)
+    Dim id As Guid = Guid.NewGuid
+    Assert.Equal(id.ToString, New VTree(New VTree("id", id).SerializeBinary).StringValue)
     Assert.Equal(Dump(Sample()), Dump(readBack("nested").VTreeValue))
     Assert.True(readBack("strict").Sorted)
     Assert.False(readBack("strict").AllowDuplicates)
@@ -217,6 +227,10 @@ Public Class VTreeTests
     Assert.Equal(AscW("~"c), CInt(packed(0)))
     Assert.Equal(Dump(tree), Dump(New VTree(packed)))
     Assert.Equal(Dump(tree), Dump(VTree.DeserializeString(tree.SerializeString(True))))
+
+    ' a binary form that ends in hex-digit bytes
+    Dim price As New VTree("price", "42")
+    Assert.Equal(Dump(price), Dump(New VTree(price.SerializeBinary(True))))
   End Sub
 
   <Fact>
@@ -245,6 +259,12 @@ Public Class VTreeTests
       Assert.Equal(Dump(tree), Dump(VTree.DeserializeFromFile(fileName, "k")))
       tree.SerializeXML(True, True, fileName)
       Assert.Equal(Dump(tree), Dump(New VTree().DeserializeFile(fileName)))
+      IO.File.WriteAllText(fileName, tree.SerializeXML, Text.Encoding.Unicode)
+      Assert.Equal(Dump(tree), Dump(New VTree().DeserializeFile(fileName)))
+      Assert.Equal(Dump(tree), Dump(New VTree().Deserialize(Text.Encoding.Unicode.GetBytes(tree.SerializeXML))))
+      ' UTF-8 bytes carried two to a character of a string
+      Dim utf8 As Byte() = Text.Encoding.UTF8.GetBytes(tree.SerializeXML & " ")
+      Assert.Equal(Dump(tree), Dump(VTree.DeserializeString(Text.Encoding.Unicode.GetString(utf8, 0, utf8.Length And Not 1))))
     Finally
       IO.File.Delete(fileName)
     End Try
