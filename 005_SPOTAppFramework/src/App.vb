@@ -308,6 +308,12 @@ Public MustInherit Class App
                     Else
                         currentNode.DynamicInvoke("SetValueFromSerializedString", .SerializedValue, level, .LevelSpecifier, .Tag, .InstanceID, True, setOriginalValues)
                     End If
+                Case ValueKind.UseRoot
+                    currentNode.DynamicInvoke("SetValueAsUseRoot", level, .LevelSpecifier, .Tag)
+                    currentNode.DynamicInvoke("SetNodeInstanceID", level, .LevelSpecifier, .Tag, .InstanceID)
+                Case ValueKind.Script
+                    currentNode.DynamicInvoke("SetValueAsScript", .SerializedValue, level, .LevelSpecifier, .Tag)
+                    currentNode.DynamicInvoke("SetNodeInstanceID", level, .LevelSpecifier, .Tag, .InstanceID)
             End Select
         End With
     End Sub

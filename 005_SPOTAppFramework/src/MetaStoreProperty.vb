@@ -741,6 +741,7 @@ Public MustInherit Class MetaStoreProperty(Of TValue)
 
   ''' <summary>
   ''' For UseContext, tag and useRootOnNoMatch are not consulted and root is always the fallback.
+  ''' A context entry that is Not Set passes to the next level, and one that is Use Default to root.
   ''' For other levels, the match is exact on level, specifier and tag.
   ''' </summary>
   Public Function ValueAtLevel(ByVal level As ValueLevel, ByVal levelSpecifier As String, ByVal tag As String, Optional ByVal useRootOnNoMatch As Boolean = False) As MetaStoreValue(Of TValue)
@@ -785,8 +786,9 @@ Public MustInherit Class MetaStoreProperty(Of TValue)
         End Select
 
         If lvlSpec <> String.Empty Then
-          v = Me.Values.FirstOrDefault(Function(x) x.Level = propertyValueResolutionOrdinal AndAlso x.LevelSpecifier = lvlSpec)
-          If v IsNot Nothing Then Return v
+          v = Me.Values.FirstOrDefault(Function(x) x.Level = propertyValueResolutionOrdinal AndAlso x.LevelSpecifier = lvlSpec AndAlso x.Kind <> ValueKind.Empty)
+          If v IsNot Nothing AndAlso v.Kind <> ValueKind.UseRoot Then Return v
+          If v IsNot Nothing Then Exit For
         End If
 
       Next

@@ -119,6 +119,12 @@ Public Class SettingsTests
         p.SetValue(ValueLevel.Host, String.Empty, 7)
         p.SetValue(ValueLevel.Agent, Guid.NewGuid.ToString, 99)
         Assert.Equal(12, p.Value)
+        ' Not Set passes to the next level, Use Default to the root.
+        p.SetValueAsEmpty(ValueLevel.Agent, agent.ToString, String.Empty)
+        Assert.Equal(11, p.Value)
+        p.SetValueAsUseRoot(ValueLevel.Agent, agent.ToString, String.Empty)
+        Assert.Equal(1, p.Value)
+        Assert.Equal("1", p.DisplayValue)
 
         p.RemoveValue(ValueLevel.Agent, agent.ToString, String.Empty)
         Assert.Equal(11, p.Value)

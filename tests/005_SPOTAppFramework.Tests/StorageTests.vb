@@ -96,6 +96,23 @@ Public Class StorageTests
     End Sub
 
     <Fact>
+    Public Sub Records_ScriptAndUseDefaultEntriesBindWithTheirIDs()
+        Dim source As New TestApp
+        source.Typed.Text.SetValueAsScript("Return 1", ValueLevel.Device, Device, String.Empty)
+        source.Typed.Flag.SetValueAsUseRoot(ValueLevel.Device, Device, String.Empty)
+        Dim records = source.GetMetaStoreNodeInstancesFromSettingsObject.Result.Instances
+
+        Dim target As New TestApp
+        target.BindMetaStoreNodeInstances(records)
+        Dim script = target.Typed.Text.ValueAtLevel(ValueLevel.Device, Device, String.Empty)
+        Assert.Equal("Return 1", script.ScriptText)
+        Assert.Equal(records.Single(Function(r) r.ValueKind = "S").InstanceID, script.NodeInstanceID)
+        Dim useRoot = target.Typed.Flag.ValueAtLevel(ValueLevel.Device, Device, String.Empty)
+        Assert.Equal(ValueKind.UseRoot, useRoot.Kind)
+        Assert.Equal(records.Single(Function(r) r.ValueKind = "D").InstanceID, useRoot.NodeInstanceID)
+    End Sub
+
+    <Fact>
     Public Sub Rebind_OntoAValueOrNowhere()
         Dim app As New TestApp
         Dim records = app.GetMetaStoreNodeInstancesFromSettingsObject.Result.Instances
