@@ -411,8 +411,9 @@ Public Enum ValueKind
     ''' deleted.
     <EnumMember(Value:="X")>
     [Deleted] = 4
-    ''' A plain specified value, not a script, root reference or empty entry.
-    Primitive = SpecifiedValue
+    ''' The state the settings' constructors leave a derived setting in: not set, so its value
+    ''' can be implied from another setting.
+    Primitive = Empty
 End Enum
 ''' <summary>
 ''' Indicates the node's setting type.

@@ -168,9 +168,9 @@ Public Class AppTests
         Dim instanceOverride As New MetaStoreNodeInstance With {
             .InstanceID = Guid.NewGuid, .InstanceType = "V", .SPApplicationMetaStoreNodeID = viewTitleID,
             .LevelType = "I", .ValueKind = "V", .SerializedValue = "Sign In"}
-        ' General.TableAppearance.TableEntryTextColor1, from which the store pin colour is derived.
+        ' General.PrimaryColor, from which the menu caption colour is derived.
         Dim colorOverride As New MetaStoreNodeInstance With {
-            .InstanceID = Guid.NewGuid, .InstanceType = "V", .SPApplicationMetaStoreNodeID = Guid.Parse("C79F0130-540F-42EF-9246-74C426DF1E7E"),
+            .InstanceID = Guid.NewGuid, .InstanceType = "V", .SPApplicationMetaStoreNodeID = Guid.Parse("36F836B5-F3FA-44E9-A9A7-7DE1382DFCFC"),
             .LevelType = "I", .ValueKind = "V", .SerializedValue = "-65536"}
         ' Only level "I" entries are rebound.
         Dim rootOverride As New MetaStoreNodeInstance With {
@@ -183,8 +183,8 @@ Public Class AppTests
         Dim s = DirectCast(a.Settings, AppSettings)
         Assert.Equal("Sign In", s.Views.Login.ViewTitle.Value)
         Assert.Equal("WELCOME BACK", s.Views.Login.WelcomeCaption.Value)
-        Assert.Equal(-65536, s.Views.General.TableAppearance.TableEntryTextColor1.Value)
-        Assert.Equal(-65536, s.Views.Stores.StorePrimaryPINColor.Value)
+        Assert.Equal(-65536, s.Views.General.PrimaryColor.Value)
+        Assert.Equal(-65536, s.Views.Menu.MenuCaptionColor.Value)
         Assert.Equal(a.Context.AppInstance.InstanceID.ToString, instanceOverride.LevelSpecifier)
 
         a.ResetSettings()
@@ -192,8 +192,8 @@ Public Class AppTests
 
         s = DirectCast(a.Settings, AppSettings)
         Assert.Equal("Login", s.Views.Login.ViewTitle.Value)
-        Assert.Equal(s.Views.General.TableAppearance.TableEntryTextColor1.Value, s.Views.Stores.StorePrimaryPINColor.Value)
-        Assert.NotEqual(-65536, s.Views.Stores.StorePrimaryPINColor.Value)
+        Assert.Equal(s.Views.General.PrimaryColor.Value, s.Views.Menu.MenuCaptionColor.Value)
+        Assert.NotEqual(-65536, s.Views.Menu.MenuCaptionColor.Value)
     End Function
 
     <Fact>

@@ -306,9 +306,9 @@ Namespace SPOT.Mobile.Client.AppFramework
         End Function
 
         ''' <summary>
-        ''' Only properties holding a primitive value are overwritten; any other kind is left
-        ''' untouched. The value is written at instance level, keyed by AppInstance.InstanceID as
-        ''' settings reads resolve that level.
+        ''' Only properties left not set (Empty) take the derived value; a specified value, script
+        ''' or root reference is left untouched. The value is written at instance level, keyed by
+        ''' AppInstance.InstanceID as settings reads resolve that level.
         ''' </summary>
         Private Sub SetOverrideIfApplicable(Of TValue)(prop As MetaStoreProperty(Of TValue), value As TValue)
             If prop.MetaStoreValue.Kind = ValueKind.PRIMITIVE Then
