@@ -1,23 +1,70 @@
-// Stand-in for Mono.Android's Android.Graphics, Android.Graphics.Drawables and Android.Animation types: they keep what is set on them; no drawing.
+// Stand-in for Mono.Android's Android.Graphics and Android.Graphics.Drawables types: colours, bitmaps (pixel data kept,
+// nothing drawn), typefaces and drawables that keep what is set on them.
+using System;
+using System.IO;
+using Android.Content.Res;
+using Android.Views;
+
 namespace Android.Graphics
 {
     public struct Color
     {
-        public Color(byte r, byte g, byte b, byte a)
+        public Color(int argb)
         {
-            Argb = (a << 24) | (r << 16) | (g << 8) | b;
+            value = argb;
         }
 
-        int Argb { get; }
+        public Color(int r, int g, int b) : this(r, g, b, 255)
+        {
+        }
 
-        public int ToArgb() => Argb;
+        public Color(int r, int g, int b, int a)
+        {
+            value = ((a & 0xff) << 24) | ((r & 0xff) << 16) | ((g & 0xff) << 8) | (b & 0xff);
+        }
+
+        public Color(byte r, byte g, byte b, byte a) : this((int)r, g, b, a)
+        {
+        }
+
+        readonly int value;
+
+        public byte A => (byte)(value >> 24);
+        public byte R => (byte)(value >> 16);
+        public byte G => (byte)(value >> 8);
+        public byte B => (byte)value;
+
+        public int ToArgb() => value;
+        public static implicit operator int(Color color) => color.value;
+        public static Color Argb(int alpha, int red, int green, int blue) => new Color(red, green, blue, alpha);
+        public static Color Rgb(int red, int green, int blue) => new Color(red, green, blue);
+        public static Color ParseColor(string colorString)
+        {
+            var hex = colorString.TrimStart('#');
+            var value = Convert.ToUInt32(hex, 16);
+            return new Color((int)(hex.Length <= 6 ? value | 0xff000000 : value));
+        }
+
+        public static Color Transparent => new Color(0);
+        public static Color White => new Color(unchecked((int)0xffffffff));
+        public static Color Black => new Color(unchecked((int)0xff000000));
+        public static Color Blue => new Color(unchecked((int)0xff0000ff));
+        public static Color Red => new Color(unchecked((int)0xffff0000));
+        public static Color Gray => new Color(unchecked((int)0xff888888));
+        public static Color LightGray => new Color(unchecked((int)0xffcccccc));
+        public static Color DarkGray => new Color(unchecked((int)0xff444444));
+        public override string ToString() => "#" + value.ToString("x8");
     }
 
     public static class PorterDuff
     {
         public enum Mode
         {
-            SrcAtop = 9
+            Clear = 0,
+            Src = 1,
+            SrcIn = 5,
+            SrcAtop = 9,
+            Multiply = 13
         }
     }
 
@@ -33,6 +80,22 @@ namespace Android.Graphics
         }
 
         public Color Color { get; }
+    }
+
+    public class Point : Java.Lang.Object
+    {
+        public Point()
+        {
+        }
+
+        public Point(int x, int y)
+        {
+            X = x;
+            Y = y;
+        }
+
+        public int X { get; set; }
+        public int Y { get; set; }
     }
 
     public struct Rect
@@ -52,6 +115,177 @@ namespace Android.Graphics
         public int Width() => Right - Left;
         public int Height() => Bottom - Top;
     }
+
+    // A bitmap keeps its size and the encoded bytes it was decoded from.
+    public class Bitmap : Java.Lang.Object
+    {
+        Bitmap(int width, int height, byte[] data)
+        {
+            Width = width;
+            Height = height;
+            Data = data;
+        }
+
+        public int Width { get; }
+        public int Height { get; }
+        internal byte[] Data { get; }
+
+        public static Bitmap CreateBitmap(int width, int height, Config config) => new Bitmap(width, height, null);
+        public static Bitmap CreateBitmap(Bitmap source, int x, int y, int width, int height) => new Bitmap(width, height, source.Data);
+        public static Bitmap CreateBitmap(Bitmap source, int x, int y, int width, int height, Matrix m, bool filter) => new Bitmap(width, height, source.Data);
+        public static Bitmap CreateScaledBitmap(Bitmap src, int dstWidth, int dstHeight, bool filter) => new Bitmap(dstWidth, dstHeight, src.Data);
+
+        public bool Compress(CompressFormat format, int quality, Stream stream)
+        {
+            if (Data != null)
+            {
+                stream.Write(Data, 0, Data.Length);
+            }
+            return true;
+        }
+
+        public void Recycle()
+        {
+        }
+
+        public sealed class Config : Java.Lang.Object
+        {
+            public static Config Argb8888 { get; } = new Config();
+        }
+
+        public enum CompressFormat
+        {
+            Jpeg,
+            Png
+        }
+
+        internal static Bitmap Decode(byte[] data) => new Bitmap(ImageSize(data).width, ImageSize(data).height, data);
+
+        // The size written in a PNG, GIF or JPEG header; 1 x 1 when it can't be read.
+        static (int width, int height) ImageSize(byte[] d)
+        {
+            if (d.Length > 24 && d[0] == 0x89 && d[1] == 'P')
+            {
+                return ((d[16] << 24) | (d[17] << 16) | (d[18] << 8) | d[19], (d[20] << 24) | (d[21] << 16) | (d[22] << 8) | d[23]);
+            }
+            if (d.Length > 10 && d[0] == 'G' && d[1] == 'I')
+            {
+                return (d[6] | (d[7] << 8), d[8] | (d[9] << 8));
+            }
+            for (int i = 2; d.Length > 3 && d[0] == 0xff && d[1] == 0xd8 && i + 9 < d.Length;)
+            {
+                if (d[i] != 0xff)
+                {
+                    break;
+                }
+                var marker = d[i + 1];
+                var length = (d[i + 2] << 8) | d[i + 3];
+                if (marker >= 0xc0 && marker <= 0xc3)
+                {
+                    return ((d[i + 7] << 8) | d[i + 8], (d[i + 5] << 8) | d[i + 6]);
+                }
+                i += 2 + length;
+            }
+            return (1, 1);
+        }
+    }
+
+    public static class BitmapFactory
+    {
+        public static Bitmap DecodeByteArray(byte[] data, int offset, int length)
+        {
+            var bytes = new byte[length];
+            Array.Copy(data, offset, bytes, 0, length);
+            return length == 0 ? null : Bitmap.Decode(bytes);
+        }
+
+        public static Bitmap DecodeStream(Stream stream)
+        {
+            using var memory = new MemoryStream();
+            stream.CopyTo(memory);
+            return DecodeByteArray(memory.ToArray(), 0, (int)memory.Length);
+        }
+
+        public static Bitmap DecodeResource(Resources res, int id) => Bitmap.CreateBitmap(1, 1, Bitmap.Config.Argb8888);
+    }
+
+    public class Matrix : Java.Lang.Object
+    {
+        public bool PostRotate(float degrees) => true;
+        public bool PostScale(float sx, float sy) => true;
+    }
+
+    public class Canvas : Java.Lang.Object
+    {
+        public Canvas()
+        {
+        }
+
+        public Canvas(Bitmap bitmap)
+        {
+        }
+
+        public void DrawBitmap(Bitmap bitmap, float left, float top, Paint paint)
+        {
+        }
+
+        public void DrawColor(Color color)
+        {
+        }
+    }
+
+    public class Paint : Java.Lang.Object
+    {
+        public Paint()
+        {
+        }
+
+        public Paint(PaintFlags flags)
+        {
+        }
+
+        public Color Color { get; set; }
+        public ColorFilter ColorFilter { get; set; }
+        public float TextSize { get; set; }
+        public Typeface Typeface { get; set; }
+        public bool AntiAlias { get; set; }
+        public void SetColorFilter(ColorFilter filter) => ColorFilter = filter;
+        public Typeface SetTypeface(Typeface typeface) => Typeface = typeface;
+    }
+
+    [Flags]
+    public enum PaintFlags
+    {
+        AntiAlias = 1
+    }
+
+    public enum TypefaceStyle
+    {
+        Normal = 0,
+        Bold = 1,
+        Italic = 2,
+        BoldItalic = 3
+    }
+
+    // A typeface is its family (or font file) name and style; the stand-in draws no text.
+    public class Typeface : Java.Lang.Object
+    {
+        Typeface(string family, TypefaceStyle style)
+        {
+            Family = family;
+            Style = style;
+        }
+
+        public string Family { get; }
+        public TypefaceStyle Style { get; }
+        public bool IsBold => Style == TypefaceStyle.Bold || Style == TypefaceStyle.BoldItalic;
+
+        public static Typeface Default { get; } = new Typeface("sans-serif", TypefaceStyle.Normal);
+        public static Typeface DefaultBold { get; } = new Typeface("sans-serif", TypefaceStyle.Bold);
+        public static Typeface Create(string familyName, TypefaceStyle style) => new Typeface(familyName, style);
+        public static Typeface Create(Typeface family, TypefaceStyle style) => new Typeface(family?.Family ?? "sans-serif", style);
+        public static Typeface CreateFromAsset(AssetManager mgr, string path) => new Typeface(path, TypefaceStyle.Normal);
+    }
 }
 
 namespace Android.Graphics.Drawables
@@ -60,20 +294,129 @@ namespace Android.Graphics.Drawables
     {
         public Rect Bounds { get; private set; }
         public ColorFilter ColorFilter { get; private set; }
+        public int Alpha { get; set; } = 255;
+        public virtual int IntrinsicWidth => -1;
+        public virtual int IntrinsicHeight => -1;
 
         public void SetBounds(int left, int top, int right, int bottom) => Bounds = new Rect(left, top, right, bottom);
-
         public void SetColorFilter(ColorFilter colorFilter) => ColorFilter = colorFilter;
+        public void SetColorFilter(Color color, PorterDuff.Mode mode) => ColorFilter = new PorterDuffColorFilter(color, mode);
+        public void SetTint(int tintColor) => ColorFilter = new PorterDuffColorFilter(new Color(tintColor), PorterDuff.Mode.SrcIn);
+        public Drawable Mutate() => this;
+    }
+
+    public class ColorDrawable : Drawable
+    {
+        public ColorDrawable(Color color)
+        {
+            Color = color;
+        }
+
+        public Color Color { get; set; }
+    }
+
+    public class BitmapDrawable : Drawable
+    {
+        public BitmapDrawable(Resources res, Bitmap bitmap)
+        {
+            Bitmap = bitmap;
+        }
+
+        public BitmapDrawable(Bitmap bitmap) : this(null, bitmap)
+        {
+        }
+
+        public Bitmap Bitmap { get; }
+        public override int IntrinsicWidth => Bitmap?.Width ?? -1;
+        public override int IntrinsicHeight => Bitmap?.Height ?? -1;
+    }
+
+    public class GradientDrawable : Drawable
+    {
+        public GradientDrawable()
+        {
+        }
+
+        public GradientDrawable(Orientation orientation, int[] colors)
+        {
+            GradientOrientation = orientation;
+            Colors = colors;
+        }
+
+        public Orientation GradientOrientation { get; set; }
+        public int[] Colors { get; private set; }
+        public float CornerRadius { get; private set; }
+        public Color StrokeColor { get; private set; }
+        public int StrokeWidth { get; private set; }
+
+        public void SetColor(int argb) => Colors = new[] { argb };
+        public void SetColors(int[] colors) => Colors = colors;
+        public void SetCornerRadius(float radius) => CornerRadius = radius;
+        public void SetCornerRadii(float[] radii)
+        {
+        }
+
+        public void SetStroke(int width, Color color)
+        {
+            StrokeWidth = width;
+            StrokeColor = color;
+        }
+
+        public void SetShape(ShapeType shape)
+        {
+        }
+
+        public enum Orientation
+        {
+            TopBottom,
+            TrBl,
+            RightLeft,
+            BrTl,
+            BottomTop,
+            BlTr,
+            LeftRight,
+            TlBr
+        }
+    }
+
+    public enum ShapeType
+    {
+        Rectangle = 0,
+        Oval = 1,
+        Line = 2,
+        Ring = 3
     }
 
     public class ScaleDrawable : Drawable
     {
-        public ScaleDrawable(Drawable drawable, Android.Views.GravityFlags gravity, float scaleWidth, float scaleHeight)
+        public ScaleDrawable(Drawable drawable, GravityFlags gravity, float scaleWidth, float scaleHeight)
         {
             Drawable = drawable;
         }
 
         public Drawable Drawable { get; }
+    }
+
+    public class StateListDrawable : Drawable
+    {
+        public void AddState(int[] stateSet, Drawable drawable)
+        {
+        }
+    }
+}
+
+namespace Android.Content.Res
+{
+    public class ColorStateList : Java.Lang.Object
+    {
+        public ColorStateList(int[][] states, int[] colors)
+        {
+            DefaultColor = new Android.Graphics.Color(colors.Length > 0 ? colors[colors.Length - 1] : 0);
+        }
+
+        public Android.Graphics.Color DefaultColor { get; private set; }
+
+        public static ColorStateList ValueOf(Android.Graphics.Color color) => new ColorStateList(new int[0][], new[] { (int)color });
     }
 }
 

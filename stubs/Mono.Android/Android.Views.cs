@@ -1,29 +1,121 @@
-// Stand-in for Mono.Android's Android.Views and Android.Widget types: views that keep their state and raise their events; no drawing.
+// Stand-in for Mono.Android's Android.Views types: views that keep their state and raise their events, view groups,
+// the layout inflater that builds views from the app's layout resources, windows, keys, menus and animations. No drawing.
 using System;
+using System.Collections.Generic;
+using System.Linq;
 using Android.Animation;
 using Android.Content;
 using Android.Content.Res;
+using Android.Graphics;
 using Android.Graphics.Drawables;
+using Android.OS;
+using Android.Runtime;
+using Android.Util;
+using AndroidDevice;
 
 namespace Android.Views
 {
+    public enum ViewStates
+    {
+        Visible = 0,
+        Invisible = 4,
+        Gone = 8
+    }
+
+    public interface IViewParent : IJavaObject
+    {
+    }
+
+    public interface IViewManager : IJavaObject
+    {
+        void AddView(View view, ViewGroup.LayoutParams @params);
+        void RemoveView(View view);
+    }
+
     public class View : Java.Lang.Object
     {
-        public View(Context context)
+        readonly Dictionary<int, Java.Lang.Object> keyedTags = new Dictionary<int, Java.Lang.Object>();
+        IOnClickListener clickListener;
+        IOnTouchListener touchListener;
+        ViewTreeObserver treeObserver;
+
+        public View(Context context) : this(context, null)
         {
-            Context = context;
         }
 
-        public Context Context { get; }
-        public Resources Resources => Context.Resources;
+        public View(Context context, IAttributeSet attrs) : this(context, attrs, 0)
+        {
+        }
+
+        public View(Context context, IAttributeSet attrs, int defStyleAttr)
+        {
+            Context = context;
+            if (attrs is LayoutAttributes layout)
+            {
+                Id = layout.Id;
+                Visibility = layout.Visibility;
+                Enabled = layout.Enabled;
+            }
+        }
+
+        protected View(IntPtr handle, JniHandleOwnership transfer) : base(handle, transfer)
+        {
+        }
+
+        public Context Context { get; private set; }
+        public Resources Resources => Context?.Resources ?? Resources.System;
+        public virtual int Id { get; set; } = -1;
+        public virtual ViewStates Visibility { get; set; }
+        public virtual bool Enabled { get; set; } = true;
+        public Java.Lang.Object Tag { get; set; }
+        public IViewParent Parent { get; internal set; }
+        public View RootView => Parent is View parent ? parent.RootView : this;
+        public ViewGroup.LayoutParams LayoutParameters { get; set; }
+        public Drawable Background { get; set; }
         public float Elevation { get; set; }
+        public float Alpha { get; set; } = 1f;
+        public float TranslationX { get; set; }
+        public float TranslationY { get; set; }
+        public float ScaleX { get; set; } = 1f;
+        public float ScaleY { get; set; } = 1f;
+        public float Rotation { get; set; }
         public StateListAnimator StateListAnimator { get; set; }
+        public bool Clickable { get; set; }
+        public bool LongClickable { get; set; }
+        public bool Focusable { get; set; }
+        public bool FocusableInTouchMode { get; set; }
+        public bool Selected { get; set; }
+        public bool Activated { get; set; }
+        public virtual bool IsFocused => Window?.CurrentFocus == this;
+        public bool HasFocus => IsFocused;
+        public bool IsShown => Visibility == ViewStates.Visible && (Parent is View parent ? parent.IsShown : Parent != null || Window != null);
+        public int Width => 0;
+        public int Height => 0;
+        public int MeasuredWidth => 0;
+        public int MeasuredHeight => 0;
+        public int Left => 0;
+        public int Top => 0;
         public int PaddingLeft { get; private set; }
         public int PaddingTop { get; private set; }
         public int PaddingRight { get; private set; }
         public int PaddingBottom { get; private set; }
+        public int MinimumHeight { get; set; }
+        public Android.OS.IBinder WindowToken => null;
+        public ViewTreeObserver ViewTreeObserver => treeObserver ??= new ViewTreeObserver(this);
+        internal Window Window { get; set; }
+        internal Window OwnerWindow => Window ?? (Parent as View)?.OwnerWindow;
 
+        public event EventHandler Click;
+        public event EventHandler<LongClickEventArgs> LongClick;
         public event EventHandler<TouchEventArgs> Touch;
+        public event EventHandler<FocusChangeEventArgs> FocusChange;
+        public event EventHandler<KeyEventArgs> KeyPress;
+
+        public Java.Lang.Object GetTag(int key) => keyedTags.TryGetValue(key, out var value) ? value : null;
+        public void SetTag(int key, Java.Lang.Object tag) => keyedTags[key] = tag;
+
+        public void SetOnClickListener(IOnClickListener listener) => clickListener = listener;
+        public void SetOnTouchListener(IOnTouchListener listener) => touchListener = listener;
 
         public void SetPadding(int left, int top, int right, int bottom)
         {
@@ -33,16 +125,173 @@ namespace Android.Views
             PaddingBottom = bottom;
         }
 
-        // Hands a touch to the view's Touch handlers; true when one handled it.
-        public virtual bool DispatchTouchEvent(MotionEvent e)
+        public void SetBackgroundColor(Color color) => Background = new ColorDrawable(color);
+        public void SetBackgroundResource(int resid) => Background = Resources.GetDrawable(resid);
+        public void SetBackgroundDrawable(Drawable background) => Background = background;
+        public void SetMinimumHeight(int minHeight) => MinimumHeight = minHeight;
+        public void SetLayerType(LayerType layerType, Paint paint)
         {
-            if (Touch == null)
+        }
+
+        // A tap: what the user's finger does, as Android turns it into a click.
+        public virtual bool PerformClick()
+        {
+            if (!Enabled)
             {
                 return false;
             }
-            var args = new TouchEventArgs(true, e);
-            Touch(this, args);
+            var handled = clickListener != null || Click != null;
+            clickListener?.OnClick(this);
+            Click?.Invoke(this, EventArgs.Empty);
+            return handled;
+        }
+
+        public bool CallOnClick() => PerformClick();
+
+        public virtual bool PerformLongClick()
+        {
+            if (!Enabled || LongClick == null)
+            {
+                return false;
+            }
+            var args = new LongClickEventArgs(true);
+            LongClick(this, args);
             return args.Handled;
+        }
+
+        // Hands a touch to the view's touch handlers; true when one handled it.
+        public virtual bool DispatchTouchEvent(MotionEvent e)
+        {
+            if (touchListener != null && touchListener.OnTouch(this, e))
+            {
+                return true;
+            }
+            if (Touch != null)
+            {
+                var args = new TouchEventArgs(true, e);
+                Touch(this, args);
+                if (args.Handled)
+                {
+                    return true;
+                }
+            }
+            return OnTouchEvent(e);
+        }
+
+        public virtual bool OnTouchEvent(MotionEvent e) => false;
+
+        internal bool DispatchKey(KeyEvent e)
+        {
+            if (KeyPress == null)
+            {
+                return false;
+            }
+            var args = new KeyEventArgs(true, e.KeyCode, e);
+            KeyPress(this, args);
+            return args.Handled;
+        }
+
+        public View FindViewById(int id) => FindViewTraversal(id);
+        public T FindViewById<T>(int id) where T : View => (T)FindViewTraversal(id);
+
+        protected internal virtual View FindViewTraversal(int id) => id == Id ? this : null;
+
+        public View FindViewWithTag(Java.Lang.Object tag) => Descendants().FirstOrDefault(v => Equals(v.Tag, tag));
+
+        internal virtual IEnumerable<View> Descendants()
+        {
+            yield return this;
+        }
+
+        public bool RequestFocus()
+        {
+            var window = OwnerWindow;
+            if (window == null || !Enabled || Visibility != ViewStates.Visible)
+            {
+                return false;
+            }
+            window.Focus(this);
+            return true;
+        }
+
+        public void ClearFocus() => OwnerWindow?.Focus(null);
+
+        internal void RaiseFocusChange(bool hasFocus) => FocusChange?.Invoke(this, new FocusChangeEventArgs(hasFocus));
+
+        public bool Post(Action action)
+        {
+            Looper.MainLooper.Post(action);
+            return true;
+        }
+
+        public bool PostDelayed(Action action, long delayMillis)
+        {
+            Looper.MainLooper.Post(action, delayMillis);
+            return true;
+        }
+
+        public bool Post(Java.Lang.IRunnable action) => Post(action.Run);
+
+        public void Invalidate()
+        {
+        }
+
+        public void RequestLayout()
+        {
+        }
+
+        public void Measure(int widthMeasureSpec, int heightMeasureSpec)
+        {
+        }
+
+        // Animations end at once: nothing is drawn.
+        public void StartAnimation(Android.Views.Animations.Animation animation) => animation?.Run(this);
+        public void ClearAnimation()
+        {
+        }
+
+        public ViewPropertyAnimator Animate() => new ViewPropertyAnimator(this);
+
+        protected virtual void OnDraw(Canvas canvas)
+        {
+        }
+
+        protected virtual void OnMeasure(int widthMeasureSpec, int heightMeasureSpec)
+        {
+        }
+
+        protected virtual void OnLayout(bool changed, int left, int top, int right, int bottom)
+        {
+        }
+
+        protected virtual void OnSizeChanged(int w, int h, int oldw, int oldh)
+        {
+        }
+
+        protected virtual void OnFinishInflate()
+        {
+        }
+
+        internal void FinishInflate() => OnFinishInflate();
+
+        public interface IOnClickListener : IJavaObject
+        {
+            void OnClick(View v);
+        }
+
+        public interface IOnTouchListener : IJavaObject
+        {
+            bool OnTouch(View v, MotionEvent e);
+        }
+
+        public class LongClickEventArgs : EventArgs
+        {
+            public LongClickEventArgs(bool handled)
+            {
+                Handled = handled;
+            }
+
+            public bool Handled { get; set; }
         }
 
         public class TouchEventArgs : EventArgs
@@ -56,26 +305,463 @@ namespace Android.Views
             public bool Handled { get; set; }
             public MotionEvent Event { get; }
         }
+
+        public class FocusChangeEventArgs : EventArgs
+        {
+            public FocusChangeEventArgs(bool hasFocus)
+            {
+                HasFocus = hasFocus;
+            }
+
+            public bool HasFocus { get; }
+        }
+
+        public class KeyEventArgs : EventArgs
+        {
+            public KeyEventArgs(bool handled, Keycode keyCode, KeyEvent e)
+            {
+                Handled = handled;
+                KeyCode = keyCode;
+                Event = e;
+            }
+
+            public bool Handled { get; set; }
+            public Keycode KeyCode { get; }
+            public KeyEvent Event { get; }
+        }
+
+        public static class MeasureSpec
+        {
+            public static int MakeMeasureSpec(int size, MeasureSpecMode mode) => size;
+        }
     }
 
-    public class ViewGroup : View
+    public enum MeasureSpecMode
     {
+        Unspecified = 0,
+        Exactly = 0x40000000,
+        AtMost = unchecked((int)0x80000000)
+    }
+
+    public enum LayerType
+    {
+        None = 0,
+        Software = 1,
+        Hardware = 2
+    }
+
+    public class ViewGroup : View, IViewParent, IViewManager
+    {
+        readonly List<View> children = new List<View>();
+
         public ViewGroup(Context context) : base(context)
         {
         }
+
+        public ViewGroup(Context context, IAttributeSet attrs) : base(context, attrs)
+        {
+        }
+
+        public ViewGroup(Context context, IAttributeSet attrs, int defStyleAttr) : base(context, attrs, defStyleAttr)
+        {
+        }
+
+        protected ViewGroup(IntPtr handle, JniHandleOwnership transfer) : base(handle, transfer)
+        {
+        }
+
+        public int ChildCount => children.Count;
+        public DescendantFocusability DescendantFocusability { get; set; }
+        public View GetChildAt(int index) => index >= 0 && index < children.Count ? children[index] : null;
+        public int IndexOfChild(View child) => children.IndexOf(child);
+
+        public virtual void AddView(View child) => AddView(child, -1, child.LayoutParameters);
+        public virtual void AddView(View child, int index) => AddView(child, index, child.LayoutParameters);
+        public virtual void AddView(View child, LayoutParams @params) => AddView(child, -1, @params);
+        public virtual void AddView(View child, int width, int height) => AddView(child, -1, new LayoutParams(width, height));
+
+        public virtual void AddView(View child, int index, LayoutParams @params)
+        {
+            if (child.Parent != null)
+            {
+                throw new Java.Lang.IllegalStateException("The specified child already has a parent. You must call removeView() on the child's parent first.");
+            }
+            child.LayoutParameters = @params ?? child.LayoutParameters;
+            child.Parent = this;
+            children.Insert(index < 0 || index > children.Count ? children.Count : index, child);
+        }
+
+        public virtual void RemoveView(View view)
+        {
+            if (children.Remove(view))
+            {
+                view.Parent = null;
+            }
+        }
+
+        public virtual void RemoveViewAt(int index) => RemoveView(children[index]);
+
+        public virtual void RemoveAllViews()
+        {
+            foreach (var child in children.ToList())
+            {
+                RemoveView(child);
+            }
+        }
+
+        public void RemoveAllViewsInLayout() => RemoveAllViews();
+
+        public virtual bool OnInterceptTouchEvent(MotionEvent ev) => false;
+
+        public override bool DispatchTouchEvent(MotionEvent e)
+        {
+            OnInterceptTouchEvent(e);
+            return base.DispatchTouchEvent(e);
+        }
+
+        protected internal override View FindViewTraversal(int id)
+        {
+            if (id == Id)
+            {
+                return this;
+            }
+            foreach (var child in children.ToList())
+            {
+                var found = child.FindViewTraversal(id);
+                if (found != null)
+                {
+                    return found;
+                }
+            }
+            return null;
+        }
+
+        internal override IEnumerable<View> Descendants() => new[] { (View)this }.Concat(children.ToList().SelectMany(c => c.Descendants()));
+
+        // The views a person sees in this group, in order (lists give their rows here).
+        internal virtual IEnumerable<View> Shown => children.ToList();
+
+        public class LayoutParams : Java.Lang.Object
+        {
+            public const int FillParent = -1;
+            public const int MatchParent = -1;
+            public const int WrapContent = -2;
+
+            public LayoutParams(int width, int height)
+            {
+                Width = width;
+                Height = height;
+            }
+
+            public LayoutParams(LayoutParams source) : this(source.Width, source.Height)
+            {
+            }
+
+            public int Width { get; set; }
+            public int Height { get; set; }
+        }
+
+        public class MarginLayoutParams : LayoutParams
+        {
+            public MarginLayoutParams(int width, int height) : base(width, height)
+            {
+            }
+
+            public MarginLayoutParams(LayoutParams source) : base(source)
+            {
+            }
+
+            public int LeftMargin { get; set; }
+            public int TopMargin { get; set; }
+            public int RightMargin { get; set; }
+            public int BottomMargin { get; set; }
+
+            public void SetMargins(int left, int top, int right, int bottom)
+            {
+                LeftMargin = left;
+                TopMargin = top;
+                RightMargin = right;
+                BottomMargin = bottom;
+            }
+        }
+    }
+
+    public enum DescendantFocusability
+    {
+        BeforeDescendants = 0x20000,
+        AfterDescendants = 0x40000,
+        BlockDescendants = 0x60000
+    }
+
+    public class ViewTreeObserver : Java.Lang.Object
+    {
+        readonly View view;
+
+        internal ViewTreeObserver(View view)
+        {
+            this.view = view;
+        }
+
+        // Android lays views out after the current message; so does the stand-in (with no sizes).
+        public event EventHandler GlobalLayout
+        {
+            add => Looper.MainLooper.Post(() => value?.Invoke(view, EventArgs.Empty));
+            remove { }
+        }
+
+        public bool IsAlive => true;
+    }
+
+    public class ViewPropertyAnimator : Java.Lang.Object
+    {
+        readonly View view;
+
+        internal ViewPropertyAnimator(View view)
+        {
+            this.view = view;
+        }
+
+        public ViewPropertyAnimator Alpha(float value) { view.Alpha = value; return this; }
+        public ViewPropertyAnimator TranslationX(float value) { view.TranslationX = value; return this; }
+        public ViewPropertyAnimator TranslationY(float value) { view.TranslationY = value; return this; }
+        public ViewPropertyAnimator ScaleX(float value) { view.ScaleX = value; return this; }
+        public ViewPropertyAnimator ScaleY(float value) { view.ScaleY = value; return this; }
+        public ViewPropertyAnimator Rotation(float value) { view.Rotation = value; return this; }
+        public ViewPropertyAnimator SetDuration(long duration) => this;
+        public ViewPropertyAnimator SetStartDelay(long delay) => this;
+        public ViewPropertyAnimator WithEndAction(Java.Lang.IRunnable runnable) { view.Post(runnable.Run); return this; }
+        public ViewPropertyAnimator WithEndAction(Action action) { view.Post(action); return this; }
+        public void Start()
+        {
+        }
+    }
+
+    public class ContextThemeWrapper : ContextWrapper
+    {
+        public ContextThemeWrapper()
+        {
+        }
+
+        public ContextThemeWrapper(Context context, int themeResId) : base(context)
+        {
+        }
+
+        protected ContextThemeWrapper(IntPtr handle, JniHandleOwnership transfer) : base(handle, transfer)
+        {
+        }
+
+        public Resources.Theme Theme { get; } = new Resources.Theme();
+
+        public virtual void SetTheme(int resid)
+        {
+        }
+    }
+
+    // Builds views from the app's layout resources (the layout XML embedded in the app assembly).
+    public class LayoutInflater : Java.Lang.Object
+    {
+        LayoutInflater(Context context)
+        {
+            Context = context;
+        }
+
+        public Context Context { get; }
+
+        public static LayoutInflater From(Context context) => new LayoutInflater(context);
+
+        public View Inflate(int resource, ViewGroup root) => Inflate(resource, root, root != null);
+        public View Inflate(int resource, ViewGroup root, bool attachToRoot) => Inflater.Inflate(Context, resource, root, attachToRoot);
+    }
+
+    // A window: the decor view holding the content; each activity and each dialog has one.
+    public class Window : Java.Lang.Object
+    {
+        internal Window(Context context)
+        {
+            Context = context;
+            Decor = new Android.Widget.FrameLayout(context) { Window = this };
+            ContentParent = new Android.Widget.FrameLayout(context) { Id = Android.Resource.Id.Content };
+            Decor.AddView(ContentParent);
+        }
+
+        public Context Context { get; }
+        public View DecorView => Decor;
+        internal Android.Widget.FrameLayout Decor { get; }
+        internal Android.Widget.FrameLayout ContentParent { get; }
+        public View CurrentFocus { get; private set; }
+        public WindowManagerFlags Flags { get; private set; }
+        public SoftInput SoftInputMode { get; private set; }
+        public WindowManagerLayoutParams Attributes { get; set; } = new WindowManagerLayoutParams();
+        public Color StatusBarColor { get; private set; }
+
+        public void SetContentView(View view)
+        {
+            ContentParent.RemoveAllViews();
+            ContentParent.AddView(view);
+        }
+
+        public View FindViewById(int id) => DecorView.FindViewById(id);
+
+        internal void Focus(View view)
+        {
+            var old = CurrentFocus;
+            if (old == view)
+            {
+                return;
+            }
+            CurrentFocus = view;
+            old?.RaiseFocusChange(false);
+            view?.RaiseFocusChange(true);
+        }
+
+        public void AddFlags(WindowManagerFlags flags) => Flags |= flags;
+        public void ClearFlags(WindowManagerFlags flags) => Flags &= ~flags;
+        public void SetFlags(WindowManagerFlags flags, WindowManagerFlags mask) => Flags = (Flags & ~mask) | (flags & mask);
+        public void SetSoftInputMode(SoftInput mode) => SoftInputMode = mode;
+        public void SetStatusBarColor(Color color) => StatusBarColor = color;
+        public void SetBackgroundDrawable(Drawable drawable) => DecorView.Background = drawable;
+        public void SetBackgroundDrawableResource(int resId) => DecorView.Background = Context.Resources.GetDrawable(resId);
+        public void SetLayout(int width, int height)
+        {
+        }
+
+        public void SetGravity(GravityFlags gravity)
+        {
+        }
+
+        public bool RequestFeature(WindowFeatures featureId) => true;
+    }
+
+    public class WindowManagerLayoutParams : ViewGroup.LayoutParams
+    {
+        public WindowManagerLayoutParams() : base(MatchParent, MatchParent)
+        {
+        }
+
+        public GravityFlags Gravity { get; set; }
+        public float DimAmount { get; set; }
+        public int WindowAnimations { get; set; }
+    }
+
+    public interface IWindowManager : IViewManager
+    {
+        Display DefaultDisplay { get; }
+    }
+
+    // A phone screen of 1080 x 1920 pixels.
+    public class Display : Java.Lang.Object
+    {
+        public int Width => 1080;
+        public int Height => 1920;
+
+        public void GetSize(Point outSize)
+        {
+            outSize.X = Width;
+            outSize.Y = Height;
+        }
+
+        public void GetMetrics(DisplayMetrics outMetrics)
+        {
+            outMetrics.WidthPixels = Width;
+            outMetrics.HeightPixels = Height;
+        }
+    }
+
+    [Flags]
+    public enum WindowManagerFlags
+    {
+        KeepScreenOn = 0x80,
+        Fullscreen = 0x400,
+        TranslucentStatus = 0x4000000,
+        DrawsSystemBarBackgrounds = unchecked((int)0x80000000)
+    }
+
+    public enum WindowFeatures
+    {
+        NoTitle = 1,
+        ActionBar = 8
+    }
+
+    [Flags]
+    public enum SoftInput
+    {
+        StateUnspecified = 0,
+        StateUnchanged = 1,
+        StateHidden = 2,
+        StateAlwaysHidden = 3,
+        StateVisible = 4,
+        StateAlwaysVisible = 5,
+        AdjustResize = 0x10,
+        AdjustPan = 0x20,
+        AdjustNothing = 0x30
+    }
+
+    [Flags]
+    public enum GravityFlags
+    {
+        NoGravity = 0,
+        Left = 3,
+        Right = 5,
+        Top = 48,
+        Bottom = 80,
+        CenterVertical = 16,
+        CenterHorizontal = 1,
+        Center = 17,
+        Start = 8388611,
+        End = 8388613
+    }
+
+    public enum Keycode
+    {
+        Unknown = 0,
+        Home = 3,
+        Back = 4,
+        Enter = 66,
+        Del = 67,
+        Menu = 82
+    }
+
+    public enum KeyEventActions
+    {
+        Down = 0,
+        Up = 1
+    }
+
+    public class KeyEvent : Java.Lang.Object
+    {
+        public KeyEvent(KeyEventActions action, Keycode code)
+        {
+            Action = action;
+            KeyCode = code;
+        }
+
+        public KeyEventActions Action { get; }
+        public Keycode KeyCode { get; }
+        public bool IsTracking { get; private set; }
+        public bool IsCanceled => false;
+        public int RepeatCount => 0;
+
+        public void StartTracking() => IsTracking = true;
     }
 
     public class MotionEvent : Java.Lang.Object
     {
-        MotionEvent(MotionEventActions action)
+        MotionEvent(MotionEventActions action, float x, float y)
         {
             Action = action;
+            X = x;
+            Y = y;
         }
 
         public MotionEventActions Action { get; }
+        public MotionEventActions ActionMasked => Action;
+        public float X { get; }
+        public float Y { get; }
+        public float RawX => X;
+        public float RawY => Y;
 
         public static MotionEvent Obtain(long downTime, long eventTime, MotionEventActions action, float x, float y, MetaKeyStates metaState)
-            => new MotionEvent(action);
+            => new MotionEvent(action, x, y);
     }
 
     public enum MotionEventActions
@@ -93,43 +779,174 @@ namespace Android.Views
         None = 0
     }
 
-    [Flags]
-    public enum GravityFlags
+    public interface IMenuItem : IJavaObject
     {
-        NoGravity = 0
+        int ItemId { get; }
+        string TitleFormatted { get; }
+    }
+
+    public interface IMenu : IJavaObject
+    {
+        IMenuItem Add(int groupId, int itemId, int order, string title);
+        IMenuItem FindItem(int id);
+        int Size();
+        void Clear();
+    }
+
+    public class MenuInflater : Java.Lang.Object
+    {
+        internal MenuInflater(Context context)
+        {
+        }
+
+        public void Inflate(int menuRes, IMenu menu)
+        {
+        }
     }
 }
 
-namespace Android.Widget
+namespace Android.Views.InputMethods
 {
-    public class TextView : Android.Views.View
+    public enum ImeAction
     {
-        readonly Drawable[] compoundDrawables = new Drawable[4];
-
-        public TextView(Context context) : base(context)
-        {
-        }
-
-        public string Text { get; set; }
-        public bool IsAllCaps { get; private set; }
-
-        public void SetAllCaps(bool allCaps) => IsAllCaps = allCaps;
-
-        public void SetCompoundDrawables(Drawable left, Drawable top, Drawable right, Drawable bottom)
-        {
-            compoundDrawables[0] = left;
-            compoundDrawables[1] = top;
-            compoundDrawables[2] = right;
-            compoundDrawables[3] = bottom;
-        }
-
-        public Drawable[] GetCompoundDrawables() => (Drawable[])compoundDrawables.Clone();
+        Unspecified = 0,
+        None = 1,
+        Go = 2,
+        Search = 3,
+        Send = 4,
+        Next = 5,
+        Done = 6
     }
 
-    public class Button : TextView
+    [Flags]
+    public enum HideSoftInputFlags
     {
-        public Button(Context context) : base(context)
+        None = 0,
+        ImplicitOnly = 1,
+        NotAlways = 2
+    }
+
+    [Flags]
+    public enum ShowFlags
+    {
+        Implicit = 1,
+        Forced = 2
+    }
+
+    [Flags]
+    public enum ShowSoftInputFlags
+    {
+        None = 0,
+        Implicit = 1,
+        Forced = 2
+    }
+
+    // The stand-in's keyboard is the person's: showing or hiding it changes nothing.
+    public class InputMethodManager : Java.Lang.Object
+    {
+        internal InputMethodManager()
         {
         }
+
+        public bool HideSoftInputFromWindow(Android.OS.IBinder windowToken, HideSoftInputFlags flags) => true;
+        public bool ShowSoftInput(View view, ShowFlags flags) => true;
+        public bool ShowSoftInput(View view, ShowSoftInputFlags flags) => true;
+        public void ToggleSoftInput(ShowFlags showFlags, HideSoftInputFlags hideFlags)
+        {
+        }
+    }
+}
+
+namespace Android.Views.Animations
+{
+    // An animation runs to its end at once: its end state is set and its listeners are told.
+    public class Animation : Java.Lang.Object
+    {
+        public long Duration { get; set; }
+        public bool FillAfter { get; set; }
+        public IInterpolator Interpolator { get; set; }
+
+        public event EventHandler<AnimationStartEventArgs> AnimationStart;
+        public event EventHandler<AnimationEndEventArgs> AnimationEnd;
+
+        public void SetAnimationListener(IAnimationListener listener) => Listener = listener;
+        IAnimationListener Listener { get; set; }
+
+        protected virtual void Apply(View view)
+        {
+        }
+
+        internal void Run(View view)
+        {
+            AnimationStart?.Invoke(this, new AnimationStartEventArgs(this));
+            Listener?.OnAnimationStart(this);
+            Apply(view);
+            view.Post(() =>
+            {
+                AnimationEnd?.Invoke(this, new AnimationEndEventArgs(this));
+                Listener?.OnAnimationEnd(this);
+            });
+        }
+
+        public interface IAnimationListener : IJavaObject
+        {
+            void OnAnimationStart(Animation animation);
+            void OnAnimationEnd(Animation animation);
+            void OnAnimationRepeat(Animation animation);
+        }
+
+        public class AnimationStartEventArgs : EventArgs
+        {
+            public AnimationStartEventArgs(Animation animation)
+            {
+                Animation = animation;
+            }
+
+            public Animation Animation { get; }
+        }
+
+        public class AnimationEndEventArgs : EventArgs
+        {
+            public AnimationEndEventArgs(Animation animation)
+            {
+                Animation = animation;
+            }
+
+            public Animation Animation { get; }
+        }
+    }
+
+    public class AlphaAnimation : Animation
+    {
+        readonly float to;
+
+        public AlphaAnimation(float fromAlpha, float toAlpha)
+        {
+            to = toAlpha;
+        }
+
+        protected override void Apply(View view)
+        {
+            if (FillAfter)
+            {
+                view.Alpha = to;
+            }
+        }
+    }
+
+    public class TranslateAnimation : Animation
+    {
+        public TranslateAnimation(float fromXDelta, float toXDelta, float fromYDelta, float toYDelta)
+        {
+        }
+    }
+
+    public interface IInterpolator : IJavaObject
+    {
+    }
+
+    public static class AnimationUtils
+    {
+        public static Animation LoadAnimation(Context context, int id) => new Animation();
     }
 }

@@ -1,0 +1,203 @@
+// Stand-in for Mono.Android's Android.Net, Android.Database, Android.Locations, Android.Provider and Android.Media types:
+// URIs, the network (always up: the stand-in's requests really go out), the contacts the person added, and locations.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using Android.Runtime;
+
+namespace Android.Net
+{
+    public class Uri : Java.Lang.Object, Android.OS.IParcelable
+    {
+        readonly string text;
+
+        Uri(string text)
+        {
+            this.text = text;
+        }
+
+        public static Uri Parse(string uriString) => new Uri(uriString);
+        public static Uri FromParts(string scheme, string ssp, string fragment) => new Uri(scheme + ":" + ssp + (fragment == null ? "" : "#" + fragment));
+        public static string Encode(string s) => global::System.Uri.EscapeDataString(s ?? "");
+
+        global::System.Uri Parsed => global::System.Uri.TryCreate(text, UriKind.Absolute, out var uri) ? uri : null;
+
+        public string Scheme => text.Contains(':') ? text.Substring(0, text.IndexOf(':')) : null;
+        public string Host => Parsed?.Host;
+        public string Path => Parsed?.AbsolutePath;
+        public string LastPathSegment => Path?.TrimEnd('/').Split('/').LastOrDefault();
+        public IList<string> PathSegments => (Path ?? "").Split('/', StringSplitOptions.RemoveEmptyEntries);
+        public string GetQueryParameter(string key) => System.Web.HttpUtility.ParseQueryString(Parsed?.Query ?? "")[key];
+        public override string ToString() => text;
+    }
+
+    public class ConnectivityManager : Java.Lang.Object
+    {
+        internal ConnectivityManager()
+        {
+        }
+
+        public NetworkInfo ActiveNetworkInfo { get; } = new NetworkInfo();
+    }
+
+    public class NetworkInfo : Java.Lang.Object
+    {
+        public bool IsConnected => true;
+        public bool IsConnectedOrConnecting => true;
+    }
+}
+
+namespace Android.Database
+{
+    public class DataSetObserver : Java.Lang.Object
+    {
+        readonly Action changed;
+
+        public DataSetObserver()
+        {
+        }
+
+        internal DataSetObserver(Action changed)
+        {
+            this.changed = changed;
+        }
+
+        public virtual void OnChanged() => changed?.Invoke();
+        public virtual void OnInvalidated() => changed?.Invoke();
+    }
+
+    public interface ICursor : IJavaObject
+    {
+        int Count { get; }
+        bool MoveToFirst();
+        bool MoveToNext();
+        int GetColumnIndex(string columnName);
+        string GetString(int columnIndex);
+        int GetInt(int columnIndex);
+        void Close();
+    }
+
+    // The device's contacts as the contacts provider returns them: one row per contact with its name, e-mail and phone.
+    internal sealed class ContactsCursor : Java.Lang.Object, ICursor
+    {
+        readonly List<string[]> rows;
+        readonly string[] columns = { "_id", "display_name", "data1", "data4" };
+        int position = -1;
+
+        public ContactsCursor(IEnumerable<(string name, string email, string phone)> contacts, string[] projection)
+        {
+            rows = contacts.Select((c, i) => new[] { (i + 1).ToString(), c.name, c.email, c.phone }).ToList();
+        }
+
+        public int Count => rows.Count;
+        public bool MoveToFirst() => (position = 0) < rows.Count;
+        public bool MoveToNext() => ++position < rows.Count;
+        public int GetColumnIndex(string columnName) => Array.IndexOf(columns, columnName);
+        public string GetString(int columnIndex) => columnIndex < 0 ? null : rows[position][columnIndex];
+        public int GetInt(int columnIndex) => int.TryParse(GetString(columnIndex), out var value) ? value : 0;
+        public void Close()
+        {
+        }
+    }
+}
+
+namespace Android.Provider
+{
+    public static class ContactsContract
+    {
+        public static class Contacts
+        {
+            public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/contacts");
+        }
+
+        public static class CommonDataKinds
+        {
+            public static class Email
+            {
+                public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/data/emails");
+                public const string Address = "data1";
+            }
+
+            public static class Phone
+            {
+                public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/data/phones");
+                public const string Number = "data4";
+            }
+        }
+
+        public static class ContactsColumns
+        {
+            public const string DisplayName = "display_name";
+        }
+    }
+
+    public static class Settings
+    {
+        public const string ActionLocationSourceSettings = "android.settings.LOCATION_SOURCE_SETTINGS";
+        public const string ActionApplicationDetailsSettings = "android.settings.APPLICATION_DETAILS_SETTINGS";
+    }
+}
+
+namespace Android.Locations
+{
+    // A fix of the device's position (the person sets it with "location LAT LON").
+    public class Location : Java.Lang.Object
+    {
+        public Location(string provider)
+        {
+            Provider = provider;
+        }
+
+        public string Provider { get; }
+        public double Latitude { get; set; }
+        public double Longitude { get; set; }
+        public float Accuracy { get; set; }
+
+        public float DistanceTo(Location dest)
+        {
+            var results = new float[1];
+            DistanceBetween(Latitude, Longitude, dest.Latitude, dest.Longitude, results);
+            return results[0];
+        }
+
+        // The great-circle distance in metres.
+        public static void DistanceBetween(double startLatitude, double startLongitude, double endLatitude, double endLongitude, float[] results)
+        {
+            double Rad(double d) => d * Math.PI / 180;
+            var a = Math.Pow(Math.Sin(Rad(endLatitude - startLatitude) / 2), 2) +
+                    Math.Cos(Rad(startLatitude)) * Math.Cos(Rad(endLatitude)) * Math.Pow(Math.Sin(Rad(endLongitude - startLongitude) / 2), 2);
+            results[0] = (float)(6371000 * 2 * Math.Atan2(Math.Sqrt(a), Math.Sqrt(1 - a)));
+        }
+    }
+
+    public class LocationManager : Java.Lang.Object
+    {
+        public const string GpsProvider = "gps";
+        public const string NetworkProvider = "network";
+
+        internal LocationManager()
+        {
+        }
+
+        public bool IsProviderEnabled(string provider) => true;
+
+        public Location GetLastKnownLocation(string provider) => AndroidDevice.Device.Current?.Location is (double lat, double lon)
+            ? new Location(provider) { Latitude = lat, Longitude = lon }
+            : null;
+    }
+}
+
+namespace Android.Media
+{
+    public enum RingtoneType
+    {
+        Ringtone = 1,
+        Notification = 2,
+        Alarm = 4
+    }
+
+    public static class RingtoneManager
+    {
+        public static Android.Net.Uri GetDefaultUri(RingtoneType type) => Android.Net.Uri.Parse("content://settings/system/notification_sound");
+    }
+}
