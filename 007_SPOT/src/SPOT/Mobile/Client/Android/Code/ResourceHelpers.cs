@@ -7,7 +7,6 @@ using Android.Runtime;
 using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using LinearLayout = Android.Widget.LinearLayout;
-using Square.Timesquare;
 using SPOT.AppFramework;
 
 namespace SPOT.Mobile.Client.Android.Code

@@ -8,7 +8,6 @@ using Android.Views;
 using Android.Widget;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.Code.Extension;
-using SPOT.Mobile.Client.Android.Resources;
 using SPOT.Mobile.Client.AppFramework;
 
 namespace SPOT.Mobile.Client.Android.UI.Menu

@@ -13,7 +13,6 @@ using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.UI.OrderDetail.Adapter;
 using SPOT.Mobile.Client.Android.UI.OrderDetail.Model;
-using SPOT.Mobile.Client.Android.UI.Widget.Extension;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;

@@ -10,7 +10,6 @@ using Android.Widget;
 using Java.Lang;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Orders.Model;
-using SPOT.Mobile.Client.Android.UI.ProductsCatalog;
 using SPOT.Mobile.Client.Android.UI.Widget.Adapter;
 using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.UI.Order;

@@ -13,7 +13,6 @@ using Java.Lang;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Orders.Model;
 using SPOT.Mobile.Client.Android.UI.OnMyWay;
-using SPOT.Mobile.Client.Android.UI.ProductsCatalog;
 using SPOT.Mobile.Client.Android.UI.Widget.Adapter;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Common.Enums;

@@ -5,7 +5,6 @@ using Android.Support.V4.App;
 using Android.Support.V7.Widget;
 using Android.Views;
 using Android.Widget;
-using Plugin.Permissions;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using System.Text;

@@ -3,7 +3,6 @@ using Android.OS;
 using Android.Runtime;
 using Android.Widget;
 using SPOT.Mobile.Client.Android.Code;
-using SPOT.Mobile.Client.Android.UI.User;
 using DroidActivity = Android.App.Activity;
 using Android.Content;
 using System;

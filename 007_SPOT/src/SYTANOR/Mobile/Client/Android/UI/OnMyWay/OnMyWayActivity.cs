@@ -4,7 +4,6 @@ using Android.App;
 using Android.Content;
 using Android.OS;
 using SPOT.Mobile.Client.Android.Code;
-using SPOT.Mobile.Client.Android.UI.AppHome;
 using SPOT.Mobile.Client.Android.UI.Home;
 
 namespace SPOT.Mobile.Client.Android.UI.OnMyWay

@@ -7,7 +7,6 @@ using Android.Views;
 using Android.Widget;
 
 using SPOT.Mobile.Client.Android.Code;
-using SPOT.Mobile.Client.Android.UI.General;
 using SPOT.Mobile.Client.AppFramework;
 
 

@@ -49,7 +49,7 @@ namespace SPOT.Mobile.Client.Android.UI.Stores
 		public bool SortStores { get; set; }
 
 		private StoresHelper _storesHelper;
-		private Android.Locations.Location currentLocation;
+		private global::Android.Locations.Location currentLocation;
 		private SelectStoresAdapter storesAdapter;
 		private bool IsAccessMyLocation;
 		private CustomerService _customerService;

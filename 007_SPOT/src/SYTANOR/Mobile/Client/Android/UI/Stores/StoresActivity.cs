@@ -6,11 +6,8 @@ using Android.Views;
 using Android.Widget;
 
 using SPOT.Mobile.Client.Android.Code;
-using SPOT.Mobile.Client.Android.UI.General;
-using SPOT.Mobile.Client.Core.Code;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Java.Lang;
-using Plugin.CurrentActivity;
 using Newtonsoft.Json;
 using SPOT.Mobile.Client.AppFramework;
 

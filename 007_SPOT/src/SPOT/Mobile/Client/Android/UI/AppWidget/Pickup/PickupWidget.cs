@@ -8,8 +8,6 @@ using SPOT.Mobile.Client.Android.UI.LockerDrop;
 using SPOT.Mobile.Client.Android.UI.Login;
 using SPOT.Mobile.Client.Android.UI.OnMyWay;
 using SPOT.Mobile.Client.Android.UI.Route;
-using SPOT.Mobile.Client.Android.UI.Start;
-
 namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
 {
     [BroadcastReceiver(Label = "@string/pickup_widget_name")]

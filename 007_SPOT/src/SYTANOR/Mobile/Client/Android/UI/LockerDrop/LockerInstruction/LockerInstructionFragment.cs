@@ -12,7 +12,6 @@ using SPOT.Mobile.Client.Android.Code.Extension;
 using Color = Android.Graphics.Color;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.Common;
-using ContextConstants = SPOT.Mobile.Client.Android.Code.Constants;
 using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Android.UI.Helper;

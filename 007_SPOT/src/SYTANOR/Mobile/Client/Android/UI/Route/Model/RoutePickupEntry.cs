@@ -1,7 +1,6 @@
 using Android.Content;
 using Android.Widget;
 using Android.Views;
-using SPOT.Mobile.Client.Android.UI.General;
 using SPOT.Mobile.Client.Android.Code;
 
 namespace SPOT.Mobile.Client.Android.UI.Route.Model
