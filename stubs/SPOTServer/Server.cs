@@ -135,7 +135,7 @@ public sealed class Server : IDisposable
 		var o = new JsonObject { ["Version"] = "1.0", ["Failed"] = error != null, ["Message"] = error ?? "" };
 		if (apit) { o["HostName"] = "127.0.0.1"; o["StatusCode"] = error == null ? 200 : 400; }
 		else { o["MessageDetails"] = ""; o["MessageHtml"] = ""; }
-		o["ReturnObject"] = result;
+		if (error == null) o["ReturnObject"] = result;
 		return o.ToJsonString();
 	}
 
@@ -227,7 +227,7 @@ public sealed class Server : IDisposable
 				return new JsonObject { ["EmailAddress"] = S(rc["EmailAddress"]), ["IPAddress"] = S(a["IPAddress"]), ["RememberKey"] = B(a["SendEmail"]) ? null : key, ["SendEmail"] = B(a["SendEmail"]) };
 			case "RememberPasswordFinish":
 				if (!_codes.Remove(S(a["RememberKey"]) ?? "", out var resetId)) throw new Fail("Invalid or expired password reset key");
-				Find("Customers", "CustomerID", resetId)["Password"] = S(a["NewPassword"]);
+				SetPassword(Find("Customers", "CustomerID", resetId), S(a["NewPassword"]));
 				return Ok;
 			case "GenerateMobileLoginCode":
 				var phone = Digits(S(a["PhoneNumber"]));
@@ -275,7 +275,7 @@ public sealed class Server : IDisposable
 			case "ChangePassword":
 				if (S(a["OldPassword"]) != S(c["Password"])) throw new Fail("Invalid user or password");
 				if (string.IsNullOrEmpty(S(a["NewPassword"]))) throw new Fail("A new password is required");
-				c["Password"] = S(a["NewPassword"]);
+				SetPassword(c, S(a["NewPassword"]));
 				return Ok;
 			case "SetPushToken":
 				if (!Same(a["CustomerID"], c["CustomerID"])) throw new Fail("Customer does not match the session");
@@ -350,7 +350,7 @@ public sealed class Server : IDisposable
 			case "CheckPaymentStatus":
 				var card = PrimaryCard(c);
 				var types = new JsonArray(new JsonObject { ["PaymentType"] = "Cash Credit", ["AvailableAmount"] = D(c["CashCreditBalance"]) });
-				if (card != null) types.Add(new JsonObject { ["PaymentType"] = "Credit Card", ["AvailableAmount"] = D(a["Amount"]) });
+				if (card != null) types.Add(new JsonObject { ["PaymentType"] = "Credit Card", ["AvailableAmount"] = Math.Max(0, D(a["Amount"]) - D(c["CashCreditBalance"])) });
 				return new JsonObject { ["AmountWillClear"] = card != null || D(c["CashCreditBalance"]) >= D(a["Amount"]), ["PaymentTypes"] = types };
 			case "PayCustomerOrders": return Pay(c, a);
 			case "GiftCardRedeem":
@@ -394,12 +394,24 @@ public sealed class Server : IDisposable
 		return c;
 	}
 
-	JsonObject LoginResult(JsonObject c, Session s, string userAgent) => new JsonObject
+	// The password fields come from the customer's record; those it lacks are left out (no comment, no expiry, no change needed).
+	JsonObject LoginResult(JsonObject c, Session s, string userAgent)
 	{
-		["CustomerID"] = S(c["CustomerID"]), ["CustomerName"] = S(c["Name"]), ["CustomerStoreID"] = S(c["AccountNodeID"]), ["CustomerStoreName"] = StoreName(c["AccountNodeID"]),
-		["IsAr"] = B(c["IsAR"]), ["IsRoute"] = c["RouteID"] != null, ["PasswordComment"] = "", ["PasswordExpires"] = DateTime.Today.AddYears(1).ToString("s"),
-		["ChangePassword"] = false, ["SessionID"] = s.ID, ["UserAgent"] = userAgent
-	};
+		var o = new JsonObject
+		{
+			["CustomerID"] = S(c["CustomerID"]), ["CustomerName"] = S(c["Name"]), ["CustomerStoreID"] = S(c["AccountNodeID"]), ["CustomerStoreName"] = StoreName(c["AccountNodeID"]),
+			["IsAr"] = B(c["IsAR"]), ["IsRoute"] = c["RouteID"] != null, ["SessionID"] = s.ID, ["UserAgent"] = userAgent
+		};
+		foreach (var k in new[] { "PasswordComment", "PasswordExpires", "ChangePassword" }) if (c[k] != null) o[k] = c[k].DeepClone();
+		return o;
+	}
+
+	// A new password ends the record's call for a change.
+	static void SetPassword(JsonObject c, string password)
+	{
+		c["Password"] = password;
+		foreach (var k in new[] { "PasswordComment", "PasswordExpires", "ChangePassword" }) c.Remove(k);
+	}
 
 	// Signup_VELRENIA (c null) creates the customer, SaveCustomer updates it; card numbers are Luhn-checked, card tokens must be Clearent's.
 	JsonNode SaveCustomer(JsonObject c, JsonObject a)
@@ -421,6 +433,7 @@ public sealed class Server : IDisposable
 		}
 		foreach (var k in CustomerFields) if (a[k] != null) c[k] = a[k].DeepClone();
 		foreach (var k in new[] { "AccountNodeID", "RouteID" }) if (S(a[k]) != null && S(a[k]) != Guid.Empty.ToString()) c[k] = S(a[k]);
+		if (c["RouteID"] != null) c["RouteName"] = S(Find("Routes", "RouteID", S(c["RouteID"]))?["RouteName"]);
 		c["Name"] = $"{S(c["LastName"])}, {S(c["FirstName"])}";
 
 		var cards = c["CreditCards"].AsArray();

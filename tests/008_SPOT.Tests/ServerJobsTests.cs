@@ -30,6 +30,7 @@ namespace SPOT.Mobile.Client.Core.Tests
         private const string JanePassword = "Secret123";
         private static readonly Guid JaneID = new Guid("c0000000-0000-0000-0000-000000000001");
         private static readonly Guid MainStore = new Guid("5a000000-0000-0000-0000-000000000001");
+        private static readonly Guid Lakeside = new Guid("5a000000-0000-0000-0000-000000000002");
         private static readonly Guid NorthRoute = new Guid("70000000-0000-0000-0000-000000000001");
 
         private readonly AppFixture _f;
@@ -77,14 +78,18 @@ namespace SPOT.Mobile.Client.Core.Tests
         }
 
         [Fact]
-        public async Task Password_reminder_and_change()
+        public async Task Password_change_prompt_reminder_and_change()
         {
-            const string john = "john@example.test";
-            await _customers.RememberPasswordRequest(new RememberPasswordModel { EmailAddress = john, ResetFinishURL = "https://reset.test/finish" });
+            const string kim = "kim@example.test";
+            var session = await _customers.Login(kim, "Temp0000");
+            Assert.True(session.ChangePassword);
+            Assert.StartsWith("This password is not secure", session.PasswordComment);
+
+            await _customers.RememberPasswordRequest(new RememberPasswordModel { EmailAddress = kim, ResetFinishURL = "https://reset.test/finish" });
             var key = _server.Outbox.Last().Split("key=").Last();
 
             Assert.True(await _customers.ChangePasswordRequest(new ChangePasswordModel { Guid = key, Password = "NewPass99" }));
-            Assert.Equal("c0000000-0000-0000-0000-000000000002", (await _customers.Login(john, "NewPass99")).CustomerID);
+            Assert.False((await _customers.Login(kim, "NewPass99")).ChangePassword);
         }
 
         [Fact]
@@ -95,15 +100,15 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.NotEqual(Guid.Empty, attempt.SignupAttemptID);
             await _customers.CheckEmail(email);
 
-            var lakeside = new Guid("5a000000-0000-0000-0000-000000000002");
             var model = new SignUpModel();
             model.UserInfo.FirstName = "Nia";
             model.UserInfo.LastName = "New";
             model.UserInfo.Email = email;
             model.UserInfo.Password = "Start123";
             model.UserInfo.Phones.Add(new PhoneModel { Number = "217-555-0444", PhoneType = "Mobile" });
-            model.ServiceSelector.CleaningServiceType = CleaningServiceType.Stores;
-            model.HomeStore.StoreId = lakeside;
+            model.ServiceSelector.CleaningServiceType = CleaningServiceType.PickupAndDelivery;
+            model.RouteStoreID = Lakeside;
+            model.RouteID = NorthRoute;
             model.BillingInfo.PrimaryAddress = new AddressModel { Address1 = "9 Lake Rd", City = "Springfield", State = "IL", Zip = "62704" };
             model.BillingInfo.CardNumber = "4111111111111111";
             model.BillingInfo.CardExpiration = "12/30";
@@ -113,7 +118,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             await _customers.Login(email, "Start123");
             var customer = await Last<GetCustomerReturnObject>(h => _customers.GetCustomer(h, CachePolicy.OnlyActualData));
             Assert.Equal("New, Nia", customer.Name);
-            Assert.Equal(lakeside, customer.AccountNodeID);
+            Assert.Equal(Lakeside, customer.AccountNodeID);
+            Assert.Equal("North Route", customer.RouteName);
             Assert.Equal("Visa *1111", customer.CreditCards.Single().CardInfo);
         }
 
@@ -204,6 +210,7 @@ namespace SPOT.Mobile.Client.Core.Tests
 
             var status = await Last<CustomerPaymentStatus>(h => _customers.CheckPaymentStatus(new CheckPaymentStatusParams { Amount = 18m }, h));
             Assert.True(status.AmountWillClear);
+            Assert.Equal(13m, status.PaymentTypes.Single(t => t.PaymentType == "Credit Card").AvailableAmount);
             var paid = await Last<List<CustomerPaymentData>>(h => _customers.PayCustomerOrders(
                 new PayCustomerOrdersParams { StoreID = ready.SPAccountNodeID, OrderIDList = ready.InvoiceID.ToString(), Amount = 18m, Context = "Delivery", Origin = "M" }, h));
             Assert.Equal(18m, paid.Single().Amount);
@@ -398,6 +405,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             await LoginJane();
             var failed = await Assert.ThrowsAsync<SPOTAPIException>(() => _customers.AddGiftCards(new AddGiftCardModel { Number = "NO-SUCH-CARD" }));
             Assert.Equal("Gift card not found", failed.Message);
+            var noStop = await Assert.ThrowsAsync<SPOTAPIException>(() => _customers.SaveServicePlanCustomer(new ServicePlanStopMultiCustomer { ServicePlanStopID = Guid.NewGuid() }));
+            Assert.Equal("Route stop not found", noStop.Message);
         }
 
         [Fact]
