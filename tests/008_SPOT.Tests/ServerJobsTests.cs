@@ -195,6 +195,26 @@ namespace SPOT.Mobile.Client.Core.Tests
         }
 
         [Fact]
+        public async Task Invoice_cache_by_filter_and_ready_orders_by_service_type()
+        {
+            await LoginJane();
+            var orders = _f.App.Services.Order;
+            Func<CachePolicy, Task<GetInvoiceListReturnObject>> inProcess = policy => Last<GetInvoiceListReturnObject>(h => orders.GetInProcessOrders(h, policy));
+            Func<Task> soldClosed = () => orders.GetOrderByStoresAsync(InvoiceFilterType.SoldClosed, l => { });
+
+            // a filter not read yet comes from the server; a read replaces the entries of its own filter only
+            await soldClosed();
+            Assert.Equal("100201", (await inProcess(CachePolicy.CachedOrActualData)).Single().InvoiceKey);
+            await inProcess(CachePolicy.OnlyActualData);
+            await soldClosed();
+            Assert.Equal("100201", (await inProcess(CachePolicy.OnlyCachedData)).Single().InvoiceKey);
+
+            var lockers = await Last<ReadyOrdersSummaryInfo>(h => orders.GetSummaryInfoForReadyOrdersByStore(Lakeside, InvoiceServiceType.Locker, h, CachePolicy.OnlyActualData));
+            Assert.Equal(3, lockers.TotalPieceCount);
+            Assert.Equal(Lakeside, (await Last<List<Guid>>(h => orders.GetReadyOrdersStoreIds(InvoiceServiceType.Locker, h))).Single());
+        }
+
+        [Fact]
         public async Task Ready_orders_summary_schedule_delivery_pay_and_convert_to_delivery()
         {
             await LoginJane();
@@ -246,14 +266,18 @@ namespace SPOT.Mobile.Client.Core.Tests
         {
             await LoginJane();
             var coupons = _f.App.Services.Coupon;
-            var current = await Last<GetCouponsListReturnObject>(h => coupons.GetCoupons(new GetCouponsArgs(), h));
+            // cache first, as the screens read them; the login has emptied the cache
+            var current = await Last<GetCouponsListReturnObject>(h => coupons.GetCoupons(new GetCouponsArgs(), h, CachePolicy.CachedOrActualData));
             Assert.Contains(current, c => c.Name == "Ten Off");
             Assert.DoesNotContain(current, c => c.Name == "Old Offer" || c.Name == "Shirt Special");
-            var redeemed = await Last<GetRedeemedCouponsListReturnObject>(h => coupons.GetRedeemedCoupons(h));
+            var history = await Last<GetCouponsListReturnObject>(h => coupons.GetCoupons(new GetCouponsArgs { IncludeHistory = true }, h, CachePolicy.CachedOrActualData));
+            Assert.Contains(history, c => c.Name == "Old Offer");
+            Assert.Equal(current.Count, (await Last<GetCouponsListReturnObject>(h => coupons.GetCoupons(new GetCouponsArgs(), h, CachePolicy.OnlyCachedData))).Count);
+            var redeemed = await Last<GetRedeemedCouponsListReturnObject>(h => coupons.GetRedeemedCoupons(h, CachePolicy.CachedOrActualData));
             Assert.Equal("Shirt Special", redeemed.Single().Name);
 
             var id = current.Single(c => c.Name == "Ten Off").ID;
-            var image = await Last<GetCouponImageReturnObject>(h => coupons.GetCouponImage(new GetCouponImageArgs { CouponInstanceID = id }, h));
+            var image = await Last<GetCouponImageReturnObject>(h => coupons.GetCouponImage(new GetCouponImageArgs { CouponInstanceID = id }, h, CachePolicy.CachedOrActualData));
             Assert.StartsWith("iVBORw0KGgo", image.ImageBase64);
         }
 
@@ -299,7 +323,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             var states = await Last<List<StateModel>>(h => _customers.GetStates(h, CachePolicy.OnlyActualData));
             Assert.Contains(states, s => s.Key == "IL" && s.Name == "Illinois");
 
-            var settings = await Last<GetSettingsReturnObject>(h => _customers.GetSettings(h, CachePolicy.OnlyActualData));
+            _f.App.SPOTAPIManager.ClearCache();
+            var settings = await Last<GetSettingsReturnObject>(h => _customers.GetSettings(h, CachePolicy.CachedOrActualData));
             Assert.Equal("Springfield Cleaners", settings.CustomerConnectSettings.General.BrandName);
             Assert.Equal("Free Cleaning", settings.CustomerConnectSettings.General.CustomerReferral.ReferralCoupon);
             Assert.Equal("True", settings.CustomerConnectSettings.CreditCards.EnableTokens);

@@ -197,6 +197,11 @@ namespace SPOT.Mobile.Client.Core.Managers
                 , cachedFunc: () =>
                 {
                     var res = _db.KeyValuePairs.Get<CachedGetSettings_CustomerConnectSettings>(RecordKeys.CustomerConnectSettings);
+                    if (!res.HasValue)
+                    {
+                        return null;
+                    }
+
                     return new GetSettingsReturnObject
                     {
                         CustomerConnectSettings = Mapper.Map<GetSettingsReturnObject_CustomerConnectSettings>(res.Value)
@@ -328,8 +333,8 @@ namespace SPOT.Mobile.Client.Core.Managers
             await this.ExecuteCachedRequest(callback, cachePolicy
                 , cachedFunc: () =>
                 {
-                    var res = _db.CachedGetCoupons.GetAllWithChildren();
-                    if (res == null)
+                    var res = _db.CachedGetCoupons.GetAllWithChildren().Where(c => c.IncludeHistory == args.IncludeHistory).ToList();
+                    if (res.Count == 0)
                     {
                         return null;
                     }
@@ -341,11 +346,13 @@ namespace SPOT.Mobile.Client.Core.Managers
                     var result = await _client.GetCoupons(args) ?? new GetCouponsListReturnObject();
 
                     var cachedResult = Mapper.Map<System.Collections.Generic.List<CachedGetCouponsItem>>(result);
+                    cachedResult.ForEach(c => c.IncludeHistory = args.IncludeHistory);
                     var currentData = _db.CachedGetCoupons.GetAllWithChildren();
 
                     // The new detail-level follows the "show most data" rule - just overwrite/delete as necessary
                     // current data did not follow the rule in all cases, thus need to be vary of duplicate key
                     _db.CachedGetCoupons.ClearAllCachedData();
+                    currentData.Where(c => c.IncludeHistory != args.IncludeHistory).ToList().ForEach(_db.CachedGetCoupons.SaveWithChildren);
 
                     // image caching works as follows
                     // for each new coupon, check if there was a previously cached image with the same ID AND the exact same hash as the image we just received
@@ -378,7 +385,7 @@ namespace SPOT.Mobile.Client.Core.Managers
                 , cachedFunc: () =>
                 {
                     var res = _db.CachedGetRedeemedCoupons.GetAllWithChildren();
-                    if (res == null)
+                    if (res.Count == 0)
                     {
                         return null;
                     }
@@ -428,7 +435,7 @@ namespace SPOT.Mobile.Client.Core.Managers
                     var res = this._db.CachedGetCouponImage.GetCouponImage(args);
                     if (res == null)
                     {
-                        return new GetCouponImageReturnObject();
+                        return null;
                     }
 
                     return Mapper.Map<GetCouponImageReturnObject>(res);
@@ -476,7 +483,7 @@ namespace SPOT.Mobile.Client.Core.Managers
                 , cachedFunc: () =>
                 {
                     var res = _db.KeyValuePairs.Get<System.Collections.Generic.List<CachedGetInvoicesItem>>(RecordKeys.CachedGetInvoices);
-                    if (res.HasValue)
+                    if (res.HasValue && res.Value.Any(x => x.FilterTypeId == args.FilterTypeID))
                     {
                         var eligibleResult = res.Value.Where(x => x.FilterTypeId == args.FilterTypeID).ToList();
                         return Mapper.Map<GetInvoiceListReturnObject>(eligibleResult);
@@ -490,8 +497,7 @@ namespace SPOT.Mobile.Client.Core.Managers
                     
                     var cachedResult = Mapper.Map<System.Collections.Generic.List<CachedGetInvoicesItem>>(result);
                     var existingResult = _db.KeyValuePairs.Get<System.Collections.Generic.List<CachedGetInvoicesItem>>(RecordKeys.CachedGetInvoices);
-                    var cachedFilteredResult = existingResult.HasValue ? existingResult.Value.Where(x => x.FilterTypeId == args.FilterTypeID).ToList() : new System.Collections.Generic.List<CachedGetInvoicesItem>();
-                    var cachedResultOthers = cachedFilteredResult.Where(x => (x.CurrentStatusID != args.FilterTypeID));
+                    var cachedResultOthers = existingResult.HasValue ? existingResult.Value.Where(x => x.FilterTypeId != args.FilterTypeID).ToList() : new System.Collections.Generic.List<CachedGetInvoicesItem>();
 
                     foreach (var item in cachedResult)
                     {

@@ -226,7 +226,7 @@ namespace SPOT.Mobile.Client.Core.Services
 
                     if (serviceType.HasValue)
                     {
-                        invoices = invoices.Where(o => string.Compare(o.ServiceType, serviceType.ToString(), true) == 0).ToArray();
+                        invoices = invoices.Where(o => string.Compare(o.ServiceType, ((char)serviceType.Value).ToString(), true) == 0).ToArray();
                     }
 
                     var storeIds = invoices.Select(x => x.SPAccountNodeID).Where(x => x != Guid.Empty).Distinct().ToList();
@@ -297,7 +297,7 @@ namespace SPOT.Mobile.Client.Core.Services
 
                     if (serviceType.HasValue)
                     {
-                        invoices = invoices.Where(o => string.Compare(o.ServiceType, serviceType.ToString(), true) == 0).ToArray();
+                        invoices = invoices.Where(o => string.Compare(o.ServiceType, ((char)serviceType.Value).ToString(), true) == 0).ToArray();
                     }
 
                     var summaryInfo = new ReadyOrdersSummaryInfo

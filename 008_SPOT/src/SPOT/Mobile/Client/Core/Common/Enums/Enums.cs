@@ -42,13 +42,13 @@ namespace SPOT.Mobile.Client.Core.Common.Enums
     }
 
     /// <summary>
-    /// Compared by name with InvoiceSummary.ServiceType.
+    /// Each value is the wire code of InvoiceSummary.ServiceType ("C", "D", "L").
     /// </summary>
     public enum InvoiceServiceType
     {
-        Counter,
-        Delivery,
-        Locker
+        Counter = 'C',
+        Delivery = 'D',
+        Locker = 'L'
     }
 
     /// <summary>

@@ -12,12 +12,14 @@ namespace SPOT.Mobile.Client.Core.Common.Mappers
 		public SPOTAPICouponsMapper()
         {
 			CreateMap<CustomerCoupon, CachedGetCouponsItem>()
-                .Ignore(x => x._Id);
+                .Ignore(x => x._Id)
+                .Ignore(x => x.IncludeHistory);
 
 			CreateMap<CachedGetCouponsItem, CustomerCoupon>();
 
 			CreateMap<CustomerCoupon, CachedGetRedeemedCouponsItem>()
-				.Ignore(x => x._Id);
+				.Ignore(x => x._Id)
+				.Ignore(x => x.IncludeHistory);
 
 			CreateMap<CachedGetRedeemedCouponsItem, CustomerCoupon>();
 

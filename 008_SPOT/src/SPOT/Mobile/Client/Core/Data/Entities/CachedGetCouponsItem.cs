@@ -20,5 +20,8 @@ namespace SPOT.Mobile.Client.Core.Data.Entities
         public DateTime? AwardedDateTime { get; set; }
         public DateTime? ExpirationDateTime { get; set; }
         public DateTime? RedemptionDateTime { get; set; }
+
+        // the coupons of a GetCoupons read with IncludeHistory, kept apart from those of a read without it
+        public bool IncludeHistory { get; set; }
     }
 }
