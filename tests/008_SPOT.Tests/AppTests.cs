@@ -135,7 +135,9 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Null(db.SessionStorage.GetSessionOrNull());
             Assert.Null(_f.App.Services.Customer.GetCustomerID());
 
-            // the last known location is kept as JSON in its blob column
+            // the last known location is kept as JSON in its blob column, and local storage shows it though read before
+            var storage = _f.App.Services.Storage;
+            storage.GetLocalStorage();
             ((GeolocatorImplementation)CrossGeolocator.Current).Position = new Position(51.5, -0.12);
             GeoLocation current = null;
             await _f.App.Services.Location.GetCurrentLocation(l => current = l);
@@ -144,8 +146,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal(-0.12, stored.Longitude);
             Assert.Contains("51.5", db.LocalStorage.GetOrNull(0).LastKnownLocationBlob);
 
-            var storage = _f.App.Services.Storage;
             var local = storage.GetLocalStorage();
+            Assert.Equal(51.5, local.LastKnownLocation.Latitude);
             local.RememberMe = true;
             local.EmailAddress = "ann@example.com";
             storage.SaveLocalStorage(local);

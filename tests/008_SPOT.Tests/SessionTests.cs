@@ -2,6 +2,7 @@ using System;
 using System.Threading.Tasks;
 using AutoMapper;
 using SPOT.Mobile.Client.AppFramework;
+using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using Xunit;
 
@@ -52,7 +53,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.NotEqual(session.SessionID, renewed.SessionID);
             Assert.True(renewed.IsAuthenticated);
             Assert.Equal(JaneID, renewed.CustomerID);
-            await _f.App.SPOTAPIClient.Ping(Mapper.Map<SPOTAPISessionModel>(renewed));
+            var renewedSession = Mapper.Map<SPOTAPISessionModel>(renewed);
+            await _f.App.SPOTAPIClient.Ping(renewedSession);
 
             // logout forgets the session and the credentials unless "remember me" is set
             var storage = _f.App.Services.Storage;
@@ -62,9 +64,26 @@ namespace SPOT.Mobile.Client.Core.Tests
             local.Password = "Secret123";
             storage.SaveLocalStorage(local);
             await customer.Logout(Guid.Empty);
+            await Assert.ThrowsAsync<SPOTAPIException>(() => _f.App.SPOTAPIClient.Ping(renewedSession));
+            await customer.GetStates(s => { }, CachePolicy.OnlyActualData);
             Assert.False(await customer.IsAuthenticated());
             Assert.Null(sessions.GetSessionOrNull().EmailAddress);
             Assert.False(storage.GetLocalStorage().HasCredentials());
+        }
+
+        [Fact]
+        public async Task A_stale_session_the_server_dropped_is_replaced()
+        {
+            var customer = _f.App.Services.Customer;
+            var session = await customer.Login("jane@example.test", "Secret123");
+            await _f.App.SPOTAPIClient.Logout();
+            var stored = _f.DB.SessionStorage.GetSessionOrNull();
+            stored.Timestamp = DateTime.Now.AddMinutes(-2);
+            _f.DB.SessionStorage.Save(stored);
+
+            Assert.True(await customer.IsAuthenticated());
+            Assert.NotEqual(session.SessionID, _f.DB.SessionStorage.GetSessionOrNull().SessionID);
+            await customer.GetStates(s => { }, CachePolicy.OnlyActualData);
         }
 
         [Fact]

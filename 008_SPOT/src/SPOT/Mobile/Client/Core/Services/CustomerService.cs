@@ -69,8 +69,8 @@ namespace SPOT.Mobile.Client.Core.Services
 				ss.SaveLocalStorage(ls);
 			}
 
-			_client.ClearSessionAndCredentials();
 			await _client.Logout();
+			_client.ClearSessionAndCredentials();
 		}
 
 		public async Task RetrieveServicePlanCustomers(ServicePlanCustomerIDParams args,

@@ -15,27 +15,19 @@ namespace SPOT.Mobile.Client.Core.Services
             _log = log;
         }
 
-        private LocalStorage _localStorage;
-
         public LocalStorage GetLocalStorage()
         {
-            if(_localStorage == null)
-            {
-                _localStorage = _db.LocalStorage.GetOrNull(0);
-            }
-            return _localStorage ?? new LocalStorage();
+            return _db.LocalStorage.GetOrNull(0) ?? new LocalStorage();
         }
 
         public void SaveLocalStorage(LocalStorage storage)
         {
             _db.LocalStorage.Save(storage);
-            _localStorage = null;
         }
 
         public void ClearLocalStorage()
         {
             _db.LocalStorage.ClearAllCachedData();
-            _localStorage = null;
         }
     }
 }

@@ -1,3 +1,4 @@
+using System;
 using System.Threading.Tasks;
 using AutoMapper;
 using SPOT.Mobile.Client.AppFramework;
@@ -22,18 +23,43 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
         }
 
         /// <summary>
-        /// Returns the stored session; with forceNew, or with none stored, makes a new one:
+        /// Returns the stored session; with forceNew, with none stored, or with one the server no longer knows, makes a new one:
         /// a login again with the stored credentials or token, else an anonymous session.
         /// </summary>
-        public Task<SPOTAPISessionModel> GetSession(string osDescription, bool forceNew = false)
+        public async Task<SPOTAPISessionModel> GetSession(string osDescription, bool forceNew = false)
         {
             var stored = _db.SessionStorage.GetSessionOrNull();
-            if (!forceNew && !string.IsNullOrEmpty(stored?.SessionID))
+            if (!forceNew && !string.IsNullOrEmpty(stored?.SessionID) && await IsAlive(stored))
             {
-                return Task.FromResult(Mapper.Map<SPOTAPISessionModel>(stored));
+                return Mapper.Map<SPOTAPISessionModel>(stored);
             }
 
-            return NewSession(stored, osDescription);
+            return await NewSession(stored, osDescription);
+        }
+
+        /// <summary>
+        /// A session not confirmed for a minute (its Timestamp) is pinged: the server drops sessions, on a restart say,
+        /// and then answers "Invalid or expired session".
+        /// </summary>
+        private async Task<bool> IsAlive(SessionStorage stored)
+        {
+            if (stored.Timestamp > DateTime.Now.AddMinutes(-1))
+            {
+                return true;
+            }
+
+            try
+            {
+                await _client.Ping(Mapper.Map<SPOTAPISessionModel>(stored));
+            }
+            catch (SPOTAPIException e) when (e.Message == "Invalid or expired session")
+            {
+                return false;
+            }
+
+            stored.Timestamp = DateTime.Now;
+            _db.SessionStorage.Save(stored);
+            return true;
         }
 
         private async Task<SPOTAPISessionModel> NewSession(SessionStorage stored, string osDescription)
