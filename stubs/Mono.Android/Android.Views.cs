@@ -441,6 +441,11 @@ namespace Android.Views
         // The views a person sees in this group, in order (lists give their rows here).
         internal virtual IEnumerable<View> Shown => children.ToList();
 
+        // Lists show items as rows; a tap on row N is the list's item click (a plain group clicks its Nth child).
+        internal virtual bool RowsAreItems => false;
+
+        internal virtual bool TapRow(int position) => GetChildAt(position)?.PerformClick() ?? false;
+
         public class LayoutParams : Java.Lang.Object
         {
             public const int FillParent = -1;

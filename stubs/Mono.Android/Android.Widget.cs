@@ -995,6 +995,10 @@ namespace Android.Widget
 
         internal virtual View MakeRow(IAdapter adapter, int position, View convertView) => adapter.GetView(position, convertView, this);
 
+        internal override bool RowsAreItems => true;
+
+        internal override bool TapRow(int position) => position >= 0 && position < Count && PerformItemClick(position);
+
         internal override IEnumerable<View> Shown
         {
             get
@@ -1204,6 +1208,19 @@ namespace Android.Widget
         public void SetSelection(int position, bool animate) => SetSelection(position);
 
         internal override View MakeRow(IAdapter adapter, int position, View convertView) => ((ISpinnerAdapter)adapter).GetDropDownView(position, convertView, this);
+
+        // A spinner shows only its selected row; a tap on row N selects it.
+        internal override IEnumerable<View> Shown => base.Shown.Skip(SelectedItemPosition).Take(SelectedItemPosition < 0 ? 0 : 1).ToList();
+
+        internal override bool TapRow(int position)
+        {
+            if (position < 0 || position >= Count)
+            {
+                return false;
+            }
+            SetSelection(position);
+            return true;
+        }
     }
 
     // Typing asks the adapter's filter for suggestions; the drop-down shows them as rows the person can tap.
