@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Text.Json.Nodes;
 using System.Threading.Tasks;
 using SPOT.App.Core;
 using SPOT.App.Views;
@@ -125,28 +126,38 @@ namespace SPOT.App.Tests
         }
 
         [Fact]
-        public async Task Wholesale_CommitsTheInvoiceToTheChosenWholesaler()
+        public async Task Wholesale_CommitsTheInvoiceToTheChosenWholesaler_WarningWhenItWasRackedTwice()
         {
             using var host = await AppHost.StartAsync();
+            host.Invoice("100202")["History"] = JsonNode.Parse("[{\"InternalStatusID\":129},{\"InternalStatusID\":129}]");
             await host.LoginToMenuAsync();
             var page = await OpenStepAsync(host, "To Wholesale", "Valley Wholesale");
 
             await ManualEntryAsync(host, page, "100202");
+            await host.Answer("WARNING - ALREADY SCANNED", "Close");
             await AcceptedAsync(host);
             var scanned = SPOTApp.CurrentSession.Single();
             Assert.Equal(("Wholesale", "Valley Wholesale"), (scanned.ProcessingStep, scanned.ProcessingStepSpecifier));
             Assert.Equal("To Wholesale", (string)host.Invoice("100202")["ProductionStatusName"]);
         }
 
+        /// <summary>Starts the page's camera and shows it a barcode.</summary>
+        static async Task ScanAsync(ScanPage page, string barcode)
+        {
+            ((IButtonController)page.FindByName<Button>("ScanButton")).SendClicked();
+            var camera = AppHost.All<ZXingScannerView>(page).Single();
+            await AppHost.Until(() => camera.OnBarcodeSeen(new ZXing.Result(barcode, null, null, ZXing.BarcodeFormat.CODE_128)));
+        }
+
         [Fact]
-        public async Task Route_CommitsTheInvoiceOnTheChosenRoute()
+        public async Task Route_CommitsTheScannedInvoiceOfTheStoreOnTheChosenRoute()
         {
             using var host = await AppHost.StartAsync();
             var route = host.Server.Data["Routes"].AsArray().First(r => (string)r["RouteStoreID"] == "5a000000-0000-0000-0000-000000000001");
             await host.LoginToMenuAsync();
             var page = await OpenStepAsync(host, "Delivery", (string)route["RouteName"]);
 
-            await ManualEntryAsync(host, page, "100202");
+            await ScanAsync(page, ".MAIN100202");
             await AcceptedAsync(host);
             Assert.Equal((string)route["RouteID"], (string)host.Invoice("100202")["RouteID"]);
         }
@@ -160,6 +171,10 @@ namespace SPOT.App.Tests
 
             Assert.Equal("Lakeside", SPOTApp.CurrentStore.Name);
             Assert.Equal(SPOTApp.CurrentStore.InstanceID, SPOTApp.SessionAutoRenewSPAccountNodeID);
+            await ScanAsync(page, ".MAIN100202");
+            Assert.Equal("Invoice does not belong to current store", await host.Popup("Scan Error"));
+            await host.Answer("Scan Error", "Continue");
+            Assert.Empty(SPOTApp.CurrentSession);
             Assert.True(page.SendBackButtonPressed());
             await AppHost.Until(() => !(host.Top is ScanPage));
             Assert.Equal("Main Street", SPOTApp.CurrentStore.Name);

@@ -341,7 +341,7 @@ namespace SPOT.App.Views.Scan
                     {
                         // This is a hard site specification, we are using a hard-defined site.
                         invoice = data.Substring(5);
-                        mnemonic = data.Substring(0, 5);
+                        mnemonic = data.Substring(1, 4);
                     }
                     else if (InvoicePatterns.Last().IsMatch(data))
                     {
@@ -488,7 +488,7 @@ namespace SPOT.App.Views.Scan
             switch (locationType)
             {
                 case "Route":
-                case "Account Node(Specify)":
+                case "Account Node (Specify)":
                 case "Originating Account Node (Site)":
                     if (!string.IsNullOrEmpty(mnemonic))
                     {
