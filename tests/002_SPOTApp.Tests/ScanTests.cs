@@ -98,6 +98,21 @@ namespace SPOT.App.Tests
         }
 
         [Fact]
+        public async Task Rack_ModeList_ShowsEachMode_AndATapSelectsIt()
+        {
+            using var host = await AppHost.StartAsync();
+            await host.LoginToMenuAsync();
+            await host.Select("Rack Orders");
+            await AppHost.Until(() => host.Top is ScanPage);
+            var page = (ScanPage)host.Top;
+            var rows = ((ITemplatedItemsView<Cell>)page.FindByName<ListView>("ItemsListView")).TemplatedItems.Select(c => ((ViewCell)c).View).ToList();
+
+            Assert.Equal(new[] { "Manual Scan", "Auto Scan", "Auto Preset" }, rows.Select(r => AppHost.All<Label>(r).First().Text));
+            await AppHost.Tap(rows[1]);
+            Assert.Equal((ScanMode.RackAutoScan, "Auto Scan"), (page.ScanMode, page.FindByName<Label>("HeaderLabel").Text));
+        }
+
+        [Fact]
         public async Task ProcessStep_ManualEntry_Commits_AndAskedForThePriceLaterItems_ValidatesThePrices()
         {
             using var host = await AppHost.StartAsync();

@@ -159,6 +159,7 @@ namespace SPOT.App.Views.Scan
             });
 
             vm = new ScanPageViewModel();
+            vm.SelectModeCommand = new Command(mode => ItemsListView.SelectedItem = mode);
             vm.PropertyChanged += Vm_PropertyChanged;
 
             BindingContext = vm;

@@ -22,6 +22,7 @@ namespace SPOT.App.Views.Scan
 
 
         public ObservableCollection<ItemTitleAndDescription> Items { get; set; }
+        public Command SelectModeCommand { get; set; }
         public ScanPageViewModel()
         {
             Title = "Rack Packaged Orders";

@@ -1,7 +1,0 @@
-namespace SPOT.App.Models
-{
-    public class SPOTMode
-    {
-        public string Name { get; set; }
-    }
-}
