@@ -114,6 +114,7 @@ namespace SPOT.App.Core
             try
             {
                 SPOTDBContext.Database.ExecuteSqlRaw(sql);
+                SPOTDBContext.ChangeTracker.Clear();
                 return new DBResult() { Status = DBResultStatus.OK };
             }
             catch (Exception ex)
@@ -134,6 +135,7 @@ namespace SPOT.App.Core
                 try
                 {
                     SPOTDBContext.Database.ExecuteSqlRaw("DELETE FROM KeyValuePair WHERE Key={0}", key);
+                    SPOTDBContext.ChangeTracker.Clear();
                     return new DBResult() { Status = DBResultStatus.OK };
                 }
                 catch (Exception ex)

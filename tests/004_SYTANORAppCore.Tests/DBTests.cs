@@ -33,6 +33,20 @@ namespace SPOT.App.Core.Tests
         }
 
         [Fact]
+        public async Task Values_SavedAgainAfterAClear_AreKept()
+        {
+            var db = NewDB();
+            await db.SetValueAsync("LastRunDate", "one");
+            db.ClearValue("LastRunDate");
+            await db.SetValueAsync("LastRunDate", "two");
+            Assert.Equal(DBResultStatus.OK, (await db.SetValueAsync("LastRunDate", "three")).Status);
+            db.ClearAllValues();
+            await db.SetValueAsync("LastRunDate", "four");
+            Assert.Equal(DBResultStatus.OK, (await db.SetValueAsync("LastRunDate", "five")).Status);
+            Assert.Equal("five", db.GetValue("LastRunDate").Result);
+        }
+
+        [Fact]
         public async Task ErrorPaths_GiveTheErrorStatus()
         {
             var db = NewDB();
