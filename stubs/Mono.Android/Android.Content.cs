@@ -37,8 +37,8 @@ namespace Android.Content
             return dir;
         }
 
-        // Nobody grants a permission on the stand-in.
-        public virtual Permission CheckSelfPermission(string permission) => Permission.Denied;
+        // The stand-in device's user has granted every permission.
+        public virtual Permission CheckSelfPermission(string permission) => Permission.Granted;
     }
 
     public enum FileCreationMode

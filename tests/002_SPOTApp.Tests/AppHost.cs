@@ -38,8 +38,8 @@ namespace SPOT.App.Tests
             FormsPlatform.Platform.Init();
         }
 
-        /// <summary>Starts a fresh server and a fresh install of the app, as far as its login page.</summary>
-        public static async Task<AppHost> StartAsync()
+        /// <summary>Starts a fresh server and a fresh install of the app (on the Forms platform stand-in, or through the given launch), as far as its login page.</summary>
+        public static async Task<AppHost> StartAsync(Func<App> launch = null)
         {
             var dir = Path.Combine(Path.GetTempPath(), "spotapp-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
@@ -62,8 +62,10 @@ namespace SPOT.App.Tests
             await PopupNavigation.Instance.PopAllAsync(false);
             Plugin.Media.MediaImplementation.Camera = () => new MemoryStream(new byte[] { 0x89, 0x50, 0x4E, 0x47 });
 
-            host.App = new App();
-            FormsPlatform.Platform.LoadApplication(host.App);
+            if (launch != null)
+                host.App = launch();
+            else
+                FormsPlatform.Platform.LoadApplication(host.App = new App());
             await Until(() => host.App.MainPage is LoginPage);
             // The app's build info names 127.0.0.1:5099; this run's server listens on a port of its own.
             SPOTApp.APIT = new APITChannel($"http://127.0.0.1:{port}/");

@@ -1,18 +1,22 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Threading.Tasks;
 using Android.Content;
 using SPOT.App.Android;
 using SPOT.App.Android.Handlers;
 using SPOT.App.Android.Scandit;
+using ScanditBarcodePicker.Android;
+using ScanditBarcodePicker.Android.Recognition;
 using SPOT.App.Core;
+using SPOT.App.Tests;
 using SPOT.App.Views.LoginPage;
+using SPOT.App.Views.Scan;
+using Xamarin.Forms.Platform.Android;
 using Xunit;
 using static SPOT.App.Core.APITChannel;
 
-// The host, the app object and the licence backup are process-wide.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
+// The host, the app object and the licence backup are process-wide: AppHost.cs (002's tests) turns off parallel runs.
 namespace SPOT.App.Android.Tests
 {
     public class HostTests
@@ -43,6 +47,40 @@ namespace SPOT.App.Android.Tests
             Assert.IsType<LoginPage>(Xamarin.Forms.Application.Current.MainPage);
             // The new durable device id was backed up through the handler.
             Assert.Equal(await SPOTApp.SecureStorage.GetAsync(SPOTApp.DeviceIdKey), SPOTApp.LicenseBackupHandler.RetrieveDeviceId());
+        }
+
+        class Seen : IScanSession
+        {
+            public IList<Barcode> NewlyRecognizedCodes { get; } = new List<Barcode>();
+        }
+
+        [Fact]
+        public async Task Scandit_ScansAnInvoiceThenALocationOnTheRackPage_AndCommits()
+        {
+            using var host = await AppHost.StartAsync(() =>
+            {
+                var activity = new MainActivity();
+                activity.PerformCreate(null);
+                activity.PerformStart();
+                return (App)Xamarin.Forms.Application.Current;
+            });
+            SPOTApp.BarcodeScanningProvider = BarcodeScanningProvider.Scandit;
+            await host.LoginToMenuAsync();
+            await host.Select("Rack Orders");
+            await AppHost.Until(() => host.Top is ScanPage);
+            var picker = (BarcodePicker)AppHost.All<NativeViewWrapper>(host.Top).Single().NativeView;
+            async Task Scan(string code)
+            {
+                AppHost.Click(host.Top, "ScanButton");
+                await AppHost.Until(() => picker.IsScanning);
+                ((ScanditHandler)SPOTApp.ScanditHandler).DidScan(new Seen { NewlyRecognizedCodes = { new Barcode { Data = code } } });
+            }
+
+            await Scan(".MAIN100202");
+            await AppHost.Until(() => AppHost.Named<Xamarin.Forms.Label>(host.Top, "InvoiceKeyLabel").Text == "100202");
+            await Scan("57");
+            await AppHost.Until(() => (string)host.Invoice("100202")["RackLocation"] == "0057");
+            SPOTApp.LicenseBackupHandler.SaveDeviceId(null); // the next test's device is a fresh one
         }
 
         [Fact]

@@ -154,7 +154,7 @@ namespace SPOT.App.Android.Scandit
             if(!DeniedCameraAccess)
             {
                 //Handle camera access rights
-                var status = await Xamarin.Essentials.Permissions.CheckStatusAsync<Xamarin.Essentials.Permissions.Camera>();
+                var status = global::Android.App.Application.Context.CheckSelfPermission(global::Android.Manifest.Permission.Camera) == global::Android.Content.PM.Permission.Granted ? Xamarin.Essentials.PermissionStatus.Granted : Xamarin.Essentials.PermissionStatus.Denied;
                 if (status != Xamarin.Essentials.PermissionStatus.Granted)
                 {
                     status = await Xamarin.Essentials.Permissions.RequestAsync<Xamarin.Essentials.Permissions.Camera>();
