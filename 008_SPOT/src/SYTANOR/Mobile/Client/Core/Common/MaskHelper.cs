@@ -95,7 +95,7 @@ namespace SPOT.Mobile.Client.Core.Common
 			return MaskHelper.IsAllNumericMasks(new string[] { mask });
 		}
 
-		public static bool IsAllNumericMasks(string[] masks)
+		public static bool IsAllNumericMasks(this string[] masks)
 		{
 			Regex maskCleaner = new Regex(@"[^\\*\\#\\?]");
 			masks = masks ?? new string[0];
