@@ -100,7 +100,7 @@ namespace SPOT.Mobile.Client.Android.UI.FreeCleaning
                                 return;
 
                             RestoreFromModel();
-                        }, SPOT.Mobile.Client.Core.Services.CachePolicy.Remote);
+                        }, CachePolicy.Remote);
                     }
                     catch (SPOTAPILoginException exc)
                     {

@@ -32,6 +32,7 @@ using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Validators;
 using SPOT.Mobile.Client.Android.UI.LockerDrop;
+using Extensions = SPOT.AppFramework.Extensions;
 
 namespace SPOT.Mobile.Client.Android.UI.Intro
 {

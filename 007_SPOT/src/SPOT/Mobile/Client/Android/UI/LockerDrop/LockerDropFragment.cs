@@ -657,7 +657,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
             {
                 var entries = result ?? new List<LockerBankEntry>();
                 handler(entries);
-            }, Core.Services.CachePolicy.NoCache);
+            }, CachePolicy.NoCache);
         }
     }
 }

@@ -38,7 +38,6 @@ using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder;
 using SPOT.Mobile.Client.Android.UI.OnMyWay;
 using SPOT.Mobile.Client.Core.UI.Profile.Models;
-using CachePolicy = SPOT.Mobile.Client.Core.Services.CachePolicy;
 using Color = Android.Graphics.Color;
 
 namespace SPOT.Mobile.Client.Android.UI.Menu

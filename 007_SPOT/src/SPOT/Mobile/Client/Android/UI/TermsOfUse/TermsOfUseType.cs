@@ -3,6 +3,7 @@ namespace SPOT.Mobile.Client.Android.UI.TermsOfUse
     public enum TermsOfUseType
     {
         SignUp,
+        User = SignUp,
         Delivery
     }
 }

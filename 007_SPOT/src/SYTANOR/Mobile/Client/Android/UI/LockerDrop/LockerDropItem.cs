@@ -7,7 +7,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
     {
         public Guid Id { get; set; }
         public string Name { get; set; }
-        public Address Address { get; set; }
+        public Core.Services.SPOTAPI.Models.Address Address { get; set; }
         public GeoLocation Location { get; set; }
         public double? Distance { get; set; }
         public string RouteName { get; set; }
