@@ -341,7 +341,7 @@ namespace SPOT.Mobile.Client.Core.Services
 			}, cachePolicy);
 		}
 
-		public async Task GetSettings(Action<GetSettingsReturnObject> handler, CachePolicy cachePolicy = CachePolicy.CachedAndActualData)
+		public async Task GetSettings(Action<GetSettingsReturnObject> handler = null, CachePolicy cachePolicy = CachePolicy.CachedAndActualData)
 			{
 			var getSettingsResponses = new List<CachedResult<GetSettingsReturnObject>>();
 

@@ -19,6 +19,7 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
     public class GeoLocation
     {
         public static GeoLocation Empty => new GeoLocation();
+        public static bool IsNullOrEmpty(GeoLocation location) => location == null || (location.Latitude == 0 && location.Longitude == 0);
 
         public double Latitude { get; set; }
         public double Longitude { get; set; }
