@@ -362,7 +362,7 @@ namespace SPOT.Mobile.Client.Android.UI.OrderDetail
 	    {
 	        Model.OrderDetail model = new Model.OrderDetail();
 
-	        model.RouteID = invoiceDetailsReturnObject.RouteID;
+	        model.RouteID = invoiceDetailsReturnObject.RouteID?.ToString();
 	        model.InvoiceKey = invoiceDetailsReturnObject.InvoiceKey;
 	        model.SubTotal = invoiceDetailsReturnObject.SubTotal;
 	        model.EnviroTax = invoiceDetailsReturnObject.EnviroTax;
