@@ -3,10 +3,8 @@ using Android.App;
 using Android.OS;
 using SPOT.Mobile.Client.Android.UI.Home;
 using SPOT.Mobile.Client.AppFramework;
-using SPOT.Mobile.Client.AppFramework.Services;
 using SPOT.Mobile.Client.Core;
 using SPOT.Mobile.Client.Core.Services;
-using SPOT.Mobile.Client.Container;
 using Fragment = Android.Support.V4.App.Fragment;
 
 namespace SPOT.Mobile.Client.Android.UI

@@ -8,11 +8,9 @@ using Android.Views;
 using Stream = System.IO.Stream;
 using Path = System.IO.Path;
 using SPOT.Mobile.Client.Android.UI.Home;
-using SPOT.Mobile.Client.AppFramework.Models;
 using SPOT.Mobile.Client.AppFramework;
 using Android.Content;
 using SPOT.Mobile.Client.Core;
-using SPOT.Mobile.Client.Container;
 
 namespace SPOT.Mobile.Client.Android.UI
 {

@@ -17,7 +17,6 @@ using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewPagerIndicator;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
-using SPOT.Mobile.Client.Core.ApplicationMessages;
 using SPOT.Mobile.Client.Core.Data.Entities;
 using Object = Java.Lang.Object;
 using SPOT.Mobile.Client.Android.UI.Franchise;

@@ -22,7 +22,6 @@ using SPOT.Mobile.Client.Android.UI.Route;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
-using SPOT.Mobile.Client.Core.UI.Menu.Models;
 using SPOT.Mobile.Client.Android.Extension;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.Code.Extension;

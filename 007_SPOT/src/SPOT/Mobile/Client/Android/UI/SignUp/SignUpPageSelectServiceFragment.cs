@@ -14,7 +14,6 @@ using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.SignUp.Models;
-using SPOT.Mobile.Client.Core.UI.SignUp.Responses;
 using SPOT.Mobile.Client.Core.UI.SignUp.Validators;
 using System;
 using System.Threading.Tasks;

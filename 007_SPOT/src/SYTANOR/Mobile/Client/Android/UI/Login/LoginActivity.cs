@@ -21,7 +21,6 @@ using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SPOT.Mobile.Client.Core.Services.Extensions;
 using SPOT.Mobile.Client.Core.Data.Entities;
 using SPOT.Mobile.Client.Core.UI.SignUp.Models;
 using SPOT.Mobile.Client.Android.UI.Helper;

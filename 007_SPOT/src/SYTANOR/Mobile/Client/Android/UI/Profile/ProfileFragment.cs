@@ -26,7 +26,6 @@ using SPOT.Mobile.Client.Core;
 using SPOT.Mobile.Client.Core.Common;
 using SPOT.Mobile.Client.Core.Common.Enums;
 using SPOT.Mobile.Client.Core.Common.Extensions;
-using SPOT.Mobile.Client.Core.Common.Extensions.LinqExtensions;
 using SPOT.Mobile.Client.Core.Common.Validation;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;

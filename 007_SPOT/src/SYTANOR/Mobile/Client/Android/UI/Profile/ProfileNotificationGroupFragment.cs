@@ -12,7 +12,6 @@ using Android.Views;
 using Android.Widget;
 using Newtonsoft.Json;
 using SPOT.AppFramework;
-using SPOT.AppFramework.Mobile;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.UI.Profile.Adapter;

@@ -21,7 +21,6 @@ using SPOT.Mobile.Client.Core.Services.SPOTAPI;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.Core.UI.SignUp.Models;
 using SPOT.Mobile.Client.Core.UI.Address.Validators;
-using SPOT.Mobile.Client.Core.UI.AppGlobals;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
 using SPOT.Mobile.Client.Core.UI.Profile.Models;
 using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;

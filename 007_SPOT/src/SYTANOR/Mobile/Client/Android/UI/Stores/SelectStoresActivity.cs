@@ -9,7 +9,6 @@ using SPOT.Mobile.Client.Android.Code;
 using Plugin.CurrentActivity;
 using SPOT.Mobile.Client.Android.UI.General;
 using SPOT.Mobile.Client.Android.UI.Route;
-using SPOT.Mobile.Client.Core.Code;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using SPOT.Mobile.Client.AppFramework;
 using Newtonsoft.Json;

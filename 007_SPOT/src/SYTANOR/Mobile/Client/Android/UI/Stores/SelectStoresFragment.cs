@@ -14,7 +14,6 @@ using Android.Support.V4.Content;
 using Android.Support.V4.App;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
-using SPOT.Mobile.Client.AppFramework.AppSettings.SystemSettingsNode.LocalitySettingsNode;
 using System.Collections.Generic;
 using System.Linq;
 using SPOT.Mobile.Client.Android.Code;

@@ -7,7 +7,6 @@ using Android.Widget;
 
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.General;
-using SPOT.Mobile.Client.Core.Code;
 using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using Java.Lang;
 using Plugin.CurrentActivity;

@@ -12,7 +12,6 @@ using SPOT.Mobile.Client.Android.UI.Profile.Adapter.DragSortAdapter;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
 using SPOT.Mobile.Client.AppFramework;
 using SPOT.Mobile.Client.Android.Code.Extension;
-using SPOT.AppFramework.Core;
 
 namespace SPOT.Mobile.Client.Android.UI.CreditCard.Adapter
 {

@@ -9,10 +9,7 @@ using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.Android.UI.General;
 using SPOT.Mobile.Client.Android.UI.Route.Model;
-using SPOT.Mobile.Client.Core.Code;
-using SPOT.Mobile.Client.Core.Code.Extension;
 using SPOT.Mobile.Client.AppFramework;
-using SPOT.Mobile.Client.Core.Model;
 using Square.TimesSquare;
 
 namespace SPOT.Mobile.Client.Android.UI.Route.Adapter
