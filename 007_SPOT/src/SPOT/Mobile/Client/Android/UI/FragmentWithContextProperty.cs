@@ -11,6 +11,7 @@ using SPOT.Mobile.Client.Android.UI.Home;
 using SPOT.Mobile.Client.AppFramework;
 using Android.Content;
 using SPOT.Mobile.Client.Core;
+
 namespace SPOT.Mobile.Client.Android.UI
 {
     public class FragmentWithContextProperty : AppFragment
