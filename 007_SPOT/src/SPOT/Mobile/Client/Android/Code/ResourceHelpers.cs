@@ -24,19 +24,19 @@ namespace SPOT.Mobile.Client.Android.Code
             tv.SetTextColor(color.Color());
         }
 
-        public static void SetFrameworkLabelAttributes(this TextView tv, StringProperty caption, FontProperty font, ColorProperty color)
+        public static void SetFrameworkLabelAttributes(this TextView label, StringProperty text, FontProperty description, ColorProperty color)
         {
-            tv.Text = caption.Value;
-            tv.SetFont(font.Value.FontName, (float)font.Value.FontSize);
-            tv.SetTextColor(color.Color());
+            label.Text = text.Value;
+            label.SetFont(description.Value.FontName, (float)description.Value.FontSize);
+            label.SetTextColor(color.Color());
         }
 
-        public static void SetFrameworkLabelAttributes(this TextViewBase tv, StringProperty caption,  StringProperty boldPartOfCaption, FontProperty font, ColorProperty color)
+        public static void SetFrameworkLabelAttributes(this TextViewBase label, StringProperty text,  StringProperty boldText, FontProperty description, ColorProperty color)
         {
-            tv.Text = caption.Value;
-            tv.SetBoldPartText(boldPartOfCaption.Value);
-            tv.SetFont(font.Value.FontName, (float)font.Value.FontSize);
-            tv.SetTextColor(color.Color());
+            label.Text = text.Value;
+            label.SetBoldPartText(boldText.Value);
+            label.SetFont(description.Value.FontName, (float)description.Value.FontSize);
+            label.SetTextColor(color.Color());
         }
 
         public static void SetFrameworkLabelAttributes(this TextViewBase tv, StringProperty caption,  FontProperty font, ColorProperty foreColor, ColorProperty backColor)
@@ -84,14 +84,14 @@ namespace SPOT.Mobile.Client.Android.Code
         #region EditWithIcon
 
 
-        public static void SetFrameworkEditWithIconAttributes(this EditWithIcon ev, ImageProperty icon, StringProperty hintCaption, FontProperty font, ColorProperty hintColor
+        public static void SetFrameworkEditWithIconAttributes(this EditWithIcon eni, ImageProperty icon, StringProperty hint, FontProperty description, ColorProperty hintColor
             , ColorProperty textColor)
         {
-            ev.Icon.SetImageBitmap(icon.Bitmap());
-            ev.Hint = hintCaption.Value;
-            ev.SetFont(font.Value.FontName, (float)font.Value.FontSize);
-            ev.SetHintColor(hintColor.Color());
-            ev.SetTextColor(textColor.Color());
+            eni.Icon.SetImageBitmap(icon.Bitmap());
+            eni.Hint = hint.Value;
+            eni.SetFont(description.Value.FontName, (float)description.Value.FontSize);
+            eni.SetHintColor(hintColor.Color());
+            eni.SetTextColor(textColor.Color());
         }
 
         public static void SetFrameworkEditWithIconAttributes(this EditWithIcon ev, StringProperty hintCaption, FontProperty font, ColorProperty hintColor
@@ -103,13 +103,13 @@ namespace SPOT.Mobile.Client.Android.Code
             ev.SetTextColor(textColor.Color());
         }
 
-        public static void SetFrameworkEditWithIconAttributes(this EditText et, StringProperty hintCaption, FontProperty font, ColorProperty hintColor
+        public static void SetFrameworkEditWithIconAttributes(this EditText eni, StringProperty hint, FontProperty description, ColorProperty hintColor
             , ColorProperty textColor)
         {
-            et.Hint = hintCaption.Value;
-            et.SetFont(font.Value.FontName, (float)font.Value.FontSize);
-            et.SetHintTextColor(hintColor.Color());
-            et.SetTextColor(textColor.Color());
+            eni.Hint = hint.Value;
+            eni.SetFont(description.Value.FontName, (float)description.Value.FontSize);
+            eni.SetHintTextColor(hintColor.Color());
+            eni.SetTextColor(textColor.Color());
         }
 
         #endregion
@@ -167,12 +167,12 @@ namespace SPOT.Mobile.Client.Android.Code
             button.Background = GetButtonBackground(backColor, backColor, (float)cornerRadiusFactor.Value);
         }
 
-        public static void SetFrameworkButtonAttributes(this TextView button, StringProperty caption, FontProperty font, ColorProperty foreColor, ColorProperty backColor1, ColorProperty backColor2, DoubleProperty cornerRadiusFactor, bool bordered = false)
+        public static void SetFrameworkButtonAttributes(this TextView btn, StringProperty text, FontProperty bold, ColorProperty primaryForeColor, ColorProperty primaryGradientFromColor, ColorProperty primaryGradientToColor, DoubleProperty cornerRadiusFactor, bool isOutline = false)
         {
-            button.Text = caption.Value;
-            button.SetFont(font.Value.FontName, (float)font.Value.FontSize);
-            button.SetTextColor(foreColor.Color());
-            button.Background = GetButtonBackground(backColor1, backColor2, (float)cornerRadiusFactor.Value, bordered);
+            btn.Text = text.Value;
+            btn.SetFont(bold.Value.FontName, (float)bold.Value.FontSize);
+            btn.SetTextColor(primaryForeColor.Color());
+            btn.Background = GetButtonBackground(primaryGradientFromColor, primaryGradientToColor, (float)cornerRadiusFactor.Value, isOutline);
         }
         public static void SetFrameworkButtonAttributes(this TextView button, FontProperty font, ColorProperty foreColor, ColorProperty backColor1, ColorProperty backColor2, DoubleProperty cornerRadiusFactor)
         {
@@ -197,9 +197,9 @@ namespace SPOT.Mobile.Client.Android.Code
             iv.SetImageBitmap(image.Bitmap());
         }
 
-        public static void SetFrameworkImage(this ImageView iv, ImageProperty image, ColorProperty c)
+        public static void SetFrameworkImage(this ImageView image, ImageProperty path, ColorProperty tintColor)
         {
-            iv.SetImageBitmap(image.BitmapWithTint(c.Color()));
+            image.SetImageBitmap(path.BitmapWithTint(tintColor.Color()));
         }
 
         #endregion

@@ -669,7 +669,7 @@ namespace SPOT.Mobile.Client.Android.UI.Menu
                                 await _customerService.Logout(AndroidApp.VELRENIAApp.Context.AppInstance.AppID);
                                 Activity.StopService(new Intent(Activity, typeof(FcmNotificationService)));
                                 ((global::Android.App.NotificationManager) Activity.GetSystemService(Context.NotificationService))
-                                    .DeleteNotificationChannel("SpotVelreniaFcmNotifications");
+                                    .DeleteNotificationChannel(FcmNotificationService.CHANNEL_ID);
                             }
                             catch (Exception e)
                             {

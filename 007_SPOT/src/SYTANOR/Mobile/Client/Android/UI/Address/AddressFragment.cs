@@ -49,13 +49,13 @@ namespace SPOT.Mobile.Client.Android.UI.Address
 
             _tvAddressTitle = view.FindViewById<TextView>(Resource.Id.tv_address_title);
             _tvAddressTitle.SetFrameworkLabelAttributes(
-                this.FragmentWithContextProperty.Settings.Views.Profile.AddressTitle,
+                FragmentWithContextProperty.Settings.Views.Profile.AddressTitle,
                 FragmentWithContextProperty.Settings.Views.General.ViewTitleFont,
                 FragmentWithContextProperty.Settings.Views.General.PrimaryColor);
 
             view.FindViewById<TextViewBase>(Resource.Id.tv_address_specify_message)
                .SetFrameworkLabelAttributes(
-                   this.FragmentWithContextProperty.Settings.Views.Profile.AddressSpecifyMessage,
+                   FragmentWithContextProperty.Settings.Views.Profile.AddressSpecifyMessage,
                    FragmentWithContextProperty.Settings.Views.General.MainSubtitleFont,
                    FragmentWithContextProperty.Settings.Views.General.LabelAppearance.TextColor);
 
@@ -74,11 +74,11 @@ namespace SPOT.Mobile.Client.Android.UI.Address
             _etAddressAptNumber = view.FindViewById<Widget.ViewBase.EditWithIcon>(Resource.Id.et_profile_address1);
 
             _etAddressAptNumber.SetFrameworkEditWithIconAttributes(
-                this.FragmentWithContextProperty.Settings.Views.General.InputFields.AddressInputFieldIcon,
-                this.FragmentWithContextProperty.Settings.Views.General.InputFields.Address2InputFieldHint,
-                this.FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.InputFieldFont,
-                this.FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.InputFieldHintTextColor,
-                this.FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.TextColor
+                FragmentWithContextProperty.Settings.Views.General.InputFields.AddressInputFieldIcon,
+                FragmentWithContextProperty.Settings.Views.General.InputFields.Address2InputFieldHint,
+                FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.InputFieldFont,
+                FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.InputFieldHintTextColor,
+                FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.TextColor
             );
 
             _btnSave = view.FindViewById<Widget.ViewBase.Button>(Resource.Id.btn_save_address);

@@ -7,7 +7,7 @@ using Android.Text.Method;
 using Android.Text.Style;
 using Android.Views;
 using Android.Widget;
-using AndroidApp;
+using static SPOT.Mobile.Client.Android.AndroidApp;
 using Newtonsoft.Json;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI;

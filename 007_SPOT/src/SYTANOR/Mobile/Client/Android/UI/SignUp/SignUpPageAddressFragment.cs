@@ -120,7 +120,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
         public override Task<SubmitResult> ValidateFragment()
         {
             // If the address validation is disabled, simply return a successful validation result.
-            if (this.FragmentWithContextProperty.Settings.Views.General.DisableAddressValidation.Value)
+            if (FragmentWithContextProperty.Settings.Views.General.DisableAddressValidation.Value)
             {
                 return Task.FromResult(SubmitResult.CreateValidResult());
             }

@@ -64,7 +64,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Models
 
         public static string GetFormattedInstructions(LockerBankEntry lockerBank)
         {
-            var settings = Code.AndroidApp.Settings;
+            var settings = AndroidApp.Settings;
 
             var stringBuilder = new StringBuilder();
 
