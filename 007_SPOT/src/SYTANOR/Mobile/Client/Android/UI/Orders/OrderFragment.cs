@@ -184,10 +184,10 @@ namespace SPOT.Mobile.Client.Android.UI.Orders
                 case Resource.Layout.Orders_Fragment_InProcess:
                     result = new OrderInProcessFragment();
                     break;
-                case Resource.Layout.Orders_Fragment_Ready:
+                case Resource.Layout.fragment_ready_pickup:
                     result = new OrderReadyForPickupFragment();
                     break;
-                case Resource.Layout.Orders_Fragment_Returned:
+                case Resource.Layout.fragment_picked_up:
                     result = new OrderPickedUpFragment();
                     break;
                 default:
@@ -208,12 +208,12 @@ namespace SPOT.Mobile.Client.Android.UI.Orders
                     imageSelected = Settings.Views.Orders.InProcessSelectedIcon.BitmapWithTint(Settings.Views.Orders.TabEntrySelectedForegroundColor.Color());
                     imageUnSelected = Settings.Views.Orders.InProcessUnselectedIcon.BitmapWithTint(Settings.Views.Orders.TabEntryStandardForegroundColor.Color());
                     break;
-                case Resource.Layout.Orders_Fragment_Ready:
+                case Resource.Layout.fragment_ready_pickup:
                     title = Settings.Views.Orders.ReadyCaption;
                     imageSelected = Settings.Views.Orders.ReadySelectedIcon.BitmapWithTint(Settings.Views.Orders.TabEntrySelectedForegroundColor.Color());
                     imageUnSelected = Settings.Views.Orders.ReadyUnselectedIcon.BitmapWithTint(Settings.Views.Orders.TabEntryStandardForegroundColor.Color());
                     break;
-                case Resource.Layout.Orders_Fragment_Returned:
+                case Resource.Layout.fragment_picked_up:
                     title = Settings.Views.Orders.ReturnedCaption;
                     imageSelected = Settings.Views.Orders.ReturnedSelectedIcon.BitmapWithTint(Settings.Views.Orders.TabEntrySelectedForegroundColor.Color());
                     imageUnSelected = Settings.Views.Orders.ReturnedUnselectedIcon.BitmapWithTint(Settings.Views.Orders.TabEntryStandardForegroundColor.Color());
