@@ -609,6 +609,8 @@ namespace Android.App
             this.engine = engine;
         }
 
+        internal FragmentEngine Engine => engine;
+
         public int BackStackEntryCount => engine.BackStackCount;
         public FragmentTransaction BeginTransaction() => new FragmentTransaction(engine);
         public Fragment FindFragmentById(int id) => engine.FindById(id) as Fragment;

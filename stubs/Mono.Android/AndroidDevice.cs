@@ -66,6 +66,8 @@ namespace AndroidDevice
         public Dictionary<string, Java.Lang.Object> Widgets { get; } = new Dictionary<string, Java.Lang.Object>();
         public List<(string name, string email, string phone)> Contacts { get; } = new List<(string, string, string)>();
         public (double latitude, double longitude)? Location { get; set; }
+        // Whether the person has enrolled a fingerprint on the device (none unless they say so).
+        public bool FingerprintEnrolled { get; set; }
         public bool AtHome { get; private set; }
 
         public IReadOnlyList<Activity> Activities => stack.ToList();
@@ -421,6 +423,21 @@ namespace AndroidDevice
             return new ComponentName(Application.Context, type);
         }
 
+        // A push message: Firebase hands its extras to the app's service whose intent filter takes the messaging event.
+        public void Push(IDictionary<string, string> extras)
+        {
+            var intent = new Intent("com.google.firebase.MESSAGING_EVENT");
+            foreach (var extra in extras)
+            {
+                intent.PutExtra(extra.Key, extra.Value);
+            }
+            if (Run(() => StartService(Application.Context, intent)) == null)
+            {
+                news.Add("Push message not delivered: no service of the app takes " + intent.Action);
+            }
+            Settle();
+        }
+
         internal void JobFinished(JobParameters parameters, bool reschedule)
         {
             if (!reschedule && Jobs.TryGetValue(parameters.JobId, out var job) && !job.IsPeriodic)
@@ -639,11 +656,14 @@ namespace AndroidDevice
             kind ??= typeof(Activity);
             if (intent.Component != null)
             {
-                var type = Type(intent.Component.ClassName);
+                var type = Type(intent.Component.ClassName) ?? LoadedType(intent.Component.ClassName);
                 return type != null && kind.IsAssignableFrom(type) ? type : null;
             }
             return Matching(intent, kind).FirstOrDefault();
         }
+
+        // A component of a stand-in library that the app uses (the card reader, the scanner, Facebook's sign-in).
+        static Type LoadedType(string fullName) => AppDomain.CurrentDomain.GetAssemblies().Select(a => a.GetType(fullName)).FirstOrDefault(t => t != null);
 
         public IEnumerable<Type> Receivers(Intent intent) =>
             intent.Component != null ? new[] { Type(intent.Component.ClassName) }.Where(t => t != null) : Matching(intent, typeof(BroadcastReceiver));
