@@ -1296,17 +1296,20 @@ namespace Android.Widget
             {
                 return;
             }
-            filter.InvokeFilter(text, count =>
+            filter.InvokeFilter(text, OnFilterComplete);
+        }
+
+        // The filter's results are in: the list drops down when there are any.
+        public virtual void OnFilterComplete(int count)
+        {
+            if (count > 0 && Enabled)
             {
-                if (count > 0 && Enabled)
-                {
-                    ShowDropDown();
-                }
-                else
-                {
-                    DismissDropDown();
-                }
-            });
+                ShowDropDown();
+            }
+            else
+            {
+                DismissDropDown();
+            }
         }
 
         protected virtual void ReplaceText(Java.Lang.ICharSequence text)

@@ -131,7 +131,10 @@ namespace AndroidDevice
         {
             Run(() =>
             {
-                var app = Package.ApplicationType != null ? (Application)Activator.CreateInstance(Package.ApplicationType) : new Application();
+                // An app's Application class has the (IntPtr, JniHandleOwnership) constructor, as Xamarin.Android's runtime wants.
+                var app = Package.ApplicationType == null ? new Application()
+                    : Package.ApplicationType.GetConstructor(global::System.Type.EmptyTypes) != null ? (Application)Activator.CreateInstance(Package.ApplicationType)
+                    : (Application)Activator.CreateInstance(Package.ApplicationType, IntPtr.Zero, Android.Runtime.JniHandleOwnership.DoNotTransfer);
                 Application.Context = app;
                 app.OnCreate();
             });

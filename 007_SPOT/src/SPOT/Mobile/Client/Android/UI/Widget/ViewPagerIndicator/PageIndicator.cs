@@ -1,0 +1,20 @@
+using Android.Support.V4.View;
+
+namespace ViewPagerIndicator
+{
+    /// <summary>
+    /// A view that shows which page of a ViewPager is current and follows its page changes.
+    /// </summary>
+    public interface PageIndicator : ViewPager.IOnPageChangeListener
+    {
+        void SetViewPager(ViewPager view);
+
+        void SetViewPager(ViewPager view, int initialPosition);
+
+        void SetCurrentItem(int item);
+
+        void SetOnPageChangeListener(ViewPager.IOnPageChangeListener listener);
+
+        void NotifyDataSetChanged();
+    }
+}
