@@ -155,6 +155,11 @@ namespace Android.Content
         ClearTask = 0x00008000
     }
 
+    // The data a drag carries (View.StartDrag); the app's drags carry none.
+    public class ClipData : Java.Lang.Object
+    {
+    }
+
     public class Intent : Java.Lang.Object, IParcelable
     {
         public const string ActionCall = "android.intent.action.CALL";

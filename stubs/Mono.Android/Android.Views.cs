@@ -36,6 +36,7 @@ namespace Android.Views
     {
         readonly Dictionary<int, Java.Lang.Object> keyedTags = new Dictionary<int, Java.Lang.Object>();
         IOnClickListener clickListener;
+        IOnLongClickListener longClickListener;
         IOnTouchListener touchListener;
         ViewTreeObserver treeObserver;
 
@@ -110,11 +111,13 @@ namespace Android.Views
         public event EventHandler<TouchEventArgs> Touch;
         public event EventHandler<FocusChangeEventArgs> FocusChange;
         public event EventHandler<KeyEventArgs> KeyPress;
+        public event EventHandler<DragEventArgs> Drag;
 
         public Java.Lang.Object GetTag(int key) => keyedTags.TryGetValue(key, out var value) ? value : null;
         public void SetTag(int key, Java.Lang.Object tag) => keyedTags[key] = tag;
 
         public void SetOnClickListener(IOnClickListener listener) => clickListener = listener;
+        public void SetOnLongClickListener(IOnLongClickListener listener) => longClickListener = listener;
         public void SetOnTouchListener(IOnTouchListener listener) => touchListener = listener;
 
         public void SetPadding(int left, int top, int right, int bottom)
@@ -150,7 +153,15 @@ namespace Android.Views
 
         public virtual bool PerformLongClick()
         {
-            if (!Enabled || LongClick == null)
+            if (!Enabled)
+            {
+                return false;
+            }
+            if (longClickListener != null && longClickListener.OnLongClick(this))
+            {
+                return true;
+            }
+            if (LongClick == null)
             {
                 return false;
             }
@@ -179,6 +190,28 @@ namespace Android.Views
         }
 
         public virtual bool OnTouchEvent(MotionEvent e) => false;
+
+        // Android's drag and drop: StartDrag begins a drag that the person's finger then carries over the views
+        // (Device.Drag), which get DragEvents through DispatchDragEvent. Nothing is drawn, so the shadow is not.
+        internal static bool Dragging;
+
+        public bool StartDrag(Android.Content.ClipData data, DragShadowBuilder shadowBuilder, Java.Lang.Object myLocalState, int flags)
+        {
+            Dragging = OwnerWindow != null;
+            return Dragging;
+        }
+
+        // Hands a drag event to the view's drag handler; true when it takes the drag.
+        public bool DispatchDragEvent(DragEvent e)
+        {
+            if (Drag == null)
+            {
+                return false;
+            }
+            var args = new DragEventArgs(true, e);
+            Drag(this, args);
+            return args.Handled;
+        }
 
         internal bool DispatchKey(KeyEvent e)
         {
@@ -279,9 +312,33 @@ namespace Android.Views
             void OnClick(View v);
         }
 
+        public interface IOnLongClickListener : IJavaObject
+        {
+            bool OnLongClick(View v);
+        }
+
         public interface IOnTouchListener : IJavaObject
         {
             bool OnTouch(View v, MotionEvent e);
+        }
+
+        public class DragShadowBuilder : Java.Lang.Object
+        {
+            public DragShadowBuilder(View view)
+            {
+            }
+        }
+
+        public class DragEventArgs : EventArgs
+        {
+            public DragEventArgs(bool handled, DragEvent e)
+            {
+                Handled = handled;
+                Event = e;
+            }
+
+            public bool Handled { get; set; }
+            public DragEvent Event { get; }
         }
 
         public class LongClickEventArgs : EventArgs
@@ -747,6 +804,26 @@ namespace Android.Views
         public int RepeatCount => 0;
 
         public void StartTracking() => IsTracking = true;
+    }
+
+    public class DragEvent : Java.Lang.Object
+    {
+        internal DragEvent(DragAction action)
+        {
+            Action = action;
+        }
+
+        public DragAction Action { get; }
+    }
+
+    public enum DragAction
+    {
+        Started = 1,
+        Location = 2,
+        Drop = 3,
+        Ended = 4,
+        Entered = 5,
+        Exited = 6
     }
 
     public class MotionEvent : Java.Lang.Object

@@ -69,6 +69,41 @@ namespace AndroidDevice
             Settle();
         }
 
+        // "drag ID FROM TO": a long press on row FROM of a list starts a drag; the finger passes over the rows one by one
+        // to row TO and lets go there. The views that take the drag when it starts hear when it ends.
+        public void Drag(string idName, int from, int to)
+        {
+            var list = Require(idName) as ViewGroup;
+            Run(() =>
+            {
+                if (list == null || !list.RowsAreItems)
+                {
+                    throw new ArgumentException("'" + idName + "' is no list");
+                }
+                View Row(int row) => list.Shown.ElementAtOrDefault(row) ?? throw new ArgumentException("No row " + row + " in '" + idName + "'");
+                Row(to);
+                View.Dragging = false;
+                if (!Row(from).PerformLongClick() || !View.Dragging)
+                {
+                    throw new ArgumentException("Row " + from + " of '" + idName + "' does not drag");
+                }
+                var taking = Visible(TopWindowView()).Where(v => v.DispatchDragEvent(new DragEvent(DragAction.Started))).ToList();
+                var step = Math.Sign(to - from);
+                for (int row = from; row != to; row += step)
+                {
+                    Row(row).DispatchDragEvent(new DragEvent(DragAction.Exited));
+                    Row(row + step).DispatchDragEvent(new DragEvent(DragAction.Entered));
+                }
+                Row(to).DispatchDragEvent(new DragEvent(DragAction.Drop));
+                View.Dragging = false;
+                foreach (var view in taking)
+                {
+                    view.DispatchDragEvent(new DragEvent(DragAction.Ended));
+                }
+            });
+            Settle();
+        }
+
         // "type ID TEXT": the text goes into the field (or the first text field inside a compound view).
         public void Type(string idName, string text)
         {
