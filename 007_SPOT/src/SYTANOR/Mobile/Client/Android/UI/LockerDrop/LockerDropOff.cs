@@ -18,7 +18,6 @@ using SPOT.Mobile.Client.Core.Services.SPOTAPI.Models;
 using System;
 using System.Linq;
 using System.Text;
-using ZXing;
 
 namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 {
