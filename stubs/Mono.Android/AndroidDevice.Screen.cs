@@ -42,13 +42,15 @@ namespace AndroidDevice
         View Require(string idName, int occurrence = 0) =>
             Find(idName, occurrence) ?? throw new ArgumentException("No view '" + idName + "' on the screen");
 
-        // "tap ID": clicks the view; "tap ID N": row N of a list (or the Nth view with that id).
+        // "tap ID": clicks the view; "tap ID N": row N of a list, of a field's drop-down (also inside a compound view),
+        // or the Nth view with that id.
         public void Tap(string idName, int? row = null)
         {
             var target = row == null ? Require(idName) : Find(idName);
             Run(() =>
             {
-                if (row != null && target is AutoCompleteTextView auto && auto.IsPopupShowing)
+                var auto = target as AutoCompleteTextView ?? Visible(target).OfType<AutoCompleteTextView>().FirstOrDefault();
+                if (row != null && auto != null && auto.IsPopupShowing)
                 {
                     auto.PickItem(row.Value);
                 }

@@ -246,7 +246,7 @@ namespace SPOT.Mobile.Client.Android.Code
 
         }
 
-        public static GradientDrawable GetButtonBackground(ColorProperty color1)
+        public static GradientDrawable GetButtonBackground(this ColorProperty color1)
         {
             int[] colors = { (int)color1.Color(), (int)color1.Color() };
             
