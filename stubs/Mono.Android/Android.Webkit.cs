@@ -1,0 +1,225 @@
+// Stand-in for Mono.Android's Android.Webkit types: a WebView that records what it was asked to load and loads nothing;
+// the person at the text screen answers its JavaScript ("web" requests) and calls the objects the app exposes to its
+// JavaScript (Device.CallJavascript). The cookie store is empty, since no page is ever loaded.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Threading.Tasks;
+using Android.Content;
+using Android.OS;
+using Android.Runtime;
+using Android.Util;
+using Android.Views;
+using AndroidDevice;
+
+namespace Android.Webkit
+{
+    public class WebView : ViewGroup
+    {
+        readonly Dictionary<string, Java.Lang.Object> interfaces = new Dictionary<string, Java.Lang.Object>();
+        WebViewClient client;
+
+        public WebView(Context context) : base(context)
+        {
+        }
+
+        public WebView(Context context, IAttributeSet attrs) : base(context, attrs)
+        {
+        }
+
+        public WebSettings Settings { get; } = new WebSettings();
+
+        // What the view was last asked to show: a URL, or the data as a data: URL.
+        public string Url { get; private set; }
+
+        internal IReadOnlyDictionary<string, Java.Lang.Object> JavascriptInterfaces => interfaces;
+
+        public virtual void LoadUrl(string url) => Load(url);
+        public virtual void LoadData(string data, string mimeType, string encoding) => Load("data:" + mimeType + "," + data);
+
+        // The page loads at once and empty; the client hears that it has finished.
+        void Load(string url)
+        {
+            Url = url;
+            Looper.MainLooper.Post(() => client?.OnPageFinished(this, url));
+        }
+
+        public void SetWebViewClient(WebViewClient client) => this.client = client;
+        public void SetInitialScale(int scaleInPercent)
+        {
+        }
+
+        public void AddJavascriptInterface(Java.Lang.Object @object, string name) => interfaces[name] = @object;
+
+        // The page's JavaScript runs on the person's side: they hand back its result (JSON, as Android does; "null" if they cancel).
+        public void EvaluateJavascript(string script, IValueCallback resultCallback) =>
+            Device.System.Request("web", script).ContinueWith(answer =>
+                Looper.MainLooper.Post(() => resultCallback?.OnReceiveValue(new Java.Lang.String(answer.Result ?? "null"))));
+
+        public void StopLoading()
+        {
+        }
+
+        public void ClearView() => Url = null;
+        public void ClearCache(bool includeDiskFiles)
+        {
+        }
+
+        public void ClearFormData()
+        {
+        }
+
+        public void ClearHistory()
+        {
+        }
+    }
+
+    // No page is loaded, so no page finishes loading: the person calls the page's side of the JavaScript instead.
+    public class WebViewClient : Java.Lang.Object
+    {
+        public virtual void OnPageFinished(WebView view, string url)
+        {
+        }
+    }
+
+    public class WebSettings : Java.Lang.Object
+    {
+        internal WebSettings()
+        {
+        }
+
+        public bool JavaScriptEnabled { get; set; }
+        public bool DomStorageEnabled { get; set; }
+        public bool LoadsImagesAutomatically { get; set; } = true;
+        public bool SaveFormData { get; set; } = true;
+        public bool UseWideViewPort { get; set; }
+        public string DefaultTextEncodingName { get; set; } = "UTF-8";
+        public MixedContentHandling MixedContentMode { get; set; } = MixedContentHandling.NeverAllow;
+        LayoutAlgorithm layoutAlgorithm = LayoutAlgorithm.Normal;
+
+        public void SetLayoutAlgorithm(LayoutAlgorithm l) => layoutAlgorithm = l;
+
+        // A Java enum, bound as a class with one instance a value.
+        public sealed class LayoutAlgorithm : Java.Lang.Object
+        {
+            readonly string name;
+
+            LayoutAlgorithm(string name)
+            {
+                this.name = name;
+            }
+
+            public static LayoutAlgorithm Normal { get; } = new LayoutAlgorithm("NORMAL");
+            public static LayoutAlgorithm SingleColumn { get; } = new LayoutAlgorithm("SINGLE_COLUMN");
+            public static LayoutAlgorithm NarrowColumns { get; } = new LayoutAlgorithm("NARROW_COLUMNS");
+            public static LayoutAlgorithm TextAutosizing { get; } = new LayoutAlgorithm("TEXT_AUTOSIZING");
+            public override string ToString() => name;
+        }
+    }
+
+    public enum MixedContentHandling
+    {
+        AlwaysAllow = 0,
+        NeverAllow = 1,
+        CompatibilityMode = 2
+    }
+
+    public interface IValueCallback : IJavaObject
+    {
+        void OnReceiveValue(Java.Lang.Object value);
+    }
+
+    // Marks a method that a page's JavaScript may call on an object given to AddJavascriptInterface.
+    [AttributeUsage(AttributeTargets.Method)]
+    public sealed class JavascriptInterfaceAttribute : Attribute
+    {
+    }
+
+    // The WebViews' cookies: none, since no page is loaded.
+    public sealed class CookieManager : Java.Lang.Object
+    {
+        CookieManager()
+        {
+        }
+
+        public static CookieManager Instance { get; } = new CookieManager();
+
+        public void RemoveAllCookie()
+        {
+        }
+
+        public void RemoveSessionCookie()
+        {
+        }
+
+        // Tells the callback whether any cookie was removed.
+        public void RemoveAllCookies(IValueCallback callback)
+        {
+            if (callback != null)
+            {
+                Looper.MainLooper.Post(() => callback.OnReceiveValue(new Java.Lang.Boolean(false)));
+            }
+        }
+
+        public void Flush()
+        {
+        }
+    }
+
+    public sealed class CookieSyncManager : Java.Lang.Object
+    {
+        CookieSyncManager()
+        {
+        }
+
+        public static CookieSyncManager CreateInstance(Context context) => new CookieSyncManager();
+
+        public void StartSync()
+        {
+        }
+
+        public void StopSync()
+        {
+        }
+
+        public void Sync()
+        {
+        }
+    }
+}
+
+namespace AndroidDevice
+{
+    public sealed partial class Device
+    {
+        // The page's JavaScript calls a method of an object the app gave a WebView on the screen ("Device.showBody(...)"),
+        // on the JavaBridge thread as Android does. False when no WebView on the screen has such an object and method.
+        public bool CallJavascript(string objectName, string method, params string[] arguments)
+        {
+            var target = Run(() => (TopDialog?.Window.Decor ?? Top?.Window.Decor)?.Descendants().OfType<Android.Webkit.WebView>()
+                .Select(w => w.JavascriptInterfaces.TryGetValue(objectName, out var o) ? o : null).FirstOrDefault(o => o != null));
+            var callable = target?.GetType().GetMethods(BindingFlags.Public | BindingFlags.Instance).FirstOrDefault(m =>
+                (m.GetCustomAttribute<Java.Interop.ExportAttribute>()?.Name ?? m.Name) == method && m.GetParameters().Length == arguments.Length &&
+                (m.IsDefined(typeof(Android.Webkit.JavascriptInterfaceAttribute)) || m.IsDefined(typeof(Java.Interop.ExportAttribute))));
+            if (callable == null)
+            {
+                return false;
+            }
+            var values = callable.GetParameters().Select((p, i) => Convert.ChangeType(arguments[i], p.ParameterType, global::System.Globalization.CultureInfo.InvariantCulture)).ToArray();
+            try
+            {
+                Task.Run(() => callable.Invoke(target, values)).Wait();
+            }
+            catch (AggregateException e)
+            {
+                // An exception on the JavaBridge thread crashes the app.
+                var error = e.InnerException is TargetInvocationException t ? t.InnerException : e.InnerException;
+                Crashes.Add(error);
+                news.Add("FATAL EXCEPTION: " + error);
+            }
+            Settle();
+            return true;
+        }
+    }
+}
