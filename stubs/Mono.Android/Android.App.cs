@@ -107,6 +107,7 @@ namespace Android.App
         public bool IsDestroyed => State == ActivityState.Destroyed;
         public bool HasWindowFocus => State == ActivityState.Resumed && Device.System.TopWindowOwner(this);
         public View CurrentFocus => Window.CurrentFocus;
+        public IWindowManager WindowManager => (IWindowManager)GetSystemService(WindowService);
         public ScreenOrientation RequestedOrientation { get; set; }
         public virtual ComponentName ComponentName => new ComponentName(this, GetType());
         public ActionBar ActionBar { get; } = new ActionBar();
@@ -485,7 +486,7 @@ namespace Android.App
         public bool IsResumed => Record.State == FragmentState.Resumed;
         public bool IsVisible => IsAdded && !IsHidden && View != null && Record.State >= FragmentState.Started;
         public bool IsInLayout => Record.InLayout;
-        public bool UserVisibleHint { get; set; } = true;
+        public virtual bool UserVisibleHint { get; set; } = true;
         public bool RetainInstance { get; set; }
         public bool HasOptionsMenu { get; private set; }
         public Fragment ParentFragment => Record.Engine?.Parent as Fragment;

@@ -87,6 +87,7 @@ namespace Android.Content
         public void StartActivity(Type type) => StartActivity(new Intent(this, type));
         public virtual void SendBroadcast(Intent intent) => Device.System.SendBroadcast(this, intent);
         public virtual ComponentName StartService(Intent intent) => Device.System.StartService(this, intent);
+        public virtual bool StopService(Intent intent) => Device.System.StopService(intent);
     }
 
     public class ContextWrapper : Context
@@ -316,6 +317,11 @@ namespace Android.Content
 
         public static Intent CreateChooser(Intent target, string title) => target;
 
+        // The activity that would take the intent: the app's own, or (the stand-in records intents to other apps) another app.
+        public ComponentName ResolveActivity(Android.Content.PM.PackageManager pm) =>
+            Device.Current?.Package?.Resolve(this) is Type type ? new ComponentName(Device.Current.PackageName, type.FullName)
+            : Component == null ? new ComponentName("android", "AndroidDevice.OutgoingIntents") : null;
+
         public override string ToString() =>
             "Intent { " + string.Join(" ", new[] {
                 Action == null ? null : "act=" + Action,
@@ -326,6 +332,31 @@ namespace Android.Content
             }.Where(s => s != null)) + " }";
 
         static string FormatExtra(Java.Lang.Object value) => value is Java.Lang.String || value is Java.Lang.Integer || value is Java.Lang.Boolean ? value.ToString() : value?.GetType().Name;
+    }
+
+    [AttributeUsage(AttributeTargets.Class)]
+    public sealed class BroadcastReceiverAttribute : Attribute
+    {
+        public string Label { get; set; }
+        public bool Enabled { get; set; }
+        public bool Exported { get; set; }
+        public string Name { get; set; }
+        public string Permission { get; set; }
+    }
+
+    // Loads a query of a content provider (here the contacts): LoadInBackground returns the cursor.
+    public class CursorLoader : Java.Lang.Object
+    {
+        readonly Context context;
+        readonly (Android.Net.Uri uri, string[] projection, string selection, string[] selectionArgs, string sortOrder) query;
+
+        public CursorLoader(Context context, Android.Net.Uri uri, string[] projection, string selection, string[] selectionArgs, string sortOrder)
+        {
+            this.context = context;
+            query = (uri, projection, selection, selectionArgs, sortOrder);
+        }
+
+        public Java.Lang.Object LoadInBackground() => (Java.Lang.Object)context.ContentResolver.Query(query.uri, query.projection, query.selection, query.selectionArgs, query.sortOrder);
     }
 
     public abstract class BroadcastReceiver : Java.Lang.Object

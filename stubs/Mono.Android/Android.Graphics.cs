@@ -98,9 +98,23 @@ namespace Android.Graphics
         public int Y { get; set; }
     }
 
-    public struct Rect
+    public class Rect : Java.Lang.Object
     {
+        public Rect()
+        {
+        }
+
         public Rect(int left, int top, int right, int bottom)
+        {
+            Set(left, top, right, bottom);
+        }
+
+        public int Left { get; set; }
+        public int Top { get; set; }
+        public int Right { get; set; }
+        public int Bottom { get; set; }
+
+        public void Set(int left, int top, int right, int bottom)
         {
             Left = left;
             Top = top;
@@ -108,10 +122,6 @@ namespace Android.Graphics
             Bottom = bottom;
         }
 
-        public int Left { get; }
-        public int Top { get; }
-        public int Right { get; }
-        public int Bottom { get; }
         public int Width() => Right - Left;
         public int Height() => Bottom - Top;
     }
@@ -256,7 +266,8 @@ namespace Android.Graphics
     [Flags]
     public enum PaintFlags
     {
-        AntiAlias = 1
+        AntiAlias = 1,
+        UnderlineText = 8
     }
 
     public enum TypefaceStyle
@@ -295,6 +306,7 @@ namespace Android.Graphics.Drawables
         public Rect Bounds { get; private set; }
         public ColorFilter ColorFilter { get; private set; }
         public int Alpha { get; set; } = 255;
+        public void SetAlpha(int alpha) => Alpha = alpha;
         public virtual int IntrinsicWidth => -1;
         public virtual int IntrinsicHeight => -1;
 
@@ -351,6 +363,15 @@ namespace Android.Graphics.Drawables
 
         public void SetColor(int argb) => Colors = new[] { argb };
         public void SetColors(int[] colors) => Colors = colors;
+        public float GradientCenterX { get; private set; } = 0.5f;
+        public float GradientCenterY { get; private set; } = 0.5f;
+
+        public void SetGradientCenter(float x, float y)
+        {
+            GradientCenterX = x;
+            GradientCenterY = y;
+        }
+
         public void SetCornerRadius(float radius) => CornerRadius = radius;
         public void SetCornerRadii(float[] radii)
         {

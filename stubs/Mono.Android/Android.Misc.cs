@@ -43,6 +43,7 @@ namespace Android.Net
     public class NetworkInfo : Java.Lang.Object
     {
         public bool IsConnected => true;
+        public bool IsAvailable => true;
         public bool IsConnectedOrConnecting => true;
     }
 }
@@ -72,29 +73,55 @@ namespace Android.Database
         bool MoveToFirst();
         bool MoveToNext();
         int GetColumnIndex(string columnName);
+        int GetColumnIndexOrThrow(string columnName);
         string GetString(int columnIndex);
         int GetInt(int columnIndex);
+        long GetLong(int columnIndex);
         void Close();
     }
 
-    // The device's contacts as the contacts provider returns them: one row per contact with its name, e-mail and phone.
+    // The device's contacts as the contacts provider's data table returns them: for each contact a name row (data1 the
+    // display name, data2 the given name, data3 the family name), an e-mail row and a phone row (data1), in the projection's columns.
     internal sealed class ContactsCursor : Java.Lang.Object, ICursor
     {
-        readonly List<string[]> rows;
-        readonly string[] columns = { "_id", "display_name", "data1", "data4" };
+        static readonly string[] all = { "_id", "mimetype", "contact_id", "data1", "data2", "data3", "data4", "data5", "is_primary" };
+        readonly List<string[]> rows = new List<string[]>();
+        readonly string[] columns;
         int position = -1;
 
         public ContactsCursor(IEnumerable<(string name, string email, string phone)> contacts, string[] projection)
         {
-            rows = contacts.Select((c, i) => new[] { (i + 1).ToString(), c.name, c.email, c.phone }).ToList();
+            columns = projection ?? all;
+            var id = 0;
+            foreach (var (contact, index) in contacts.Select((c, i) => (c, i + 1)))
+            {
+                var space = (contact.name ?? "").IndexOf(' ');
+                Add(++id, index, "vnd.android.cursor.item/name", contact.name, space < 0 ? contact.name : contact.name.Substring(0, space), space < 0 ? null : contact.name.Substring(space + 1));
+                if (contact.email != null)
+                {
+                    Add(++id, index, "vnd.android.cursor.item/email_v2", contact.email, null, null);
+                }
+                if (contact.phone != null)
+                {
+                    Add(++id, index, "vnd.android.cursor.item/phone_v2", contact.phone, null, null);
+                }
+            }
+        }
+
+        void Add(int id, int contactId, string mimetype, string data1, string data2, string data3)
+        {
+            var row = new[] { id.ToString(), mimetype, contactId.ToString(), data1, data2, data3, null, null, "1" };
+            rows.Add(columns.Select(c => Array.IndexOf(all, c) is int i && i >= 0 ? row[i] : null).ToArray());
         }
 
         public int Count => rows.Count;
         public bool MoveToFirst() => (position = 0) < rows.Count;
         public bool MoveToNext() => ++position < rows.Count;
         public int GetColumnIndex(string columnName) => Array.IndexOf(columns, columnName);
+        public int GetColumnIndexOrThrow(string columnName) => GetColumnIndex(columnName) is int i && i >= 0 ? i : throw new Java.Lang.IllegalArgumentException("column '" + columnName + "' does not exist");
         public string GetString(int columnIndex) => columnIndex < 0 ? null : rows[position][columnIndex];
         public int GetInt(int columnIndex) => int.TryParse(GetString(columnIndex), out var value) ? value : 0;
+        public long GetLong(int columnIndex) => long.TryParse(GetString(columnIndex), out var value) ? value : 0;
         public void Close()
         {
         }
@@ -122,6 +149,24 @@ namespace Android.Provider
             {
                 public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/data/phones");
                 public const string Number = "data4";
+            }
+        }
+
+        // The data table: one row for each piece of a contact (its name, an e-mail, a phone), told apart by mimetype.
+        public static class Data
+        {
+            public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/data");
+
+            public static class InterfaceConsts
+            {
+                public const string Mimetype = "mimetype";
+                public const string ContactId = "contact_id";
+                public const string Data1 = "data1";
+                public const string Data2 = "data2";
+                public const string Data3 = "data3";
+                public const string Data4 = "data4";
+                public const string Data5 = "data5";
+                public const string IsPrimary = "is_primary";
             }
         }
 
@@ -167,6 +212,43 @@ namespace Android.Locations
             var a = Math.Pow(Math.Sin(Rad(endLatitude - startLatitude) / 2), 2) +
                     Math.Cos(Rad(startLatitude)) * Math.Cos(Rad(endLatitude)) * Math.Pow(Math.Sin(Rad(endLongitude - startLongitude) / 2), 2);
             results[0] = (float)(6371000 * 2 * Math.Atan2(Math.Sqrt(a), Math.Sqrt(1 - a)));
+        }
+    }
+
+    public class Address : Java.Lang.Object
+    {
+        public Address(Java.Util.Locale locale)
+        {
+            Locale = locale;
+        }
+
+        public Java.Util.Locale Locale { get; }
+        public double Latitude { get; set; }
+        public double Longitude { get; set; }
+    }
+
+    // The phone's geocoder is a network service this machine hasn't: the person at the text screen looks the place up
+    // ("geocode LAT LON", or cancel when it is not found).
+    public sealed class Geocoder : Java.Lang.Object
+    {
+        readonly Java.Util.Locale locale;
+
+        public Geocoder(Android.Content.Context context, Java.Util.Locale locale)
+        {
+            this.locale = locale;
+        }
+
+        public async System.Threading.Tasks.Task<IList<Address>> GetFromLocationNameAsync(string locationName, int maxResults)
+        {
+            var answer = await AndroidDevice.Device.System.Request("geocode", "Where is " + locationName + "? (LAT LON)");
+            var parts = (answer ?? "").Split(' ', StringSplitOptions.RemoveEmptyEntries);
+            var culture = System.Globalization.CultureInfo.InvariantCulture;
+            if (maxResults < 1 || parts.Length != 2 || !double.TryParse(parts[0], System.Globalization.NumberStyles.Float, culture, out var latitude)
+                || !double.TryParse(parts[1], System.Globalization.NumberStyles.Float, culture, out var longitude))
+            {
+                return new List<Address>();
+            }
+            return new List<Address> { new Address(locale) { Latitude = latitude, Longitude = longitude } };
         }
     }
 

@@ -13,6 +13,13 @@ namespace Android.Runtime
         }
     }
 
+    public static class Extensions
+    {
+        // A cast between peers is a .NET cast here. (Taking a Java.Lang.Object keeps it apart from Java.Interop's JavaCast
+        // in the files that import both namespaces.)
+        public static TResult JavaCast<TResult>(this Java.Lang.Object instance) where TResult : class, IJavaObject => (TResult)(IJavaObject)instance;
+    }
+
     public enum JniHandleOwnership
     {
         DoNotTransfer = 0,

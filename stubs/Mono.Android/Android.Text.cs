@@ -290,6 +290,19 @@ namespace Android.Util
         }
     }
 
+    [Flags]
+    public enum Base64Flags
+    {
+        Default = 0,
+        NoPadding = 1,
+        NoWrap = 2
+    }
+
+    public static class Base64
+    {
+        public static byte[] Decode(string str, Base64Flags flags) => Convert.FromBase64String(str);
+    }
+
     public static class Patterns
     {
         public static Java.Util.Regex.Pattern EmailAddress { get; } = new Java.Util.Regex.Pattern(@"[a-zA-Z0-9\+\.\_\%\-\+]{1,256}\@[a-zA-Z0-9][a-zA-Z0-9\-]{0,64}(\.[a-zA-Z0-9][a-zA-Z0-9\-]{0,25})+");

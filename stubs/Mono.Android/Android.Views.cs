@@ -101,6 +101,8 @@ namespace Android.Views
         public int PaddingRight { get; private set; }
         public int PaddingBottom { get; private set; }
         public int MinimumHeight { get; set; }
+        public int MinimumWidth { get; set; }
+        public Android.Views.Animations.Animation Animation { get; set; }
         public Android.OS.IBinder WindowToken => null;
         public ViewTreeObserver ViewTreeObserver => treeObserver ??= new ViewTreeObserver(this);
         internal Window Window { get; set; }
@@ -132,6 +134,10 @@ namespace Android.Views
         public void SetBackgroundResource(int resid) => Background = Resources.GetDrawable(resid);
         public void SetBackgroundDrawable(Drawable background) => Background = background;
         public void SetMinimumHeight(int minHeight) => MinimumHeight = minHeight;
+        public void SetMinimumWidth(int minWidth) => MinimumWidth = minWidth;
+
+        // The window fills the 1080 x 1920 screen.
+        public void GetWindowVisibleDisplayFrame(Rect outRect) => outRect.Set(0, 0, 1080, 1920);
         public void SetLayerType(LayerType layerType, Paint paint)
         {
         }
@@ -268,6 +274,12 @@ namespace Android.Views
         public void Invalidate()
         {
         }
+
+        public void PostInvalidate()
+        {
+        }
+
+        public static View Inflate(Context context, int resource, ViewGroup root) => LayoutInflater.From(context).Inflate(resource, root);
 
         public void RequestLayout()
         {
@@ -472,8 +484,20 @@ namespace Android.Views
 
         public override bool DispatchTouchEvent(MotionEvent e)
         {
-            OnInterceptTouchEvent(e);
+            if (!disallowIntercept)
+            {
+                OnInterceptTouchEvent(e);
+            }
             return base.DispatchTouchEvent(e);
+        }
+
+        bool disallowIntercept;
+
+        // A child that handles a gesture itself keeps this group and its parents from intercepting it.
+        public virtual void RequestDisallowInterceptTouchEvent(bool disallowIntercept)
+        {
+            this.disallowIntercept = disallowIntercept;
+            (Parent as ViewGroup)?.RequestDisallowInterceptTouchEvent(disallowIntercept);
         }
 
         protected internal override View FindViewTraversal(int id)
@@ -630,6 +654,7 @@ namespace Android.Views
         public Context Context { get; }
 
         public static LayoutInflater From(Context context) => new LayoutInflater(context);
+        public static LayoutInflater FromContext(Context context) => From(context);
 
         public View Inflate(int resource, ViewGroup root) => Inflate(resource, root, root != null);
         public View Inflate(int resource, ViewGroup root, bool attachToRoot) => Inflater.Inflate(Context, resource, root, attachToRoot);
@@ -727,6 +752,8 @@ namespace Android.Views
             outMetrics.WidthPixels = Width;
             outMetrics.HeightPixels = Height;
         }
+
+        public void GetRealMetrics(DisplayMetrics outMetrics) => GetMetrics(outMetrics);
     }
 
     [Flags]
@@ -1023,7 +1050,7 @@ namespace Android.Views.Animations
         }
     }
 
-    public interface IInterpolator : IJavaObject
+    public interface IInterpolator : ITimeInterpolator
     {
     }
 

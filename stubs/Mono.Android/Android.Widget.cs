@@ -70,6 +70,10 @@ namespace Android.Widget
         {
         }
 
+        public LinearLayout(Context context, IAttributeSet attrs, int defStyleAttr, int defStyleRes) : base(context, attrs, defStyleAttr)
+        {
+        }
+
         protected LinearLayout(IntPtr handle, JniHandleOwnership transfer) : base(handle, transfer)
         {
         }
@@ -258,6 +262,7 @@ namespace Android.Widget
         public IMovementMethod MovementMethod { get; set; }
         public TextUtils.TruncateAt Ellipsize { get; set; }
         public bool IsAllCaps { get; private set; }
+        public PaintFlags PaintFlags { get; set; }
         public int SelectionStart { get; private set; }
 
         public event EventHandler<TextChangedEventArgs> TextChanged;
@@ -265,9 +270,9 @@ namespace Android.Widget
         public event EventHandler<AfterTextChangedEventArgs> AfterTextChanged;
         public event EventHandler<EditorActionEventArgs> EditorAction;
 
-        public void SetText(string value, TextViewBufferType type) => Text = value;
+        public void SetText(string value, BufferType type) => Text = value;
 
-        public void SetText(Java.Lang.ICharSequence value, TextViewBufferType type)
+        public void SetText(Java.Lang.ICharSequence value, BufferType type)
         {
             Text = value?.ToString();
             TextFormatted = value;
@@ -335,6 +340,17 @@ namespace Android.Widget
         }
 
         public void SetSelection(int index) => SelectionStart = index;
+
+        public sealed class BufferType : Java.Lang.Enum
+        {
+            BufferType(string name) : base(name)
+            {
+            }
+
+            public static BufferType Normal { get; } = new BufferType("NORMAL");
+            public static BufferType Spannable { get; } = new BufferType("SPANNABLE");
+            public static BufferType Editable { get; } = new BufferType("EDITABLE");
+        }
 
         public class EditorActionEventArgs : EventArgs
         {
@@ -548,7 +564,7 @@ namespace Android.Widget
         public Drawable Drawable { get; private set; }
         public Bitmap Bitmap => (Drawable as BitmapDrawable)?.Bitmap;
         public ColorFilter ColorFilter { get; private set; }
-        public ScaleType ScaleType { get; private set; }
+        ScaleType scaleType = ScaleType.FitCenter;
 
         public virtual void SetImageBitmap(Bitmap bm) => Drawable = bm == null ? null : new BitmapDrawable(Resources, bm);
         public virtual void SetImageDrawable(Drawable drawable) => Drawable = drawable;
@@ -557,22 +573,27 @@ namespace Android.Widget
         public void SetColorFilter(Color color) => ColorFilter = new PorterDuffColorFilter(color, PorterDuff.Mode.SrcAtop);
         public void SetColorFilter(ColorFilter filter) => ColorFilter = filter;
         public void ClearColorFilter() => ColorFilter = null;
-        public void SetScaleType(ScaleType scaleType) => ScaleType = scaleType;
+        public void SetScaleType(ScaleType scaleType) => this.scaleType = scaleType;
+        public ScaleType GetScaleType() => scaleType;
         public void SetAdjustViewBounds(bool adjust)
         {
         }
-    }
 
-    public enum ScaleType
-    {
-        Matrix,
-        FitXy,
-        FitStart,
-        FitCenter,
-        FitEnd,
-        Center,
-        CenterCrop,
-        CenterInside
+        public sealed class ScaleType : Java.Lang.Enum
+        {
+            ScaleType(string name) : base(name)
+            {
+            }
+
+            public static ScaleType Matrix { get; } = new ScaleType("MATRIX");
+            public static ScaleType FitXy { get; } = new ScaleType("FIT_XY");
+            public static ScaleType FitStart { get; } = new ScaleType("FIT_START");
+            public static ScaleType FitCenter { get; } = new ScaleType("FIT_CENTER");
+            public static ScaleType FitEnd { get; } = new ScaleType("FIT_END");
+            public static ScaleType Center { get; } = new ScaleType("CENTER");
+            public static ScaleType CenterCrop { get; } = new ScaleType("CENTER_CROP");
+            public static ScaleType CenterInside { get; } = new ScaleType("CENTER_INSIDE");
+        }
     }
 
     public class ImageButton : ImageView
@@ -607,6 +628,28 @@ namespace Android.Widget
         public bool Indeterminate { get; set; }
         public Drawable IndeterminateDrawable { get; set; }
         public Drawable ProgressDrawable { get; set; }
+    }
+
+    // Stars the person sets (0 to NumStars).
+    public class RatingBar : ProgressBar
+    {
+        public RatingBar(Context context) : base(context)
+        {
+        }
+
+        public RatingBar(Context context, IAttributeSet attrs) : base(context, attrs)
+        {
+        }
+
+        float rating;
+
+        public int NumStars { get; set; } = 5;
+
+        public float Rating
+        {
+            get => rating;
+            set => rating = Math.Max(0, Math.Min(NumStars, value));
+        }
     }
 
     public class Toast : Java.Lang.Object
@@ -734,6 +777,10 @@ namespace Android.Widget
         {
         }
 
+        protected ArrayAdapter(IntPtr handle, JniHandleOwnership transfer) : this(null, 0, 0, new List<object>())
+        {
+        }
+
         public ArrayAdapter(Context context, int resource, IList objects) : this(context, resource, 0, objects.Cast<object>().ToList())
         {
         }
@@ -838,7 +885,12 @@ namespace Android.Widget
         {
         }
 
+        protected ArrayAdapter(IntPtr handle, JniHandleOwnership transfer) : base(handle, transfer)
+        {
+        }
+
         public T this[int position] => (T)ItemAt(position);
+        public new T GetItem(int position) => (T)ItemAt(position);
     }
 
     // Filtering as Android does it: PerformFiltering off the UI thread, PublishResults back on it.
@@ -1093,6 +1145,10 @@ namespace Android.Widget
         }
 
         public ChoiceMode ChoiceMode { get; set; }
+        public bool TextFilterEnabled { get; set; }
+
+        [Obsolete("Please use the Adapter property setter")]
+        public void SetAdapter(IListAdapter adapter) => Adapter = adapter;
         public bool SmoothScrollbarEnabled { get; set; }
         public void SmoothScrollToPosition(int position)
         {

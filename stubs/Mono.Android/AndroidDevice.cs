@@ -28,6 +28,8 @@ namespace AndroidDevice
         readonly List<Dialog> dialogs = new List<Dialog>();
         readonly List<(string kind, string prompt, TaskCompletionSource<string> answer)> requests = new List<(string, string, TaskCompletionSource<string>)>();
         readonly List<string> news = new List<string>();
+        readonly Dictionary<Type, Service> services = new Dictionary<Type, Service>();
+        int serviceStarts;
 
         Device()
         {
@@ -419,11 +421,27 @@ namespace AndroidDevice
             }
             Looper.MainLooper.Post(() =>
             {
-                var service = (Service)Activator.CreateInstance(type);
-                service.OnCreate();
-                service.OnStartCommand(intent, StartCommandFlags.None, 1);
+                // A started service runs until it is stopped: later starts go to the same instance.
+                if (!services.TryGetValue(type, out var service))
+                {
+                    services[type] = service = (Service)Activator.CreateInstance(type);
+                    service.OnCreate();
+                }
+                service.OnStartCommand(intent, StartCommandFlags.None, ++serviceStarts);
             });
             return new ComponentName(Application.Context, type);
+        }
+
+        // True when the service was running; it is destroyed.
+        internal bool StopService(Intent intent)
+        {
+            var type = Package?.Resolve(intent, typeof(Service));
+            if (type == null || !services.Remove(type, out var service))
+            {
+                return false;
+            }
+            Looper.MainLooper.Post(service.OnDestroy);
+            return true;
         }
 
         // A push message: Firebase hands its extras to the app's service whose intent filter takes the messaging event.
@@ -465,8 +483,11 @@ namespace AndroidDevice
             Settle();
         }
 
+        // The contacts provider's data table: the contacts the person added.
         internal Android.Database.ICursor Query(Android.Net.Uri uri, string[] projection, string selection, string[] selectionArgs) =>
-            new Android.Database.ContactsCursor(Contacts, projection);
+            uri.ToString() == Android.Provider.ContactsContract.Data.ContentUri.ToString()
+                ? new Android.Database.ContactsCursor(Contacts, projection)
+                : throw new Java.Lang.IllegalArgumentException("Unknown URI " + uri);
 
         // ---- the hardware the person plays ------------------------------------------------------------------
 

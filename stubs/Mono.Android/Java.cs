@@ -40,6 +40,19 @@ namespace Java.Lang
         public static explicit operator string(Object value) => value?.ToString();
     }
 
+    // A Java enum as Xamarin binds it: a class with one instance a value.
+    public abstract class Enum : Object
+    {
+        readonly string name;
+
+        protected Enum(string name)
+        {
+            this.name = name;
+        }
+
+        public override string ToString() => name;
+    }
+
     public interface ICharSequence : IJavaObject
     {
     }
@@ -96,6 +109,12 @@ namespace Java.Lang
         public string SimpleName => Type.Name;
 
         public static Class FromType(Type type) => new Class(type);
+
+        // A field the class itself declares (a stand-in class has the .NET fields it has, not the Android class's).
+        public Java.Lang.Reflect.Field GetDeclaredField(string name) =>
+            Type.GetField(name, System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.DeclaredOnly) is System.Reflection.FieldInfo field
+                ? new Java.Lang.Reflect.Field(field)
+                : throw new NoSuchFieldException(name);
     }
 
     public interface IRunnable : IJavaObject
@@ -122,6 +141,20 @@ namespace Java.Lang
         }
 
         public Throwable(string message) : base(message)
+        {
+        }
+    }
+
+    public class NoSuchFieldException : ReflectiveOperationException
+    {
+        public NoSuchFieldException(string message) : base(message)
+        {
+        }
+    }
+
+    public class ReflectiveOperationException : Exception
+    {
+        public ReflectiveOperationException(string message) : base(message)
         {
         }
     }
