@@ -503,6 +503,11 @@ namespace AndroidDevice
             return answer.Task;
         }
 
+        // The same for a stand-in library: the answer comes back on the UI thread (the device is not kept busy while the
+        // person thinks); with no device there is nobody to answer, as if they cancelled.
+        public static void Ask(string kind, string prompt, Action<string> answered) =>
+            (current?.Request(kind, prompt) ?? Task.FromResult<string>(null)).ContinueWith(t => Looper.MainLooper.Post(() => answered(t.Result)));
+
         public bool Answer(string kind, string value)
         {
             (string kind, string prompt, TaskCompletionSource<string> answer) request;
