@@ -30,7 +30,6 @@ namespace Android.Animation
 
         public long Duration { get; private set; } = 300;
         public ITimeInterpolator Interpolator { get; private set; }
-        public Java.Lang.Object AnimatedValue { get; private set; }
 
         public void SetIntValues(params int[] values) => intValues = values ?? new int[0];
         public virtual ValueAnimator SetDuration(long duration)
@@ -47,7 +46,6 @@ namespace Android.Animation
             running = true;
             if (intValues.Length > 0)
             {
-                AnimatedValue = new Java.Lang.Integer(intValues[intValues.Length - 1]);
                 Animate(intValues[intValues.Length - 1]);
             }
             Looper.MainLooper.Post(() =>

@@ -18,7 +18,6 @@ namespace Android.Webkit
     public class WebView : ViewGroup
     {
         readonly Dictionary<string, Java.Lang.Object> interfaces = new Dictionary<string, Java.Lang.Object>();
-        WebViewClient client;
 
         public WebView(Context context) : base(context)
         {
@@ -29,23 +28,17 @@ namespace Android.Webkit
         }
 
         public WebSettings Settings { get; } = new WebSettings();
+        public WebViewClient WebViewClient { get; private set; }
 
         // What the view was last asked to show: a URL, or the data as a data: URL.
         public string Url { get; private set; }
 
         internal IReadOnlyDictionary<string, Java.Lang.Object> JavascriptInterfaces => interfaces;
 
-        public virtual void LoadUrl(string url) => Load(url);
-        public virtual void LoadData(string data, string mimeType, string encoding) => Load("data:" + mimeType + "," + data);
+        public virtual void LoadUrl(string url) => Url = url;
+        public virtual void LoadData(string data, string mimeType, string encoding) => Url = "data:" + mimeType + "," + data;
 
-        // The page loads at once and empty; the client hears that it has finished.
-        void Load(string url)
-        {
-            Url = url;
-            Looper.MainLooper.Post(() => client?.OnPageFinished(this, url));
-        }
-
-        public void SetWebViewClient(WebViewClient client) => this.client = client;
+        public void SetWebViewClient(WebViewClient client) => WebViewClient = client;
         public void SetInitialScale(int scaleInPercent)
         {
         }
