@@ -2,6 +2,7 @@
 // a small HTTP server on 127.0.0.1 working on in-memory data seeded from data.json. Licensing requests always refuse.
 // Start: dotnet run --project stubs/SPOTServer -- <port> [data file]; in-process: Server.Start(port).
 using System;
+using System.Buffers.Binary;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
@@ -21,7 +22,7 @@ public sealed class Server : IDisposable
 	class Fail : Exception { public Fail(string message) : base(message) { } }
 
 	static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
-	static readonly string[] SummaryFields = { "InvoiceID", "InvoiceKey", "SPAccountNodeID", "CurrentStatusID", "Voided", "PromisedDate", "Price", "Balance", "DepartmentGroupName", "DropoffDateTime", "ReadyDateTime", "SoldDateTime", "ServiceType", "RouteID", "RouteName", "LockerID", "LockerName" };
+	static readonly string[] SummaryFields = { "InvoiceID", "InvoiceKey", "SPAccountNodeID", "CurrentStatusID", "Voided", "PromisedDate", "Price", "Balance", "DepartmentGroupName", "DropoffDateTime", "ReadyDateTime", "SoldDateTime", "ServiceType", "RouteID", "RouteName", "LockerID", "LockerName", "OnStorageConveyor" };
 	static readonly string[] CustomerFields = { "FirstName", "LastName", "Birthdate", "EmailAddress", "EmailAddress2", "EmailAddress3", "EmailAddress4", "Password", "CleaningInstructions", "Locker", "LockerPIN", "BuildingName", "Title", "StatementDestination", "ReferralSource", "PrimaryAddress", "BillingAddress", "DeliveryAddress", "PrimaryGeoLocation", "BillingGeoLocation", "DeliveryGeoLocation", "Phones", "Preferences", "Notifications", "CustomerRouteInfo", "CustomFields" };
 	static readonly Dictionary<string, string> Lists = new Dictionary<string, string> { ["GetSettings"] = "Settings", ["GetStates"] = "States", ["StoreList"] = "Stores", ["GetPreferences"] = "Preferences", ["GetNotifications"] = "Notifications", ["GetCreditCardSettings"] = "CreditCardSettings" };
 
@@ -155,7 +156,7 @@ public sealed class Server : IDisposable
 			if (type == "GetToken") return new JsonObject { ["SessionID"] = NewSession(), ["UserAgent"] = S(env["UserAgent"]) };
 			var login = a["Login"] ?? new JsonObject();
 			var wc = Authenticate(S(login["User"]), S(login["Password"]), S(login["AuthProvider"]), S(login["AuthToken"]));
-			var orders = Invoices(wc).Where(i => Matches(i, (int)D(a["Params"]?["FilterTypeID"]))).ToList();
+			var orders = Listed(wc, a["Params"] ?? new JsonObject()).ToList();
 			return new JsonObject
 			{
 				["Message"] = $"{orders.Count} order(s)", ["StoreIDs"] = Strs(orders.Select(i => S(i["SPAccountNodeID"])).Distinct()),
@@ -223,7 +224,7 @@ public sealed class Server : IDisposable
 				var rc = Find("Customers", "EmailAddress", S(a["EmailAddress"])) ?? throw new Fail("Email address not found");
 				var key = Guid.NewGuid().ToString("N");
 				_codes[key] = S(rc["CustomerID"]);
-				if (B(a["SendEmail"])) Send(S(rc["EmailAddress"]), $"Password reset: {S(a["ResetFinishURL"])}?key={key}");
+				if (B(a["SendEmail"])) Send(S(rc["EmailAddress"]), $"Password reset: {(S(a["ResetFinishURL"]) ?? "").TrimEnd('/')}/{key}");
 				return new JsonObject { ["EmailAddress"] = S(rc["EmailAddress"]), ["IPAddress"] = S(a["IPAddress"]), ["RememberKey"] = B(a["SendEmail"]) ? null : key, ["SendEmail"] = B(a["SendEmail"]) };
 			case "RememberPasswordFinish":
 				if (!_codes.Remove(S(a["RememberKey"]) ?? "", out var resetId)) throw new Fail("Invalid or expired password reset key");
@@ -239,9 +240,11 @@ public sealed class Server : IDisposable
 				var mc = ByPhone(S(a["PhoneNumber"]));
 				if (mc == null || !_codes.TryGetValue(Digits(S(a["PhoneNumber"])), out var code) || code != S(a["MobileLoginCode"]))
 					return new JsonObject { ["Success"] = false, ["Message"] = "Invalid login code" };
+				if (type == "ResetWithMobileLoginCode" && Find("Customers", "EmailAddress", S(a["EmailAddress"])) is JsonObject taken && taken != mc)
+					return new JsonObject { ["Success"] = false, ["Message"] = "Email address is already in use" };
 				_codes.Remove(Digits(S(a["PhoneNumber"])));
-				if (type == "ResetWithMobileLoginCode")
-					foreach (var k in new[] { "EmailAddress", "Password" }) if (!string.IsNullOrEmpty(S(a[k]))) mc[k] = S(a[k]);
+				if (type == "ResetWithMobileLoginCode" && !string.IsNullOrEmpty(S(a["EmailAddress"]))) mc["EmailAddress"] = S(a["EmailAddress"]);
+				if (type == "ResetWithMobileLoginCode" && !string.IsNullOrEmpty(S(a["Password"]))) SetPassword(mc, S(a["Password"]));
 				var result = new JsonObject { ["Success"] = true, ["Message"] = "", ["CustomerInfo"] = new JsonObject
 					{ ["CustomerID"] = S(mc["CustomerID"]), ["CustomerKey"] = S(mc["CustomerKey"]), ["Name"] = S(mc["Name"]), ["EmailAddress"] = S(mc["EmailAddress"]), ["StoreName"] = StoreName(mc["AccountNodeID"]) } };
 				var token = Guid.NewGuid().ToString("N");
@@ -266,7 +269,8 @@ public sealed class Server : IDisposable
 		{
 			case "CustomerDetailNoBarcodes":
 			case "CustomerDetail":
-				var view = type == "CustomerDetail" ? Public(c) : Public(c, "CustomerKeyBarcode");
+				var view = Public(c);
+				if (type == "CustomerDetail") view["CustomerKeyBarcode"] = Barcode(S(c["CustomerKey"]));
 				view["StoreName"] = StoreName(c["AccountNodeID"]);
 				view["InProcessOrderCount"] = Invoices(c).Count(i => D(i["CurrentStatusID"]) == 128);
 				view["ReadyOrderCount"] = Invoices(c).Count(i => D(i["CurrentStatusID"]) == 129);
@@ -310,14 +314,10 @@ public sealed class Server : IDisposable
 				var image = Objs("Coupons").FirstOrDefault(x => Same(x["CustomerID"], c["CustomerID"]) && Same(x["ID"], a["CouponInstanceID"])) ?? throw new Fail("Coupon not found");
 				return new JsonObject { ["CouponInstanceID"] = S(image["ID"]), ["ImageBase64"] = S(image["ImageBase64"]), ["DisplayImageVersionKey"] = S(image["DisplayImageVersionKey"]) };
 			case "InvoicesList":
-				var from = Date(a["StartDate"]);
-				var to = Date(a["EndDate"]).AddDays(1);
-				return Arr(Invoices(c).Where(i => Matches(i, (int)D(a["FilterTypeID"])) && Date(i["DropoffDateTime"]) >= from && Date(i["DropoffDateTime"]) < to).Select(Summary));
+				return Arr(Listed(c, a).Select(Summary));
 			case "InvoicesByGarment": return Arr(Invoices(c).Where(i => i["Items"].AsArray().Any(x => Same(x["HSL"], a["Barcode"]))).Select(Summary));
 			case "InvoiceDetail":
-				var detail = Summary(Invoice(c, a["InvoiceId"]));
-				detail["Items"] = Arr(Invoice(c, a["InvoiceId"])["Items"].AsArray().Select(x => Public((JsonObject)x, "ID", "HSL", "Category", "PriceLater")));
-				return detail;
+				return Detail(Invoice(c, a["InvoiceId"]));
 			case "CloseInvoice":
 				var closing = Invoice(c, a["InvoiceID"]);
 				if (D(closing["Balance"]) > 0) throw new Fail("The invoice has a balance");
@@ -367,7 +367,9 @@ public sealed class Server : IDisposable
 			case "DeliveryRequest":
 				a["ScheduledVisitID"] = Guid.NewGuid().ToString();
 				a["Kind"] = type;
-				return Record("Requests", a, id);
+				Record("Requests", a, id);
+				return type == "DeliveryRequest" ? new JsonObject { ["DeliveryId"] = S(a["ScheduledVisitID"]) }
+					: new JsonObject { ["PickupID"] = S(a["ScheduledVisitID"]), ["TransactionNumber"] = Objs("Requests").Count() };
 			case "DeletePickup":
 				var visit = Objs("Requests").FirstOrDefault(r => Same(r["ScheduledVisitID"], a["ScheduledVisitID"]) && Same(r["CustomerID"], c["CustomerID"])) ?? throw new Fail("Scheduled visit not found");
 				Replace("Requests", visit, null);
@@ -439,7 +441,12 @@ public sealed class Server : IDisposable
 		var cards = c["CreditCards"].AsArray();
 		foreach (var k in a["CreditCards"]?.AsArray() ?? new JsonArray())
 			if (cards.FirstOrDefault(x => Same(x["CardId"], k["CardId"])) is JsonNode card)
-				if (B(k["MarkDeleted"])) cards.Remove(card); else card["SetPrimary"] = B(k["SetPrimary"]);
+				if (B(k["MarkDeleted"])) cards.Remove(card);
+				else
+				{
+					card["SetPrimary"] = B(k["SetPrimary"]);
+					if (D(k["CardOrdinal"]) > 0) card["CardOrdinal"] = D(k["CardOrdinal"]);
+				}
 		foreach (var k in a["CreditCardsToSave"]?.AsArray() ?? new JsonArray())
 		{
 			var token = S(k["Token"]);
@@ -455,6 +462,7 @@ public sealed class Server : IDisposable
 				["CardOrdinal"] = cards.Count + 1, ["CardIsToken"] = token != null, ["SetPrimary"] = B(k["SetPrimary"]), ["MarkDeleted"] = false
 			});
 		}
+		c["CreditCards"] = new JsonArray(cards.OrderBy(x => D(x["CardOrdinal"])).Select(x => x.DeepClone()).ToArray());
 		return Ok;
 	}
 
@@ -464,6 +472,10 @@ public sealed class Server : IDisposable
 	IEnumerable<JsonObject> Invoices(JsonObject c) => Objs("Invoices").Where(i => Same(i["CustomerID"], c["CustomerID"]));
 
 	JsonObject Invoice(JsonObject c, JsonNode id) => Invoices(c).FirstOrDefault(i => Same(i["InvoiceID"], id)) ?? throw new Fail("Invoice not found");
+
+	// The customer's invoices of a GetInvoiceListArgs: its filter, dropped off from StartDate through EndDate (where given).
+	IEnumerable<JsonObject> Listed(JsonObject c, JsonNode a) => Invoices(c).Where(i => Matches(i, (int)D(a["FilterTypeID"]))
+		&& Date(i["DropoffDateTime"]) >= Date(a["StartDate"]) && (a["EndDate"] == null || Date(i["DropoffDateTime"]) < Date(a["EndDate"]).AddDays(1)));
 
 	// FilterTypeID flags: 1 ready on the rack, 2 and 4 in process, 8 sold or closed, 128 also ready for delivery or locker.
 	static bool Matches(JsonObject i, int filter)
@@ -483,9 +495,41 @@ public sealed class Server : IDisposable
 		return o;
 	}
 
+	// The invoice with its items, totals (items with their adjustments and alterations, less discount and coupons, plus taxes),
+	// payments and the locker it waits in; the lists are always there, possibly empty.
+	JsonObject Detail(JsonObject i)
+	{
+		var o = Summary(i);
+		var items = i["Items"].AsArray().OfType<JsonObject>().ToList();
+		o["Items"] = Arr(items.Select(x =>
+		{
+			var item = Public(x, "ID", "HSL", "Category", "PriceLater");
+			item["CategoryName"] = S(x["Category"]);
+			item["Quantity"] ??= 1;
+			foreach (var k in new[] { "Details", "Adjustments", "Alterations", "Comments" }) item[k] ??= new JsonArray();
+			return item;
+		}));
+		decimal Sum(JsonNode list) => list?.AsArray().Sum(x => D(x["Amount"])) ?? 0;
+		var subTotal = items.Sum(x => D(x["Price"]) + Sum(x["Adjustments"]) + Sum(x["Alterations"]));
+		var discount = D(i["Discount"]?["Amount"]);
+		o["SubTotal"] = Money(subTotal);
+		o["EnviroTax"] = Money(D(i["EnviroTax"]));
+		o["TaxTotal"] = Money(D(i["Tax"]));
+		o["Total"] = Money(subTotal - discount - Sum(i["Coupons"]) + D(i["EnviroTax"]) + D(i["Tax"]));
+		o["DiscountName"] = S(i["Discount"]?["Name"]);
+		o["DiscountTotal"] = Money(discount);
+		o["Coupons"] = i["Coupons"]?.DeepClone() ?? new JsonArray();
+		o["Payments"] = i["Payments"]?.DeepClone() ?? new JsonArray();
+		var locker = Objs("LockerOrders").FirstOrDefault(l => Same(l["InvoiceID"], i["InvoiceID"]));
+		o["LockerNumber"] = S(locker?["LockerKey"]);
+		o["LockerPIN"] = S(locker?["CustomerLockerPIN"]);
+		o["LockerPINType"] = S(locker?["CustomerLockerPINType"]);
+		return o;
+	}
+
 	JsonNode PrimaryCard(JsonObject c) => c["CreditCards"].AsArray().Where(x => !B(x["CardDisabled"])).OrderBy(x => !B(x["SetPrimary"])).FirstOrDefault();
 
-	// Pays the listed invoices, with the primary card or else the cash credit.
+	// Pays the listed invoices as CheckPaymentStatus tells: the cash credit first, the primary card for the rest; each payment goes on its invoice.
 	JsonNode Pay(JsonObject c, JsonObject a)
 	{
 		var card = PrimaryCard(c);
@@ -495,22 +539,29 @@ public sealed class Server : IDisposable
 		foreach (var invoiceId in (S(a["OrderIDList"]) ?? "").Split(',', StringSplitOptions.RemoveEmptyEntries))
 		{
 			var i = Invoice(c, invoiceId.Trim());
-			var amount = Math.Min(left, D(i["Balance"]));
-			if (amount <= 0) continue;
-			left -= amount;
-			i["Balance"] = (D(i["Balance"]) - amount).ToString("0.00", Inv);
-			if (card == null) c["CashCreditBalance"] = D(c["CashCreditBalance"]) - amount;
-			paid.Add(new JsonObject { ["InvoiceID"] = S(i["InvoiceID"]), ["Amount"] = amount, ["PaymentType"] = card == null ? "Cash Credit" : S(card["CardInfo"]) });
+			var due = Math.Min(left, D(i["Balance"]));
+			if (due <= 0) continue;
+			left -= due;
+			i["Balance"] = Money(D(i["Balance"]) - due);
+			var cash = Math.Min(due, D(c["CashCreditBalance"]));
+			c["CashCreditBalance"] = D(c["CashCreditBalance"]) - cash;
+			foreach (var (tender, amount) in new[] { ("Cash Credit", cash), ("Credit Card", due - cash) }.Where(p => p.Item2 > 0))
+			{
+				paid.Add(new JsonObject { ["InvoiceID"] = S(i["InvoiceID"]), ["Amount"] = amount, ["PaymentType"] = tender });
+				(i["Payments"] ??= new JsonArray()).AsArray().Add(new JsonObject
+					{ ["AppliedAmount"] = Money(amount), ["DetailField"] = tender == "Credit Card" ? S(card["CardInfo"]) : "", ["StatusDateTime"] = DateTime.Now.ToString("s"), ["TenderTypeToken"] = tender });
+			}
 		}
 		return paid;
 	}
 
-	// The customer's route visits; a visit the customer asked for (PickupRequest/DeliveryRequest on its date) is scheduled.
+	// The customer's route visits by date; a visit the customer asked for (PickupRequest/DeliveryRequest on its date) is scheduled.
+	// A visit's Ordinal is its index in its own list, as the client reads the lists by it.
 	JsonObject Visits(JsonObject c, decimal addressTypeId)
 	{
 		var result = new JsonObject { ["PickupVisits"] = new JsonArray(), ["DeliveryVisits"] = new JsonArray(), ["PickupDeliveryAssociationList"] = new JsonArray() };
 		if (c["RouteID"] == null) { result["ErrorMessage"] = "Customer is not on a route"; return result; }
-		foreach (var v in Objs("Visits").Where(v => Same(v["RouteID"], c["RouteID"])))
+		foreach (var v in Objs("Visits").Where(v => Same(v["RouteID"], c["RouteID"])).OrderBy(v => Date(v["ETAStart"])))
 		{
 			var pickup = S(v["VisitType"]) == "P";
 			var request = Objs("Requests").FirstOrDefault(r => Same(r["CustomerID"], c["CustomerID"]) && Date(pickup ? r["PickupDate"] : r["DeliveryDate"]).Date == Date(v["ETAStart"]).Date);
@@ -522,7 +573,9 @@ public sealed class Server : IDisposable
 			o["Address"] = c["PrimaryAddress"]?.DeepClone() ?? new JsonObject();
 			o["Address"]["AddressTypeID"] = addressTypeId;
 			o["Location"] = c["PrimaryGeoLocation"]?.DeepClone();
-			result[pickup ? "PickupVisits" : "DeliveryVisits"].AsArray().Add(o);
+			var visits = result[pickup ? "PickupVisits" : "DeliveryVisits"].AsArray();
+			o["Ordinal"] = visits.Count;
+			visits.Add(o);
 		}
 		foreach (var p in result["PickupVisits"].AsArray())
 			result["PickupDeliveryAssociationList"].AsArray().Add(new JsonObject
@@ -583,7 +636,15 @@ public sealed class Server : IDisposable
 
 	JsonObject LockerOrders(JsonObject c)
 	{
-		var orders = Objs("LockerOrders").Where(o => Same(o["CustomerID"], c["CustomerID"])).ToList();
+		var orders = Objs("LockerOrders").Where(o => Same(o["CustomerID"], c["CustomerID"])).Select(o =>
+		{
+			var x = Public(o);
+			var bank = Find("LockerBanks", "LocalNodeKey", S(o["LockerBankKey"]));
+			foreach (var k in new[] { "InteriorDirections", "DropoffInstructions", "PickupInstructions" }) x["LockerBank" + k] = S(bank?[k]);
+			x["CustomerPhone"] = Phone(c);
+			if (Find("Invoices", "InvoiceID", S(o["InvoiceID"])) is JsonObject i) { x["InvoicePrice"] = D(i["Price"]); x["InvoiceBalance"] = D(i["Balance"]); }
+			return x;
+		}).ToList();
 		return new JsonObject
 		{
 			["Summary"] = Arr(orders.GroupBy(o => S(o["LockerBankKey"])).Select(g => new JsonObject
@@ -591,7 +652,7 @@ public sealed class Server : IDisposable
 				["LockerBankKey"] = g.Key, ["OrderCount"] = g.Count(), ["TotalPieceCount"] = g.Sum(o => D(o["InvoicePieceCount"])), ["TotalPrice"] = g.Sum(o => D(o["InvoicePrice"])),
 				["TotalBalance"] = g.Sum(o => D(o["InvoiceBalance"])), ["LockerPINType"] = S(g.First()["CustomerLockerPINType"]), ["LockerPIN"] = S(g.First()["CustomerLockerPIN"])
 			})),
-			["Orders"] = Arr(orders.Select(o => Public(o)))
+			["Orders"] = Arr(orders)
 		};
 	}
 
@@ -829,4 +890,47 @@ public sealed class Server : IDisposable
 	static bool Same(JsonNode a, JsonNode b) => S(a) != null && string.Equals(S(a), S(b), StringComparison.OrdinalIgnoreCase);
 	static bool Contains(string text, string part) => !string.IsNullOrEmpty(part) && (text ?? "").IndexOf(part, StringComparison.OrdinalIgnoreCase) >= 0;
 	static string Digits(string s) => new string((s ?? "").Where(char.IsDigit).ToArray());
+	static string Money(decimal d) => d.ToString("0.00", Inv);
+
+	// The text as a Code 39 barcode (narrow module one pixel, wide three), a grey PNG 40 pixels high, as a data URI. A character's
+	// 5 bars and 4 spaces have 3 wide ones: the bar pair by its place in the set modulo 10, the space by its tens.
+	static string Barcode(string text)
+	{
+		const string set = "1234567890ABCDEFGHIJKLMNOPQRSTUVWXYZ-. *";
+		int[][] wideBars = { new[] { 0, 8 }, new[] { 2, 8 }, new[] { 0, 2 }, new[] { 4, 8 }, new[] { 0, 4 }, new[] { 2, 4 }, new[] { 6, 8 }, new[] { 0, 6 }, new[] { 2, 6 }, new[] { 4, 6 } };
+		var row = new List<byte> { 0 };
+		row.AddRange(Enumerable.Repeat((byte)255, 10));
+		foreach (var n in ("*" + (text ?? "").ToUpperInvariant() + "*").Select(ch => set.IndexOf(ch)).Where(n => n >= 0))
+			for (int e = 0; e < 10; e++)
+				row.AddRange(Enumerable.Repeat((byte)(e % 2 == 0 && e < 9 ? 0 : 255), wideBars[n % 10].Contains(e) || e == new[] { 3, 5, 7, 1 }[n / 10] ? 3 : 1));
+		row.AddRange(Enumerable.Repeat((byte)255, 9));
+		var header = new byte[13];
+		BinaryPrimitives.WriteInt32BigEndian(header, row.Count - 1);
+		BinaryPrimitives.WriteInt32BigEndian(header.AsSpan(4), 40);
+		header[8] = 8;
+		var pixels = new MemoryStream();
+		using (var z = new ZLibStream(pixels, CompressionLevel.Fastest)) for (int y = 0; y < 40; y++) z.Write(row.ToArray());
+		var png = new MemoryStream();
+		png.Write(new byte[] { 137, 80, 78, 71, 13, 10, 26, 10 });
+		Chunk(png, "IHDR", header);
+		Chunk(png, "IDAT", pixels.ToArray());
+		Chunk(png, "IEND", new byte[0]);
+		return "data:image/png;base64," + Convert.ToBase64String(png.ToArray());
+	}
+
+	static void Chunk(Stream png, string type, byte[] data)
+	{
+		var b = new byte[data.Length + 12];
+		BinaryPrimitives.WriteInt32BigEndian(b, data.Length);
+		Encoding.ASCII.GetBytes(type, 0, 4, b, 4);
+		data.CopyTo(b, 8);
+		uint crc = ~0u;
+		for (int i = 4; i < b.Length - 4; i++)
+		{
+			crc ^= b[i];
+			for (int k = 0; k < 8; k++) crc = (crc >> 1) ^ (0xEDB88320u & (0u - (crc & 1)));
+		}
+		BinaryPrimitives.WriteUInt32BigEndian(b.AsSpan(b.Length - 4), ~crc);
+		png.Write(b);
+	}
 }

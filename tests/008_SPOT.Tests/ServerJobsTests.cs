@@ -78,6 +78,23 @@ namespace SPOT.Mobile.Client.Core.Tests
         }
 
         [Fact]
+        public async Task Mobile_code_reset_gives_email_and_password_and_ends_the_call_for_a_change()
+        {
+            var lee = _server.Data["Customers"].AsArray().Single(c => (string)c["CustomerKey"] == "C1004");
+            lee["ChangePassword"] = true;
+            await _customers.GenerateMobileLoginCode(new GenerateMobileLoginCodeParams { PhoneNumber = "217-555-0333" }, r => { });
+            var args = new ResetWithMobileLoginCodeParams { PhoneNumber = "2175550333", MobileLoginCode = _server.Outbox.Last().Split(' ').Last(), EmailAddress = Jane, Password = "LeeFox12" };
+            ResetWithMobileLoginCodeReturnObject reset = null;
+            await _customers.ResetWithMobileLoginCode(args, r => reset = r);
+            Assert.Equal((false, "Email address is already in use"), (reset.Success, reset.Message));
+
+            args.EmailAddress = "lee@example.test";
+            await _customers.ResetWithMobileLoginCode(args, r => reset = r);
+            Assert.Equal("Fox, Lee", reset.CustomerInfo.Name);
+            Assert.False((await _customers.Login("lee@example.test", "LeeFox12")).ChangePassword);
+        }
+
+        [Fact]
         public async Task Password_change_prompt_reminder_and_change()
         {
             const string kim = "kim@example.test";
@@ -86,7 +103,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.StartsWith("This password is not secure", session.PasswordComment);
 
             await _customers.RememberPasswordRequest(new RememberPasswordModel { EmailAddress = kim, ResetFinishURL = "https://reset.test/finish" });
-            var key = _server.Outbox.Last().Split("key=").Last();
+            var key = _server.Outbox.Last().Split('/').Last();
 
             Assert.True(await _customers.ChangePasswordRequest(new ChangePasswordModel { Guid = key, Password = "NewPass99" }));
             Assert.False((await _customers.Login(kim, "NewPass99")).ChangePassword);
@@ -147,7 +164,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             var notifications = await Last<GetNotificationsListReturnObject>(h => _customers.GetNotifications(h, CachePolicy.OnlyActualData));
             Assert.Equal(3, notifications.Count);
             var byType = await Last<GetNotificationsV2ReturnObject>(h => _customers.GetNotificationsV2(h, CachePolicy.OnlyActualData));
-            Assert.Equal(new[] { "Email", "SMS" }, byType.NotificationTypes.Single(t => t.Name == "OrderReady").AllowedMethods);
+            Assert.Equal(new[] { "Email1", "PhoneSMS" }, byType.NotificationTypes.Single(t => t.Name == "OrderReady").AllowedMethods);
         }
 
         [Fact]
@@ -173,6 +190,11 @@ namespace SPOT.Mobile.Client.Core.Tests
             var saved = await Last<List<CreditCardModel>>(h => _customers.GetCreditCards(h));
             Assert.Equal("MasterCard *4444", saved.Single(c => c.SetPrimary).CardNumber);
             Assert.Equal(cards.Count, saved.Count);
+
+            saved.Reverse();
+            for (int i = 0; i < saved.Count; i++) saved[i].CardOrdinal = i + 1;
+            await _customers.SaveCreditCards(saved);
+            Assert.Equal(saved.Select(c => c.CardNumber), (await Last<List<CreditCardModel>>(h => _customers.GetCreditCards(h))).Select(c => c.CardNumber));
         }
 
         [Fact]
@@ -183,15 +205,25 @@ namespace SPOT.Mobile.Client.Core.Tests
             Func<InvoiceFilterType, Task<List<OrderItem>>> byState = async filter =>
                 (await Last<List<OrderByStore>>(h => orders.GetOrderByStoresAsync(filter, h))).SelectMany(s => s.OrderItems).ToList();
 
-            var inProcess = (await byState(InvoiceFilterType.Processing)).Single();
-            Assert.Equal("100201", inProcess.InvoiceKey);
-            Assert.Equal("100150", (await byState(InvoiceFilterType.SoldClosed)).Single().InvoiceKey);
+            var inProcess = await byState(InvoiceFilterType.Processing);
+            Assert.Equal(new[] { "100201", "100204" }, inProcess.Select(o => o.InvoiceKey).OrderBy(k => k));
+            var sold = await byState(InvoiceFilterType.SoldClosed);
+            Assert.Equal(new[] { "100100", "100150" }, sold.Select(o => o.InvoiceKey).OrderBy(k => k));
             var ready = await Last<List<OrderByStore>>(h => orders.GetOrderByStoresAsync(InvoiceFilterType.ReadyDelivery, h));
             Assert.Equal(new[] { "Main Street", "Lakeside" }, ready.Select(s => s.Name));
+            Assert.Equal(2, ready.SelectMany(s => s.OrderItems).Count(o => o.OnStorageConveyor));
 
-            var detail = await Last<GetInvoiceDetailsReturnObject>(h => orders.GetOrderDetails(inProcess.InvoiceID, h));
+            var detail = await Last<GetInvoiceDetailsReturnObject>(h => orders.GetOrderDetails(inProcess.Single(o => o.InvoiceKey == "100201").InvoiceID, h));
             Assert.Equal(3, detail.PieceCount);
             Assert.Equal(new[] { "Shirt", "Jacket" }, detail.Items.Select(i => i.Description));
+            Assert.Equal(("Shirts", 2, "Replaced a missing button"), (detail.Items[0].CategoryName, detail.Items[0].Quantity, detail.Items[0].Comments.Single().Comment));
+            Assert.Empty(detail.Items[1].Details);
+            Assert.Empty(detail.Payments);
+            // 8.00 less the 1.85 coupon, plus 0.50 and 0.60 of taxes
+            var closed = await Last<GetInvoiceDetailsReturnObject>(h => orders.GetOrderDetails(sold.Single(o => o.InvoiceKey == "100150").InvoiceID, h));
+            Assert.Equal(("8.00", "0.50", "0.60", "7.25"), (closed.SubTotal, closed.EnviroTax, closed.TaxTotal, closed.Total));
+            Assert.Equal("Shirt Special", closed.Coupons.Single().Name);
+            Assert.Equal("7.25", closed.Payments.Single().AppliedAmount);
         }
 
         [Fact]
@@ -204,14 +236,14 @@ namespace SPOT.Mobile.Client.Core.Tests
 
             // a filter not read yet comes from the server; a read replaces the entries of its own filter only
             await soldClosed();
-            Assert.Equal("100201", (await inProcess(CachePolicy.CachedOrActualData)).Single().InvoiceKey);
+            Assert.Equal(2, (await inProcess(CachePolicy.CachedOrActualData)).Count);
             await inProcess(CachePolicy.OnlyActualData);
             await soldClosed();
-            Assert.Equal("100201", (await inProcess(CachePolicy.OnlyCachedData)).Single().InvoiceKey);
+            Assert.Equal(new[] { "100201", "100204" }, (await inProcess(CachePolicy.OnlyCachedData)).Select(i => i.InvoiceKey));
 
             var lockers = await Last<ReadyOrdersSummaryInfo>(h => orders.GetSummaryInfoForReadyOrdersByStore(Lakeside, InvoiceServiceType.Locker, h, CachePolicy.OnlyActualData));
             Assert.Equal(3, lockers.TotalPieceCount);
-            Assert.Equal(Lakeside, (await Last<List<Guid>>(h => orders.GetReadyOrdersStoreIds(InvoiceServiceType.Locker, h))).Single());
+            Assert.Equal(new[] { Lakeside, MainStore }, await Last<List<Guid>>(h => orders.GetReadyOrdersStoreIds(InvoiceServiceType.Locker, h)));
         }
 
         [Fact]
@@ -220,20 +252,25 @@ namespace SPOT.Mobile.Client.Core.Tests
             await LoginJane();
             var orders = _f.App.Services.Order;
             var summary = await Last<GetReadyOrdersSummaryResponse>(h => orders.GetReadyOrdersSummary(h, CachePolicy.OnlyActualData));
-            var ready = summary.Invoices.Invoices.Single();
-            Assert.Equal("100202", ready.InvoiceKey);
+            Assert.Equal(new[] { "100202", "100206" }, summary.Invoices.Invoices.Select(i => i.InvoiceKey));
+            var ready = summary.Invoices.Invoices[0];
             Assert.True(summary.Delivery.CanScheduleDelivery);
             Assert.Equal("Station Lockers", summary.Lockers.Summary.Single().LockerBankKey);
 
             var check = await Last<CheckScheduleDeliveryReturnObject>(h => orders.CheckScheduleDelivery(new CheckScheduleDeliveryParams { ReturnOrders = true }, h));
-            Assert.Equal(ready.InvoiceID, check.Invoices.Single().InvoiceID);
+            Assert.Contains(check.Invoices, i => i.InvoiceID == ready.InvoiceID);
 
             var status = await Last<CustomerPaymentStatus>(h => _customers.CheckPaymentStatus(new CheckPaymentStatusParams { Amount = 18m }, h));
             Assert.True(status.AmountWillClear);
             Assert.Equal(13m, status.PaymentTypes.Single(t => t.PaymentType == "Credit Card").AvailableAmount);
             var paid = await Last<List<CustomerPaymentData>>(h => _customers.PayCustomerOrders(
                 new PayCustomerOrdersParams { StoreID = ready.SPAccountNodeID, OrderIDList = ready.InvoiceID.ToString(), Amount = 18m, Context = "Delivery", Origin = "M" }, h));
-            Assert.Equal(18m, paid.Single().Amount);
+            Assert.Equal(new[] { ("Cash Credit", 5m), ("Credit Card", 13m) }, paid.Select(p => (p.PaymentType, p.Amount)));
+            var unpaidLocker = summary.Lockers.Orders.Single(o => o.CustomerLockerPINType == "R" && o.InvoiceBalance > 0);
+            paid = await Last<List<CustomerPaymentData>>(h => _customers.PayCustomerOrders(
+                new PayCustomerOrdersParams { OrderIDList = unpaidLocker.InvoiceID.ToString(), Amount = unpaidLocker.InvoiceBalance, Context = "Delivery", Origin = "M" }, h));
+            Assert.Equal(("Credit Card", 14m), (paid.Single().PaymentType, paid.Single().Amount));
+            Assert.All((await Last<LockerOrders>(h => _f.App.Services.Locker.GetLockerOrders(h))).Orders, o => Assert.Equal(0m, o.InvoiceBalance));
 
             await _customers.ConvertToDelivery(new ConvertToDeliveryArgs { RouteID = NorthRoute, PickupType = 1, DeliveryType = 1 });
             summary = await Last<GetReadyOrdersSummaryResponse>(h => orders.GetReadyOrdersSummary(h, CachePolicy.OnlyActualData));
@@ -241,6 +278,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             var detail = await Last<GetInvoiceDetailsReturnObject>(h => orders.GetOrderDetails(ready.InvoiceID, h));
             Assert.Equal("D", detail.ServiceType);
             Assert.Equal("0.00", detail.Balance);
+            Assert.Equal(new[] { "Cash Credit", "Credit Card" }, detail.Payments.Select(p => p.TenderTypeToken));
         }
 
         [Fact]
@@ -274,7 +312,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Contains(history, c => c.Name == "Old Offer");
             Assert.Equal(current.Count, (await Last<GetCouponsListReturnObject>(h => coupons.GetCoupons(new GetCouponsArgs(), h, CachePolicy.OnlyCachedData))).Count);
             var redeemed = await Last<GetRedeemedCouponsListReturnObject>(h => coupons.GetRedeemedCoupons(h, CachePolicy.CachedOrActualData));
-            Assert.Equal("Shirt Special", redeemed.Single().Name);
+            Assert.Equal(new[] { "Shirt Special", "Summer Deal" }, redeemed.Select(c => c.Name));
 
             var id = current.Single(c => c.Name == "Ten Off").ID;
             var image = await Last<GetCouponImageReturnObject>(h => coupons.GetCouponImage(new GetCouponImageArgs { CouponInstanceID = id }, h, CachePolicy.CachedOrActualData));
@@ -285,11 +323,11 @@ namespace SPOT.Mobile.Client.Core.Tests
         public async Task Gift_cards_list_and_add()
         {
             await LoginJane();
-            Assert.Equal("GC1000", (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Single().GiftCardBarcode);
+            Assert.Equal(new[] { "GC1000", "GC1500" }, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Select(g => g.GiftCardBarcode));
 
             var added = await _customers.AddGiftCards(new AddGiftCardModel { Number = "GC2000" });
             Assert.Equal("50.00", added.Balance);
-            Assert.Equal(2, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Count);
+            Assert.Equal(3, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Count);
         }
 
         [Fact]
@@ -327,7 +365,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             var settings = await Last<GetSettingsReturnObject>(h => _customers.GetSettings(h, CachePolicy.CachedOrActualData));
             Assert.Equal("Springfield Cleaners", settings.CustomerConnectSettings.General.BrandName);
             Assert.Equal("Free Cleaning", settings.CustomerConnectSettings.General.CustomerReferral.ReferralCoupon);
-            Assert.Equal("True", settings.CustomerConnectSettings.CreditCards.EnableTokens);
+            Assert.Equal("1", settings.CustomerConnectSettings.CreditCards.EnableTokens);
 
             var locality = await Last<LocalitySettingsReturnObject>(h => _f.App.Services.Locality.GetLocalitySettings(h));
             Assert.Equal("US", locality.LocalityNameShort);
@@ -352,13 +390,35 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal("Main Street", route.DropStoreName);
             Assert.Null(await _customers.GetRouteID(new GeoLocation { Latitude = 39.76, Longitude = -89.68 }));
 
-            var stop = (await Last<List<MultiCustomerStop>>(h => _customers.RetrieveMultiCustomerStopsByAddress(
-                new AddressModel { Address1 = "200 Tower Ave", City = "Springfield", State = "IL", Zip = "62702" }, h))).Single();
+            var stops = await Last<List<MultiCustomerStop>>(h => _customers.RetrieveMultiCustomerStopsByAddress(
+                new AddressModel { Address1 = "200 Tower Ave", City = "Springfield", State = "IL", Zip = "62702" }, h));
+            Assert.Equal(new[] { "Tower Lobby", "Tower Mailroom" }, stops.Select(s => s.ToString()));
+            var stop = stops[0];
             var id = await _customers.SaveServicePlanCustomer(new ServicePlanStopMultiCustomer { ServicePlanStopID = stop.RouteStopID, CustomerAddress2 = "Suite 9" });
             var onStop = await Last<List<ServicePlanStopMultiCustomer>>(h => _customers.RetrieveServicePlanCustomers(
                 new ServicePlanCustomerIDParams { ServicePlanStopID = stop.RouteStopID.ToString() }, h));
             Assert.Contains(onStop, c => c.ID == id && c.CustomerID == JaneID && c.CustomerAddress2 == "Suite 9");
             Assert.Equal(2, onStop.Count);
+        }
+
+        [Fact]
+        public async Task Route_visits_pickup_request_and_cancel()
+        {
+            await LoginJane();
+            Func<Task<GetProspectiveRouteVisitsReturnObject>> visits = () => Last<GetProspectiveRouteVisitsReturnObject>(h => _customers.GetProspectiveRouteVisits(h));
+            var offered = await visits();
+            var pickup = offered.PickupVisits[offered.GetDefaultPickupVisit()];
+            var delivery = offered.DeliveryVisits[offered.GetDefaultDeliveryVisit(pickup.Ordinal)];
+            Assert.Equal((2, 2), (offered.PickupVisits.Count, offered.DeliveryVisits.Count));
+
+            var request = await _f.App.SPOTAPIClient.SaveRouteVisitRequest(new SaveRouteVisitRequestArgs
+                { PickupDate = pickup.ETAStart, DeliveryDate = delivery.ETAStart, PickupRouteID = pickup.RouteID, InstructionsRequests = "Ring twice" });
+            var scheduled = await visits();
+            Assert.Equal(request.PickupID.ToString(), scheduled.PickupVisits[pickup.Ordinal].ScheduledVisitID);
+            Assert.True(scheduled.DeliveryVisits[delivery.Ordinal].CustomerIsScheduled);
+
+            await _f.App.SPOTAPIClient.SaveRouteVisitDelete(request.PickupID.ToString(), pickup.ETAStart, "");
+            Assert.DoesNotContain((await visits()).PickupVisits, v => v.CustomerIsScheduled);
         }
 
         [Fact]
