@@ -164,10 +164,6 @@ namespace Android.Widget
         {
         }
 
-        public void ScrollTo(int x, int y)
-        {
-        }
-
         public void SmoothScrollTo(int x, int y)
         {
         }

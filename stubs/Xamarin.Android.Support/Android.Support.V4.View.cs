@@ -141,7 +141,7 @@ namespace Android.Support.V4.View
 
         public void AddOnPageChangeListener(IOnPageChangeListener listener) => listeners.Add(listener);
 
-        public void ScrollTo(int x, int y)
+        public override void ScrollTo(int x, int y)
         {
             ScrollX = x;
             ScrollY = y;
