@@ -135,12 +135,12 @@ namespace Android.Views
         public void SetBackgroundDrawable(Drawable background) => Background = background;
         public void SetMinimumHeight(int minHeight) => MinimumHeight = minHeight;
 
+        public void SetMinimumWidth(int minWidth) => MinimumWidth = minWidth;
+
         // The view's content is not drawn, so there is nothing to scroll; a pager keeps where it scrolled to.
         public virtual void ScrollTo(int x, int y)
         {
         }
-
-        public void SetMinimumWidth(int minWidth) => MinimumWidth = minWidth;
 
         // The window fills the 1080 x 1920 screen.
         public void GetWindowVisibleDisplayFrame(Rect outRect) => outRect.Set(0, 0, 1080, 1920);
