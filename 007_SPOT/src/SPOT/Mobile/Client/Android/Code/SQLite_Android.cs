@@ -5,7 +5,7 @@ using SQLite;
 
 namespace SPOT.Mobile.Client.Android.Code
 {
-    [Preserve(AllMembers = true)]
+    [global::Android.Runtime.Preserve(AllMembers = true)]
     public class SQLite_Android : ISQLiteConnectionProvider
     {
         public SQLiteConnection GetConnection()

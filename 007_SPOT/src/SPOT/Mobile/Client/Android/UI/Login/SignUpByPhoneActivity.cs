@@ -1,6 +1,7 @@
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Android.Code;
 using SPOT.Mobile.Client.Android.UI.AppWidget.Pickup;
+using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.UI.Home;
 using System;
 using System.Linq;

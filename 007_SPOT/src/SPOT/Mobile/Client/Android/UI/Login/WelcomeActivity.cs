@@ -19,6 +19,7 @@ using SPOT.Mobile.Client.Android.UI.Widget.ViewPagerIndicator;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Data.Entities;
 using Object = Java.Lang.Object;
+using ImageProperty = SPOT.AppFramework.ImageProperty;
 using SPOT.Mobile.Client.Android.UI.Franchise;
 using Xamarin.Facebook;
 using Xamarin.Facebook.Login;

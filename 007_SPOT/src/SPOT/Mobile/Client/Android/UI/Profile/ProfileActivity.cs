@@ -21,7 +21,6 @@ using SPOT.Mobile.Client.Core.Common;
 using SPOT.Mobile.Client.Android.Code.Extension;
 using System.Collections.Generic;
 using SPOT.Mobile.Client.Core.Common.Extensions;
-using Xamarin.Android.Net;
 using static Android.App.ActionBar;
 
 namespace SPOT.Mobile.Client.Android.UI.Profile
