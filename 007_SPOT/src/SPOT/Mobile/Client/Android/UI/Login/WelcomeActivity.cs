@@ -15,6 +15,7 @@ using SPOT.Mobile.Client.Core;
 using SPOT.Mobile.Client.Core.Services;
 using SPOT.Mobile.Client.Android.UI.Helper;
 using SPOT.Mobile.Client.Android.Code;
+using SPOT.Mobile.Client.Android.Code.Extension;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewPagerIndicator;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.Core.Data.Entities;

@@ -1120,7 +1120,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
 			var result = Validation();
 			var hasPrimaryAdress = model.BillingInfo.PrimaryAddress != null;
 
-			var validationResult = new ModelValidationResult(this.Settings, result);
+			var validationResult = new ModelValidationResult(Settings, result);
 			if ((!validationResult.IsValid || hasPrimaryAdress) && !Settings.Views.General.DisableAddressValidation)
 			{
 				return new SubmitResult(validationResult);

@@ -24,6 +24,7 @@ using SPOT.Mobile.Client.Core.UI.Address.Validators;
 using SPOT.Mobile.Client.Core.UI.CreditCard.Models;
 using SPOT.Mobile.Client.Core.UI.Profile.Models;
 using Button = SPOT.Mobile.Client.Android.UI.Widget.ViewBase.Button;
+using PhoneType = SPOT.Mobile.Client.Core.Common.Enums.PhoneType;
 
 namespace SPOT.Mobile.Client.Android.UI.SignUp
 {

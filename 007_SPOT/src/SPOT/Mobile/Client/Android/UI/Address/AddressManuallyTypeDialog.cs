@@ -13,7 +13,7 @@ using SPOT.Mobile.Client.Core.Common;
 using SPOT.Mobile.Client.Core.UI.Address.Models;
 using AppSettings = SPOT.Mobile.Client.AppFramework.AppSettings;
 
-namespace SPOT.Mobile.Client.Android.UI.Dialogs
+namespace SPOT.Mobile.Client.Android.UI.Address
 {
     /// <summary>
     /// The customer types the address by its parts; the address goes to the target fragment's OnActivityResult.
