@@ -186,6 +186,14 @@ namespace Android.Provider
 namespace Android.Locations
 {
     // A fix of the device's position (the person sets it with "location LAT LON").
+    // A location provider's state, as a location listener hears it.
+    public enum Availability
+    {
+        OutOfService = 0,
+        TemporarilyUnavailable = 1,
+        Available = 2
+    }
+
     public class Location : Java.Lang.Object
     {
         public Location(string provider)

@@ -96,7 +96,7 @@ namespace SPOT.Mobile.Client.Android.UI
 
         protected void ShowValidateError(ModelValidationResult validationResult)
         {
-            ShowValidateError(string.Join(Environment.NewLine, validationResult.Results.Select(r => r.ErrorMessage).ToList()));
+            ShowValidateError(string.Join(System.Environment.NewLine, validationResult.Results.Select(r => r.ErrorMessage).ToList()));
         }
 
         protected void ShowMessage(string message)

@@ -135,7 +135,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
 
         private void ShowValidateError(ModelValidationResult validationResult)
         {
-            string errorMessage = string.Join(Environment.NewLine, validationResult.Results.Select(r => r.ErrorMessage).ToList());
+            string errorMessage = string.Join(System.Environment.NewLine, validationResult.Results.Select(r => r.ErrorMessage).ToList());
 
             Toast.MakeText(Context, errorMessage, ToastLength.Short).Show();
         }

@@ -155,7 +155,7 @@ namespace SPOT.Mobile.Client.Android.UI.Login
 
       if (errorMessages.Count > 0)
       {
-        var messages = string.Join(Environment.NewLine, errorMessages);
+        var messages = string.Join(System.Environment.NewLine, errorMessages);
 
         Toast.MakeText(this, messages, ToastLength.Long)
           .Show();

@@ -210,7 +210,7 @@ namespace SPOT.Mobile.Client.Android.UI.Login
       {
         var messages = validationResults.Results.Select(r => r.ErrorMessage).ToList();
 
-        var result = string.Join(Environment.NewLine, messages);
+        var result = string.Join(System.Environment.NewLine, messages);
 
         Toast.MakeText(Activity, result, ToastLength.Long)
           .Show();

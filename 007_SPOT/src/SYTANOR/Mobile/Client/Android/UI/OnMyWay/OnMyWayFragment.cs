@@ -539,7 +539,7 @@ namespace SPOT.Mobile.Client.Android.UI.OnMyWay
                     {
                         using (var geocoder = new Geocoder(Context, Context.Resources.Configuration.Locale))
                         {
-                            IList<Address> addresses = await geocoder.GetFromLocationNameAsync(_store.MapAddress.Address1 + "," + _store.MapAddress.Zip, 1);
+                            IList<global::Android.Locations.Address> addresses = await geocoder.GetFromLocationNameAsync(_store.MapAddress.Address1 + "," + _store.MapAddress.Zip, 1);
                             if (addresses.Count > 0)
                             {
                                 loc.Latitude = addresses[0].Latitude;

@@ -139,7 +139,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                 _showErrors?.Cancel();
                 var errors = result.ValidateResult.Results.Where(r => !string.IsNullOrWhiteSpace(r.ErrorMessage))
                     .Select(r => r.ErrorMessage).ToList();
-                var errorsString = string.Join(Environment.NewLine, errors);
+                var errorsString = string.Join(System.Environment.NewLine, errors);
                 if (!string.IsNullOrWhiteSpace(errorsString))
                 {
                     _showErrors = Toast.MakeText(this, errorsString, ToastLength.Short);

@@ -30,6 +30,8 @@ using System.Threading.Tasks;
 
 namespace SPOT.Mobile.Client.Android.UI.Stores
 {
+	using Android = global::Android;
+
 	public class SelectStoresFragment : FragmentWithContextProperty, IOnMapReadyCallback, GoogleMap.IOnMyLocationChangeListener
 	{
 		int selectedItemPosition = -1;
@@ -136,7 +138,7 @@ namespace SPOT.Mobile.Client.Android.UI.Stores
 								.InvokeZoomControlsEnabled(false)
 								.InvokeCompassEnabled(true);
 
-							FragmentTransaction fragTx = FragmentManager.BeginTransaction();
+							Android.App.FragmentTransaction fragTx = FragmentManager.BeginTransaction();
 							mapFrag = MapFragment.NewInstance(mapOptions);
 							fragTx.Add(Resource.Id.map, mapFrag, "map");
 							fragTx.Commit();
@@ -350,7 +352,7 @@ namespace SPOT.Mobile.Client.Android.UI.Stores
 						try
 						{
 							Geocoder geoCoder = new Geocoder(Context, Context.Resources.Configuration.Locale);
-							IList<Address> results = await geoCoder.GetFromLocationNameAsync(store.Address + "," + store.Zip, 1);
+							IList<Android.Locations.Address> results = await geoCoder.GetFromLocationNameAsync(store.Address + "," + store.Zip, 1);
 							if (results.Count > 0)
 							{
 								store.GeoLatitude = results[0].Latitude;
