@@ -147,7 +147,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                 }
                 if (!string.IsNullOrEmpty(Settings.System.CCSignupURL))
                 {
-                    var CCURL = Settings.System.CCURL;
+                    var CCURL = Settings.System.CCURL.Value;
                     if (!string.IsNullOrEmpty(CCURL))
                     {
                         CCURL = CCURL.Replace("{{CCTENANT}}", Settings.System.CCTenant);

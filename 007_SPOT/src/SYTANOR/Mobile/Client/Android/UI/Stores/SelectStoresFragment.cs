@@ -456,7 +456,7 @@ namespace SPOT.Mobile.Client.Android.UI.Stores
 
 						if (hoursOfOperationList != null && hoursOfOperationList.Count != 0)
 						{
-							var dialog = StoresHoursDialog.CreateDialog(hoursOfOperationList, holidayScheduleEntries, Context, Settings.Views.Stores.TableEntryHoursButtonCaption.Value, positiveButton: new DialogHelper.DialogHelperButtonArgs(Settings.Views.General.Buttons.OKButtonCaption.Value, new EventHandler<Dialog>((o, shownDialog) => shownDialog.Dismiss())));
+							var dialog = StoresHoursDialog.CreateDialog(hoursOfOperationList, holidayScheduleEntries, Context, Settings.Views.Stores.TableEntryHoursButtonCaption.Value, positivebuttonArgs: new DialogHelper.DialogHelperButtonArgs(Settings.Views.General.Buttons.OKButtonCaption.Value, new EventHandler<Dialog>((o, shownDialog) => shownDialog.Dismiss())));
 							dialog.Show();
 						}
 						else
