@@ -101,14 +101,14 @@ namespace AndroidDevice
 
         public void Run(Action action) => Run(() => { action(); return 0; });
 
-        // Waits until the UI thread has nothing due and no async work of the app is running (network calls included).
+        // Waits until the UI thread has nothing due within a second and no async work of the app is running (network calls included).
         public bool Settle(int timeoutMillis = 30000)
         {
             var deadline = global::System.Environment.TickCount64 + timeoutMillis;
             var quietSince = -1L;
             while (global::System.Environment.TickCount64 < deadline)
             {
-                if (Looper.MainLooper.IsIdle(50))
+                if (Looper.MainLooper.IsIdle(1000))
                 {
                     if (quietSince < 0)
                     {
