@@ -73,12 +73,12 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
             Color textColor             = new Color(values.PrimaryColor);
             TextView welcomeMessage1 = FindViewById<TextView>(2131231081);
             welcomeMessage1.Text         = values.WelcomeMessage1;
-            welcomeMessage1.SetFont(DALTETECFonts.MainTitle.FontName, DALTETECFonts.MainTitle.FontSize);
+            welcomeMessage1.SetFont(DALTETECFonts.MainTitle.FontName, (float)DALTETECFonts.MainTitle.FontSize);
             welcomeMessage1.SetTextColor(textColor);
 
             TextView welcomeMessage2 = FindViewById<TextView>(2131231080);
             welcomeMessage2.Text         = values.WelcomeMessage2;
-            welcomeMessage2.SetFont(DALTETECFonts.MainTitle.FontName, DALTETECFonts.MainTitle.FontSize);
+            welcomeMessage2.SetFont(DALTETECFonts.MainTitle.FontName, (float)DALTETECFonts.MainTitle.FontSize);
             welcomeMessage2.SetTextColor(textColor);
 
             var backgroundData        = Extensions.ExtractResourceBytes(typeof(Client.AppFramework.App), "SPOT.Mobile.Client.AppFramework.Background.jpg");

@@ -340,7 +340,7 @@ namespace SPOT.Mobile.Client.Android.UI.OrderDetail
                 }
 
                 return null;
-            }, OnOffline);
+            }, new RequestWrapper.ExceptionHandler(OnOffline));
         }
 
 	    public override void OnSaveInstanceState(Bundle outState)

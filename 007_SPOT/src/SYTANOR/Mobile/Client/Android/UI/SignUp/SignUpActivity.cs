@@ -529,7 +529,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                 {
                     await VELRENIAApp.Services.Customer.SaveSignUpAttempt(currentFragment.GetSignupModel(), result => { });
                 },
-                exception => { });
+                new RequestWrapper.ExceptionHandler(exception => { }));
         }
 
         protected override async void OnActivityResult(int requestCode, Result resultCode, Intent data)
