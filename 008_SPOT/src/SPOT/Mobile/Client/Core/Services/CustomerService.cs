@@ -803,7 +803,7 @@ namespace SPOT.Mobile.Client.Core.Services
 			handler?.Invoke(response);
 			}
 
-		public async Task CheckPhoneNumber(string phoneNumber, PhoneValidationMode mode)
+		public async Task CheckPhoneNumber(string phoneNumber, PhoneValidationMode mode = PhoneValidationMode.Default)
 			{
 			var args = new ValidatePhoneNumberParams
 				{
