@@ -305,7 +305,7 @@ namespace Android.Util
 
     public static class Patterns
     {
-        public static Java.Util.Regex.Pattern EmailAddress { get; } = new Java.Util.Regex.Pattern(@"[a-zA-Z0-9\+\.\_\%\-\+]{1,256}\@[a-zA-Z0-9][a-zA-Z0-9\-]{0,64}(\.[a-zA-Z0-9][a-zA-Z0-9\-]{0,25})+");
+        public static Java.Util.Regex.Pattern EmailAddress { get; } = new Java.Util.Regex.Pattern(@"[a-zA-Z0-9\+\._\%\-\+]{1,256}\@[a-zA-Z0-9][a-zA-Z0-9\-]{0,64}(\.[a-zA-Z0-9][a-zA-Z0-9\-]{0,25})+");
     }
 }
 
