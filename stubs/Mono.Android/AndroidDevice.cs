@@ -151,6 +151,34 @@ namespace AndroidDevice
             }
         }
 
+        // Back to a switched-on phone with the app installed and not running: no activities, dialogs, notifications or news.
+        public void Reset()
+        {
+            Run(() =>
+            {
+                foreach (var activity in stack.AsEnumerable().Reverse().ToList())
+                {
+                    Remove(activity);
+                }
+                dialogs.Clear();
+                AtHome = true;
+            });
+            lock (requests)
+            {
+                foreach (var request in requests)
+                {
+                    request.answer.TrySetResult(null);
+                }
+                requests.Clear();
+            }
+            Settle();
+            Toasts.Clear();
+            OutgoingIntents.Clear();
+            Notifications.Clear();
+            Crashes.Clear();
+            news.Clear();
+        }
+
         // The launcher icon: brings the task back, or starts the launcher activity.
         public void Launch()
         {
