@@ -604,7 +604,7 @@ namespace AndroidDevice
                 {
                     var id = (int)field.GetValue(null);
                     byId[id] = (kind, field.Name);
-                    byName[(kind, field.Name.ToLowerInvariant())] = id;
+                    byName[(kind, Key(kind, field.Name))] = id;
                 }
             }
             foreach (var name in assembly.GetManifestResourceNames().Where(n => n.StartsWith("values/", StringComparison.Ordinal)))
@@ -636,9 +636,12 @@ namespace AndroidDevice
 
         static string AndroidIdName(int id) => typeof(Android.Resource.Id).GetFields().FirstOrDefault(f => (int)f.GetValue(null) == id)?.Name.ToLowerInvariant();
 
+        // Ids keep their case, as aapt keeps it (StoreName and storeName are two ids); file names are lower-cased for aapt.
+        static string Key(string kind, string name) => kind == "id" ? name : name.ToLowerInvariant();
+
         public int? IdOf(string kind, string name)
         {
-            if (byName.TryGetValue((kind, name.ToLowerInvariant()), out var id))
+            if (byName.TryGetValue((kind, Key(kind, name)), out var id))
             {
                 return id;
             }
