@@ -98,7 +98,8 @@ namespace SPOT.Mobile.Client.Android.UI.Pricing
             for (var i = 0; i < _departments.Count; i++)
             {
                 var position = i;
-                var tab = new TextView(this) { Text = _departments[i].Department };
+                var tab = (TextView)LayoutInflater.Inflate(Resource.Layout.pricing_department_tab, _llDepartments, false);
+                tab.Text = _departments[i].Department;
                 tab.Click += (sender, args) => SelectDepartment(position);
                 _llDepartments.AddView(tab);
             }

@@ -267,7 +267,7 @@ namespace SPOT.Mobile.Client.Android.UI.Route
                 ID = visit.Ordinal,
                 Ordinal = visit.Ordinal,
                 Date = start.ToString(route.TableEntryDateFormat.Value),
-                TimeVisit = FormatTime(from) + route.TableEntryTimeSeparator.Value + FormatTime(to),
+                TimeVisit = visit.ETADuration > 0 ? FormatTime(from) + route.TableEntryTimeSeparator.Value + FormatTime(to) : FormatTime(from),
                 TimeRange = visit.TimeRange,
                 InRoute = visit.CustomerIsInRoute,
                 Suspended = visit.ServiceIsSuspended,
