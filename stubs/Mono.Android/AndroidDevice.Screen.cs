@@ -43,7 +43,7 @@ namespace AndroidDevice
             Find(idName, occurrence) ?? throw new ArgumentException("No view '" + idName + "' on the screen");
 
         // "tap ID": clicks the view; "tap ID N": row N of a list, of a field's drop-down (also inside a compound view),
-        // or the Nth view with that id.
+        // N stars of a rating bar, or the Nth view with that id.
         public void Tap(string idName, int? row = null)
         {
             var target = row == null ? Require(idName) : Find(idName);
@@ -53,6 +53,10 @@ namespace AndroidDevice
                 if (row != null && auto != null && auto.IsPopupShowing)
                 {
                     auto.PickItem(row.Value);
+                }
+                else if (row != null && target is RatingBar stars)
+                {
+                    stars.Rating = row.Value;
                 }
                 else if (row != null && target is ViewGroup list && list.RowsAreItems)
                 {
@@ -318,6 +322,8 @@ namespace AndroidDevice
                 case TextView label when !string.IsNullOrEmpty(label.Text) || !string.IsNullOrEmpty(label.Hint) || id != null:
                     var content = !string.IsNullOrEmpty(label.Text) ? Quote(label.Text) : string.IsNullOrEmpty(label.Hint) ? "" : "hint " + Quote(label.Hint);
                     return name + (label.Clickable || label is Button ? kind + " " : "") + content + disabled;
+                case RatingBar stars:
+                    return name + kind + " " + stars.Rating + "/" + stars.NumStars + disabled;
                 case ViewGroup group when group.RowsAreItems:
                     return name + kind + " (list)";
                 case ImageView image when id != null && (image.Clickable || image.Drawable != null):
