@@ -189,6 +189,7 @@ namespace Android.Widget
         readonly Drawable[] compoundDrawables = new Drawable[4];
         readonly List<ITextWatcher> watchers = new List<ITextWatcher>();
         string text = "";
+        Java.Lang.ICharSequence formatted;
 
         public TextView(Context context) : this(context, null)
         {
@@ -226,7 +227,7 @@ namespace Android.Widget
                     watcher.BeforeTextChanged(new Java.Lang.String(old), 0, old.Length, now.Length);
                 }
                 text = now;
-                TextFormatted = null;
+                formatted = null;
                 var args = new TextChangedEventArgs(new Java.Lang.String(now), 0, old.Length, now.Length);
                 TextChanged?.Invoke(this, args);
                 foreach (var watcher in watchers.ToList())
@@ -242,7 +243,17 @@ namespace Android.Widget
             }
         }
 
-        public Java.Lang.ICharSequence TextFormatted { get; set; }
+        // As on Android, text set with its spans is the view's text.
+        public Java.Lang.ICharSequence TextFormatted
+        {
+            get => formatted;
+            set
+            {
+                Text = value?.ToString();
+                formatted = value;
+            }
+        }
+
         public string Hint { get; set; }
         public Color CurrentTextColor { get; private set; }
         public Color CurrentHintTextColor { get; private set; }
@@ -268,11 +279,7 @@ namespace Android.Widget
 
         public void SetText(string value, BufferType type) => Text = value;
 
-        public void SetText(Java.Lang.ICharSequence value, BufferType type)
-        {
-            Text = value?.ToString();
-            TextFormatted = value;
-        }
+        public void SetText(Java.Lang.ICharSequence value, BufferType type) => TextFormatted = value;
 
         public void SetText(int resid) => Text = Context.GetString(resid);
         public void Append(string value) => Text += value;
@@ -1045,7 +1052,8 @@ namespace Android.Widget
 
         internal override bool RowsAreItems => true;
 
-        internal override bool TapRow(int position) => position >= 0 && position < Count && PerformItemClick(position);
+        // A row that listens for clicks itself takes the tap, as on Android; other rows are the list's item clicks.
+        internal override bool TapRow(int position) => position >= 0 && position < Count && (RowView(position).PerformClick() || PerformItemClick(position));
 
         internal override IEnumerable<View> Shown
         {
