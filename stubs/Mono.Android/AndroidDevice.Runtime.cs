@@ -627,6 +627,11 @@ namespace AndroidDevice
                     return root;
                 }
                 var view = Create(context, element, package);
+                if (root != null)
+                {
+                    // As on Android, a layout inflated for a parent gets layout params from it (the layouts give no sizes).
+                    view.LayoutParameters ??= new ViewGroup.LayoutParams(ViewGroup.LayoutParams.WrapContent, ViewGroup.LayoutParams.WrapContent);
+                }
                 if (attachToRoot && root != null)
                 {
                     root.AddView(view);
@@ -702,7 +707,7 @@ namespace AndroidDevice
                 {
                     old.RemoveView(view);
                 }
-                parent.AddView(view);
+                parent.AddView(view, view.LayoutParameters ?? new ViewGroup.LayoutParams(ViewGroup.LayoutParams.WrapContent, ViewGroup.LayoutParams.WrapContent));
             }
         }
 

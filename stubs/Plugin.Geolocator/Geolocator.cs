@@ -1,4 +1,5 @@
-// Stand-in for Plugin.Geolocator (a device, not served): reports the position the host gives it, or none.
+// Stand-in for Plugin.Geolocator (a device, not served): reports the position the host gives it, else where the Android
+// stand-in device is (the person sets it), or none.
 using System;
 using System.Threading.Tasks;
 using Plugin.Geolocator.Abstractions;
@@ -41,11 +42,16 @@ namespace Plugin.Geolocator
     public class GeolocatorImplementation : IGeolocator
     {
         Position last;
+        Position position;
 
         public double DesiredAccuracy { get; set; }
 
         // The device's position; null while the device has no fix.
-        public Position Position { get; set; }
+        public Position Position
+        {
+            get => position ?? (AndroidDevice.Device.Current?.Location is (double latitude, double longitude) ? new Position(latitude, longitude) : null);
+            set => position = value;
+        }
 
         public Task<Position> GetLastKnownLocationAsync()
         {
