@@ -210,6 +210,27 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder
             Activity.StartActivity(LockerSelectUnitActivity.CreateIntent(Activity, _lockerDropOff));
         }
 
+        // A bank picked on the map (LockerSelectBankActivity) is fetched with its lockers and selected among the recent ones.
+        public override void OnActivityResult(int requestCode, global::Android.App.Result resultCode, Intent data)
+        {
+            var picked = resultCode == global::Android.App.Result.Ok && data != null ? LockerDropOffModel.FromJson(data.GetStringExtra("LockerDropOffModel")) : null;
+            var bank = (picked?.NearbyLockerBanks ?? new LockerBankEntry[0]).Concat(picked?.RecentLockerBanks ?? new LockerBankEntry[0]).FirstOrDefault(b => b.ID == picked.LockerBankId);
+            if (bank == null)
+            {
+                return;
+            }
+            FindLockerBanks(bank.GlobalNodeKey, lockerBanks =>
+            {
+                if (!(lockerBanks?.FirstOrDefault(b => b.ID == bank.ID) is LockerBankEntry found))
+                {
+                    return;
+                }
+                _lockerDropOff.RecentLockerBanks = _lockerDropOff.RecentLockerBanks.Where(b => b.ID != found.ID).Append(found).ToArray();
+                ReloadData();
+                OnLockerBankClick(_lockerBanks.First(b => b.Entry.ID == found.ID));
+            });
+        }
+
         private void OnLockerBankClick(LockerBankViewModel item) 
         {
             item.Selected = true;
@@ -309,7 +330,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder
 
                                 completion(true, string.Empty);
 
-                                var intent = LockerInstructionActivity.CreateIntent(Context, _lockerDropOff);
+                                var intent = LockerInstruction.LockerInstructionActivity.CreateIntent(Context, _lockerDropOff);
                                 StartActivity(intent);
                             }
                             else if (_lockerDropOff.LockerBankId == Guid.Empty)
@@ -336,7 +357,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder
 
                     completion(true, string.Empty);
 
-                    var intent = LockerInstructionActivity.CreateIntent(Context, _lockerDropOff);
+                    var intent = LockerInstruction.LockerInstructionActivity.CreateIntent(Context, _lockerDropOff);
                     StartActivity(intent);
                 }
             });
@@ -406,9 +427,9 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder
                 _lockerDropOff.ResetLocker();
 
                 _barcodeScanner.Cancel();
-                _lockerDropOff.LockerBanksType = LockerBanksRequestType.Locker;
+                _lockerDropOff.LockerBanksType = LockerBanksRequestType.DestinationForScanned;
 
-                var intent = LockerInstructionActivity.CreateIntent(Context, _lockerDropOff);
+                var intent = LockerInstruction.LockerInstructionActivity.CreateIntent(Context, _lockerDropOff);
                 StartActivity(intent);
             };
 

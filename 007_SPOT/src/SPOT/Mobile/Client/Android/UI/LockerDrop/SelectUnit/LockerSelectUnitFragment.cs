@@ -253,7 +253,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.SelectUnit
         }
         private void OnSubmitClick(object sender, EventArgs e)
         {
-            StartActivity(LockerInstructionActivity.CreateIntent(Context, _lockerDropOff));
+            StartActivity(LockerInstruction.LockerInstructionActivity.CreateIntent(Context, _lockerDropOff));
         }
     }
 }

@@ -15,7 +15,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.SelectBank
         {
             var intent = new Intent(activity, typeof(LockerSelectBankActivity));
             intent.PutExtra("LockerDropOffModel", JsonConvert.SerializeObject(model));
-            activity.StartActivity(intent);
+            activity.StartActivityForResult(intent, 0);
         }
 
         protected override void OnCreate(global::Android.OS.Bundle savedInstanceState)

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 
 namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
 {
@@ -34,6 +35,9 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI.Models
         public string State { get; set; }
         public string Zip { get; set; }
         public string PostalCodeMask { get; set; }
+
+        // The address on one line, as the screens show it; empty when it has no parts.
+        public override string ToString() => string.Join(", ", new[] { Address1, Address2, City, string.Join(" ", new[] { State, Zip }.Where(p => !string.IsNullOrWhiteSpace(p))) }.Where(p => !string.IsNullOrWhiteSpace(p)));
     }
 
     public class AddressAndLocation : ISPOTAPIReturnObject
