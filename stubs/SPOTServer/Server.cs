@@ -256,7 +256,7 @@ public sealed class Server : IDisposable
 				Replace("SignupAttempts", Find("SignupAttempts", "SignupAttemptID", attemptId), a);
 				return new JsonObject { ["SignupAttemptID"] = attemptId };
 			case "Signup_VELRENIA": return SaveCustomer(null, a);
-			case "GiftCardBalance": return Public(Find("GiftCards", "GiftCardBarcode", S(a["GiftCardNumber"])) ?? throw new Fail("Gift card not found"), "CustomerID");
+			case "GiftCardBalance": return GiftCard(Find("GiftCards", "GiftCardBarcode", S(a["GiftCardNumber"])) ?? throw new Fail("Gift card not found"));
 			case "RetrieveLockerBanks": return LockerBanks(a, c);
 			case "RetrieveLockerBank": return Public(Find("LockerBanks", "ID", S(a["LockerID"])) ?? throw new Fail("Locker bank not found"));
 			case "RetrieveMultiCustomerStopsByAddress":
@@ -360,8 +360,8 @@ public sealed class Server : IDisposable
 				gift["Active"] = true;
 				gift["ActivationDateTime"] ??= DateTime.Now.ToString("s");
 				gift["TransactionID"] = D(gift["TransactionID"]) + 1;
-				return Public(gift, "CustomerID");
-			case "RetrieveGiftCards": return Arr(Objs("GiftCards").Where(g => Same(g["CustomerID"], c["CustomerID"])).Select(g => Public(g, "CustomerID")));
+				return GiftCard(gift);
+			case "RetrieveGiftCards": return Arr(Objs("GiftCards").Where(g => Same(g["CustomerID"], c["CustomerID"])).Select(GiftCard));
 			case "RequestVisits": return Visits(c, D(a["AddressTypeID_Visit"]));
 			case "PickupRequest":
 			case "DeliveryRequest":
@@ -878,6 +878,15 @@ public sealed class Server : IDisposable
 	{
 		var o = (JsonObject)x.DeepClone();
 		foreach (var k in o.Select(p => p.Key).Where(k => k == "Password" || k == "AuthTokens" || k == "PIN" || drop.Contains(k)).ToList()) o.Remove(k);
+		return o;
+	}
+
+	// A gift card as the API gives it: its number as the account, its barcode drawn from the number.
+	static JsonObject GiftCard(JsonObject g)
+	{
+		var o = Public(g, "CustomerID");
+		o["AccountInfo"] = S(g["GiftCardBarcode"]);
+		o["GiftCardBarcode"] = Barcode(S(g["GiftCardBarcode"]));
 		return o;
 	}
 

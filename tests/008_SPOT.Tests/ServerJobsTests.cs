@@ -323,9 +323,9 @@ namespace SPOT.Mobile.Client.Core.Tests
         public async Task Gift_cards_list_and_add()
         {
             await LoginJane();
-            Assert.Equal(new[] { "GC1000", "GC1500" }, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Select(g => g.GiftCardBarcode));
+            Assert.Equal(new[] { "6001001000", "6001001500" }, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Select(g => g.AccountInfo));
 
-            var added = await _customers.AddGiftCards(new AddGiftCardModel { Number = "GC2000" });
+            var added = await _customers.AddGiftCards(new AddGiftCardModel { Number = "6001002000" });
             Assert.Equal("50.00", added.Balance);
             Assert.Equal(3, (await Last<List<GiftCardModel>>(h => _customers.GetGiftCards(h))).Count);
         }
