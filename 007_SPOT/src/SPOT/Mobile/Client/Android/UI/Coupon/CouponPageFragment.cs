@@ -326,7 +326,14 @@ namespace SPOT.Mobile.Client.Android.UI.Coupon
             {
                 GetCouponImageReturnObject couponImage = null;
                 CouponService couponService = VELRENIAApp.Services.Coupon;
-                await couponService.GetCouponImage(args, result => couponImage = result, CachePolicy.UseCacheOnly);
+                try
+                {
+                    await couponService.GetCouponImage(args, result => couponImage = result, CachePolicy.UseCacheOnly);
+                }
+                catch (Core.Services.SPOTAPI.SPOTAPINetworkConnectException)
+                {
+                    // Nothing cached yet: the next step asks the server.
+                }
                 if (string.IsNullOrEmpty(couponImage?.ImageBase64))
                 {
                     await couponService.GetCouponImage(args, result => couponImage = result, CachePolicy.UseCacheIfAvailable);
