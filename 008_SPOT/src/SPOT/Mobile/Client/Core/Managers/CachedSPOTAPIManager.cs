@@ -135,7 +135,8 @@ namespace SPOT.Mobile.Client.Core.Managers
                 , cachedFunc: () =>
                 {
                     var res = _db.KeyValuePairs.Get<CachedGetCustomer>(RecordKeys.CachedGetCustomer);
-                    if (!res.HasValue)
+                    // A customer cached without barcodes is not the one asked for with them.
+                    if (!res.HasValue || (withBarcode && res.Value.CustomerKeyBarcode == null))
                     {
                         return null;
                     }
