@@ -18,7 +18,9 @@ namespace AndroidDevice
   back | menu | up | home | launch               the phone's keys, the action bar's up, the launcher icon
   scan TEXT|cancel    hand the camera scanner a barcode      card NUMBER MM/YY|cancel   the card reader
   finger enroll|ok|fail   enrol a fingerprint, or touch the sensor
-  location LAT LON    set the device's position   contact NAME EMAIL [PHONE]   add a contact
+  location LAT LON    set the device's position   contact NAME EMAIL [PHONE]   add a contact (_ for a space)
+  marker [N]          list the markers of the map on the screen, or tap marker N
+  geocode LAT LON|cancel   answer where a place the app looks up is
   facebook TOKEN|cancel   the Facebook sign-in    web ANSWER|cancel   answer the web page's JavaScript
   push KEY=VALUE ...  a push message (title=..., body=... make its notification)
   notification N      open notification N         open URI    open a link (deep link)
@@ -68,6 +70,11 @@ namespace AndroidDevice
             return 0;
         }
 
+        // The views shown in a window, the window's own first.
+        static IEnumerable<Android.Views.View> Views(Android.Views.View view) => view == null || view.Visibility != Android.Views.ViewStates.Visible
+            ? Enumerable.Empty<Android.Views.View>()
+            : new[] { view }.Concat(view is Android.Views.ViewGroup group ? Enumerable.Range(0, group.ChildCount).SelectMany(i => Views(group.GetChildAt(i))) : Enumerable.Empty<Android.Views.View>());
+
         static string Option(string[] args, string name)
         {
             var index = Array.IndexOf(args, name);
@@ -115,6 +122,7 @@ namespace AndroidDevice
                 case "card":
                 case "facebook":
                 case "web":
+                case "geocode":
                     if (!device.Answer(words[0], Answer(rest)))
                     {
                         Console.WriteLine("! Nothing is waiting for " + words[0]);
@@ -133,7 +141,19 @@ namespace AndroidDevice
                     device.Location = (double.Parse(parts[0], System.Globalization.CultureInfo.InvariantCulture), double.Parse(parts[1], System.Globalization.CultureInfo.InvariantCulture));
                     return true;
                 case "contact":
-                    device.Contacts.Add((parts[0], parts[1], parts.Length > 2 ? parts[2] : null));
+                    device.Contacts.Add((parts[0].Replace('_', ' '), parts[1], parts.Length > 2 ? parts[2] : null));
+                    return true;
+                case "marker":
+                    var markers = device.Run(() => Views(device.TopDialog?.Window.DecorView ?? device.Top?.Window.DecorView).OfType<Android.Gms.Maps.MapView>()
+                        .SelectMany(m => m.Map.Markers.Where(k => k.Visible).Select(k => (map: m.Map, marker: k))).ToList());
+                    if (parts.Length == 0)
+                    {
+                        Console.WriteLine(markers.Count == 0 ? "! No map markers on the screen" : string.Join(Environment.NewLine, markers.Select((k, i) => $"[{i}] {k.marker}")));
+                        return true;
+                    }
+                    var (map, marker) = markers[int.Parse(parts[0])];
+                    device.Run(() => map.TapMarker(marker));
+                    device.Settle();
                     return true;
                 case "push":
                     device.Push(parts.Select(p => p.Split('=', 2)).ToDictionary(p => p[0] switch { "title" => "gcm.notification.title", "body" => "gcm.notification.body", _ => p[0] }, p => p.Length > 1 ? p[1].Replace('_', ' ') : ""));
