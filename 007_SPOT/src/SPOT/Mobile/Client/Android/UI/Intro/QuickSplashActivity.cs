@@ -324,7 +324,7 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
                 await RequestWrapper.ExecuteRetriableRequest(this, async (ProgressHolderHelper helper) =>
                 {
                     await taskFunction();
-                }, async () => await LoadSettings(cachePolicy, true), null, null);
+                }, async () => { await LoadSettings(cachePolicy, true); task.TrySetResult(true); }, null, null);
             }
             else
             {

@@ -283,8 +283,8 @@ namespace SPOT.Mobile.Client.Android.UI.Login
                 await RequestWrapper.ExecuteRequest(this, async helper =>
                 {
                     var customerService = VELRENIAApp.Services.Customer;
-                    await VELRENIAApp.Services.Customer.GetSettings(null, CachePolicy.NetworkIfNotCached);
                     await customerService.LoginViaExternalAuth(authProvider, authToken);
+                    await VELRENIAApp.Services.Customer.GetSettings(null, CachePolicy.NetworkIfNotCached);
                     await LocalitySettings.Init(CachePolicy.Reload);
                 });
 

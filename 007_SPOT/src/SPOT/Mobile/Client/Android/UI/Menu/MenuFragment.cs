@@ -112,7 +112,8 @@ namespace SPOT.Mobile.Client.Android.UI.Menu
                         {
                             await _customerService.GetProfile((profile, preferenses) =>
                             {
-                                if (string.IsNullOrEmpty(profile.EmailAddress))
+                                // A profile saved since the menu read it (an email just entered) is not judged by the cached copy.
+                                if (string.IsNullOrEmpty(profile.EmailAddress) && !SharedHelper.IsCustomerProfileWasChanged(Activity))
                                 {
                                     LoginEnterEmailActivity.Open(Activity, profile);
                                     Activity.Finish();
@@ -125,6 +126,11 @@ namespace SPOT.Mobile.Client.Android.UI.Menu
                     });
 
 
+            }
+
+            if (Activity == null)
+            {
+                return;
             }
 
             Intent intent = null;

@@ -279,6 +279,7 @@ namespace SPOT.Mobile.Client.Android.UI.Login
                     using (new ProgressHolderHelper(SourceActivity))
                     {
                         await VELRENIAApp.Services.Customer.LoginViaExternalAuth("facebook", FacebookToken.Token);
+                        await VELRENIAApp.Services.Customer.GetSettings(null, CachePolicy.NetworkIfNotCached);
                         DialogHelper.ShowDialog(new DialogHelper.DialogHelperArgument
                         {
                             Title = Settings.Views.Welcome.FacebookWeFoundYouPopupTitle,

@@ -26,6 +26,12 @@ namespace SPOT.Mobile.Client.Android.UI.Login
 
      protected override async void OnCreate(Bundle savedInstanceState)
     {
+      if (Settings == null)
+      {
+        if (!await AndroidApp.GetApp()) Finish();
+        VELRENIAApp.InitializeEventLogger(new Code.EventLogger(this));
+      }
+
       Title = Settings.Views.Signup.PasswordSetupTitle.Value;
       base.OnCreate(savedInstanceState);
       SetContentView(Resource.Layout.activity_login_new_password);

@@ -10,12 +10,12 @@ namespace SPOT.Mobile.Client.Core.Common.Enums
         OnlyActualData,
         CachedAndActualData,
         CachedOrActualData,
-        UseCacheOnly = OnlyCachedData, CacheOnly = OnlyCachedData, Cache = OnlyCachedData, RetrieveFromCache = OnlyCachedData, MemCache = OnlyCachedData,
+        UseCacheOnly = OnlyCachedData, CacheOnly = OnlyCachedData, Cache = OnlyCachedData, MemCache = OnlyCachedData,
         NoCache = OnlyActualData, NetworkOnly = OnlyActualData, Network = OnlyActualData, OnlyRemote = OnlyActualData, Remote = OnlyActualData, Server = OnlyActualData,
         UseApiOnly = OnlyActualData, Actual = OnlyActualData, Reload = OnlyActualData, ReloadIgnoringCacheData = OnlyActualData, RetrieveFromSource = OnlyActualData, LoadAndCache = OnlyActualData,
         CacheAndRetrieveNetwork = CachedAndActualData, Parallel = CachedAndActualData, BackgroundRefreshCache = CachedAndActualData, OnlyRefreshOnOnline = CachedAndActualData,
         RemoteFirst = CachedAndActualData, IfFail = CachedAndActualData, UseCacheWireOnFailureWithBackoff = CachedAndActualData,
-        UseCacheIfAvailable = CachedOrActualData, CacheFirst = CachedOrActualData, CacheElseNetwork = CachedOrActualData, NetworkIfNotCached = CachedOrActualData,
+        UseCacheIfAvailable = CachedOrActualData, CacheFirst = CachedOrActualData, CacheElseNetwork = CachedOrActualData, NetworkIfNotCached = CachedOrActualData, RetrieveFromCache = CachedOrActualData,
         PreferOffline = CachedOrActualData, IfNotPresentNeedRefresh = CachedOrActualData
     }
 
