@@ -12,7 +12,7 @@ namespace AndroidDevice
     public static class TextScreen
     {
         const string Help = @"Commands (one a line):
-  tap ID [N]          tap a view; with N: row N of a list, N stars of a rating bar (or the Nth view with that id)
+  tap ID [N]          tap a view; with N: row N of a list, N stars of a rating bar, value N of a number picker (or the Nth view with that id)
   drag ID FROM TO     hold row FROM of a list and drag it to row TO
   type ID TEXT        type TEXT into a field      done ID     press the keyboard's action key in a field
   back | menu | up | home | launch               the phone's keys, the action bar's up, the launcher icon

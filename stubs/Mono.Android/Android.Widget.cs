@@ -1213,6 +1213,10 @@ namespace Android.Widget
         public void SetSelectionFromTop(int position, int y) => SetSelection(position);
 
         internal override IEnumerable<View> Shown => headers.Concat(base.Shown).Concat(footers);
+
+        // Row N counts the header views first, as Android's list puts them before the adapter's rows.
+        internal override bool TapRow(int position) =>
+            position >= 0 && position < headers.Count ? headers[position].PerformClick() : base.TapRow(position - headers.Count);
     }
 
     public class GridView : AbsListView

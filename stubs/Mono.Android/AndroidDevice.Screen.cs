@@ -43,7 +43,7 @@ namespace AndroidDevice
             Find(idName, occurrence) ?? throw new ArgumentException("No view '" + idName + "' on the screen");
 
         // "tap ID": clicks the view; "tap ID N": row N of a list, of a field's drop-down (also inside a compound view),
-        // N stars of a rating bar, or the Nth view with that id.
+        // N stars of a rating bar, value N of a number picker, or the Nth view with that id.
         public void Tap(string idName, int? row = null)
         {
             var target = row == null ? Require(idName) : Find(idName);
@@ -57,6 +57,10 @@ namespace AndroidDevice
                 else if (row != null && target is RatingBar stars)
                 {
                     stars.Rating = row.Value;
+                }
+                else if (row != null && target is NumberPicker picker)
+                {
+                    picker.Value = row.Value;
                 }
                 else if (row != null && target is ViewGroup list && list.RowsAreItems)
                 {
@@ -324,6 +328,8 @@ namespace AndroidDevice
                     return name + (label.Clickable || label is Button ? kind + " " : "") + content + disabled;
                 case RatingBar stars:
                     return name + kind + " " + stars.Rating + "/" + stars.NumStars + disabled;
+                case NumberPicker picker:
+                    return name + kind + " " + Quote(picker.DisplayedValue) + " (" + string.Join(", ", (picker.GetDisplayedValues() ?? new string[0]).Select((v, i) => picker.MinValue + i + "=" + v)) + ")" + disabled;
                 case ViewGroup group when group.RowsAreItems:
                     return name + kind + " (list)";
                 case ImageView image when id != null && (image.Clickable || image.Drawable != null):

@@ -22,6 +22,8 @@ namespace Java.Lang
         // A peer handle: non-zero while the object lives, zero once disposed.
         public IntPtr Handle => disposed ? IntPtr.Zero : new IntPtr(1);
 
+        // The Java class is no data of the object: serializers leave it out.
+        [System.Runtime.Serialization.IgnoreDataMember]
         public Class Class => Class.FromType(GetType());
 
         public void Dispose()

@@ -1,6 +1,7 @@
 // Stand-in for Firebase Cloud Messaging and Instance ID as Xamarin binds them (Xamarin.Firebase.Messaging, .Iid, .Common:
 // Firebase.Messaging, Firebase.Iid, Firebase.Provider). A push reaches the app's messaging service as a started service
-// intent (the device's Push sends it); the instance token is made once per install and kept in the device's data folder.
+// intent (the device's Push sends it), or the tray while the app is not in front; the instance token is made once per
+// install and kept in the device's data folder.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -20,10 +21,30 @@ namespace Firebase.Messaging
         {
         }
 
-        // The push arrives as the intent's extras.
+        // The push arrives as the messaging event's extras; a plain start of the service receives nothing. A message with a
+        // notification part that comes while no activity of the app is in front goes to the tray, as Firebase puts it there:
+        // its tap opens the launcher activity with the message's data as extras.
         public override StartCommandResult OnStartCommand(Intent intent, StartCommandFlags flags, int startId)
         {
-            OnMessageReceived(new RemoteMessage(intent.Extras ?? new Bundle()));
+            if (intent?.Action != ActionMessagingEvent)
+            {
+                return StartCommandResult.NotSticky;
+            }
+            var message = new RemoteMessage(intent.Extras ?? new Bundle());
+            var device = AndroidDevice.Device.Current;
+            if (message.GetNotification() == null || device == null || (device.Top != null && !device.AtHome))
+            {
+                OnMessageReceived(message);
+                return StartCommandResult.NotSticky;
+            }
+            var launch = new Intent(this, device.Package.LauncherType).AddFlags(ActivityFlags.ClearTop);
+            foreach (var data in message.Data)
+            {
+                launch.PutExtra(data.Key, data.Value);
+            }
+            ((NotificationManager)GetSystemService(NotificationService)).Notify("FCM-Notification:" + startId, 0, new Notification.Builder(this)
+                .SetContentTitle(message.GetNotification().Title).SetContentText(message.GetNotification().Body).SetAutoCancel(true)
+                .SetContentIntent(PendingIntent.GetActivity(this, 0, launch, PendingIntentFlags.OneShot)).Build());
             return StartCommandResult.NotSticky;
         }
     }

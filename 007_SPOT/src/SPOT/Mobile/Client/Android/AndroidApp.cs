@@ -35,6 +35,8 @@ namespace SPOT.Mobile.Client.Android
 
                 //Store the app. From here on out, use the VELRENIA App property.
                 VELRENIAApp = getApp.Result;
+                // A start from the widget, its job or a push logs events as a start from the launcher does.
+                VELRENIAApp.InitializeEventLogger(new Code.EventLogger(global::Android.App.Application.Context));
             }
 
             return true;

@@ -21,8 +21,8 @@ namespace SPOT.Mobile.Client.Android.Services
     [IntentFilter(new String[] { "com.google.firebase.MESSAGING_EVENT" }, Priority = 100)]
     public class FcmNotificationService : FirebaseMessagingService
     {
-        private static VELRENIAApp VELRENIAApp = AndroidApp.VELRENIAApp;
-        private static AppFramework.AppSettings Settings = AndroidApp.Settings;
+        private static VELRENIAApp VELRENIAApp => AndroidApp.VELRENIAApp;
+        private static AppFramework.AppSettings Settings => AndroidApp.Settings;
 
         public const int NOTIFICATION_ID = 100010;
         public const string CHANNEL_ID = "SytanorVelreniaFcmNotifications";
@@ -36,6 +36,11 @@ namespace SPOT.Mobile.Client.Android.Services
 
         public override async void OnMessageReceived(RemoteMessage message)
         {
+            if (Settings == null)
+            {
+                if (!await AndroidApp.GetApp()) return;
+            }
+
             RemoteMessage.Notification notif = message.GetNotification();
 
             bool isAuthenticated = false;

@@ -408,6 +408,7 @@ namespace SPOT.Mobile.Client.Android.UI.OnMyWay
                         else
                         {
                             _store = storeList.First();
+                            _storeId = _store.StoreID;
                         }
                     }
                 });

@@ -26,8 +26,8 @@ namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
     {
         private const string DateTimeFormat = "MM/dd/yyyy";
 
-        private static VELRENIAApp VELRENIAApp = AndroidApp.VELRENIAApp;
-        private static AppSettings Settings = AndroidApp.Settings;
+        private static VELRENIAApp VELRENIAApp => AndroidApp.VELRENIAApp;
+        private static AppSettings Settings => AndroidApp.Settings;
 
         private CustomerService _customerService;
 
@@ -67,6 +67,11 @@ namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
         {
             try
             {
+                if (Settings == null)
+                {
+                    await AndroidApp.GetApp();
+                }
+
                 _customerService = VELRENIAApp.Services.Customer;
 
                 await UpdateWidget(false);

@@ -21,7 +21,7 @@ namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
         public static string ActionWidgetLogin = "ActionReceiverLogin";
         public static string ActionWidgeNoAvailable = "ActionReceiverNoAvailable";
 
-        private static AppSettings Settings = AndroidApp.Settings;
+        private static AppSettings Settings => AndroidApp.Settings;
 
         public override void OnUpdate(Context context, AppWidgetManager appWidgetManager, int[] appWidgetIds)
         {
@@ -38,8 +38,13 @@ namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
             PickupService.StartService(context);
         }
 
-        public override void OnReceive(Context context, Intent intent)
+        public override async void OnReceive(Context context, Intent intent)
         {
+            if (Settings == null)
+            {
+                if (!await AndroidApp.GetApp()) return;
+            }
+
             var action = intent.Action;
             if (ActionWidgetReceiver.Equals(action))
             {
