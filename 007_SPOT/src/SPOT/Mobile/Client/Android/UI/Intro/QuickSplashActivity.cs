@@ -224,6 +224,9 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
 
         private void OpenHomeScreen()
         {
+            // A push's screen is already open over Home.
+            if (IsFinishing) return;
+
             VELRENIAApp.EventLogger.NotifyLogin(AndroidApp.VELRENIAApp.Services.Customer, "LOGIN_AUTO");
 
             Intent loginIntent = new Intent(this, typeof(Home.HomeActivity));
