@@ -1,5 +1,4 @@
 using System;
-using System.Linq;
 using Android.Widget;
 using AndroidDevice;
 using SPOT.Mobile.Client.Android.Code;

@@ -29,7 +29,6 @@ namespace SPOT.Mobile.Client.Android.UI.Login
       if (Settings == null)
       {
         if (!await AndroidApp.GetApp()) Finish();
-        VELRENIAApp.InitializeEventLogger(new Code.EventLogger(this));
       }
 
       Title = Settings.Views.Signup.PasswordSetupTitle.Value;
