@@ -163,6 +163,8 @@ namespace Android.Views
 
         public bool CallOnClick() => PerformClick();
 
+        internal bool HandlesClick => clickListener != null || Click != null;
+
         public virtual bool PerformLongClick()
         {
             if (!Enabled)

@@ -73,7 +73,10 @@ namespace AndroidDevice
                 {
                     var view = row == null ? target : Find(idName, row.Value) ?? throw new ArgumentException("No view '" + idName + "' number " + row);
                     view.RequestFocus();
-                    view.PerformClick();
+                    // A view that takes no clicks leaves the touch to the nearest parent that takes them, as on Android.
+                    var taker = view;
+                    while (taker != null && !taker.Clickable && !taker.HandlesClick && !(taker is EditText)) taker = taker.Parent as View;
+                    (taker ?? view).PerformClick();
                 }
             });
             Settle();
@@ -321,6 +324,10 @@ namespace AndroidDevice
                 case CompoundButton check:
                     return name + kind + " [" + (check.Checked ? "x" : " ") + "] " + Quote(check.Text) + disabled;
                 case EditText edit:
+                    // A field without an id is typed into through the compound view that holds it (type ID finds its field).
+                    var owner = view.Parent as View;
+                    while (id == null && owner != null && IdName(owner) == null) owner = owner.Parent as View;
+                    name = id == null && owner != null && Visible(owner).OfType<EditText>().Count() == 1 ? IdName(owner) + " " : name;
                     var shown = edit.InputType.HasFlag(Android.Text.InputTypes.TextVariationPassword) || edit.TransformationMethod is Android.Text.Method.PasswordTransformationMethod ? new string('*', edit.Text.Length) : edit.Text;
                     return name + kind + " " + Quote(shown) + (string.IsNullOrEmpty(edit.Hint) ? "" : " hint " + Quote(edit.Hint)) + disabled;
                 case TextView label when !string.IsNullOrEmpty(label.Text) || !string.IsNullOrEmpty(label.Hint) || id != null:
@@ -332,7 +339,7 @@ namespace AndroidDevice
                     return name + kind + " " + Quote(picker.DisplayedValue) + " (" + string.Join(", ", (picker.GetDisplayedValues() ?? new string[0]).Select((v, i) => picker.MinValue + i + "=" + v)) + ")" + disabled;
                 case ViewGroup group when group.RowsAreItems:
                     return name + kind + " (list)";
-                case ImageView image when id != null && (image.Clickable || image.Drawable != null):
+                case ImageView image when id != null && (image.Clickable || image.HandlesClick || image.Drawable != null):
                     return name + kind + (image.Bitmap != null ? $" {image.Bitmap.Width}x{image.Bitmap.Height}" : "") + disabled;
                 default:
                     return id != null && view.Clickable ? name + kind + disabled : null;
