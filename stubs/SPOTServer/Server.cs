@@ -23,7 +23,7 @@ public sealed class Server : IDisposable
 
 	static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
 	static readonly string[] SummaryFields = { "InvoiceID", "InvoiceKey", "SPAccountNodeID", "CurrentStatusID", "Voided", "PromisedDate", "Price", "Balance", "DepartmentGroupName", "DropoffDateTime", "ReadyDateTime", "SoldDateTime", "ServiceType", "RouteID", "RouteName", "LockerID", "LockerName", "OnStorageConveyor" };
-	static readonly string[] CustomerFields = { "FirstName", "LastName", "Birthdate", "EmailAddress", "EmailAddress2", "EmailAddress3", "EmailAddress4", "Password", "CleaningInstructions", "Locker", "LockerPIN", "BuildingName", "Title", "StatementDestination", "ReferralSource", "PrimaryAddress", "BillingAddress", "DeliveryAddress", "PrimaryGeoLocation", "BillingGeoLocation", "DeliveryGeoLocation", "Phones", "Preferences", "Notifications", "CustomerRouteInfo", "CustomFields" };
+	static readonly string[] CustomerFields = { "FirstName", "LastName", "Birthdate", "EmailAddress", "EmailAddress2", "EmailAddress3", "EmailAddress4", "Password", "CleaningInstructions", "Locker", "LockerPIN", "BuildingName", "Title", "StatementDestination", "ReferralSource", "PrimaryAddress", "BillingAddress", "DeliveryAddress", "PrimaryGeoLocation", "BillingGeoLocation", "DeliveryGeoLocation", "Phones", "Preferences", "CustomerRouteInfo", "CustomFields" };
 	static readonly Dictionary<string, string> Lists = new Dictionary<string, string> { ["GetSettings"] = "Settings", ["GetStates"] = "States", ["StoreList"] = "Stores", ["GetPreferences"] = "Preferences", ["GetNotifications"] = "Notifications", ["GetCreditCardSettings"] = "CreditCardSettings" };
 
 	readonly HttpListener _listener = new HttpListener();
@@ -434,6 +434,15 @@ public sealed class Server : IDisposable
 			Replace("Customers", null, c);
 		}
 		foreach (var k in CustomerFields) if (a[k] != null) c[k] = a[k].DeepClone();
+		// Each notification sent turns its method on for its type, "Disabled" turns the type off; the rest stay (the profile sends none).
+		var notes = (c["Notifications"] ??= new JsonArray()).AsArray();
+		foreach (var n in a["Notifications"]?.AsArray() ?? new JsonArray())
+		{
+			var off = S(n["NotificationMethodName"]) == "Disabled";
+			foreach (var x in notes.Where(x => Same(x["NotificationTypeName"], n["NotificationTypeName"]) && (off || S(x["NotificationMethodName"]) == "Disabled" || Same(x["NotificationMethodName"], n["NotificationMethodName"]))).ToList()) notes.Remove(x);
+			notes.Add(n.DeepClone());
+			notes[notes.Count - 1]["NotificationValue"] = !off;
+		}
 		foreach (var k in new[] { "AccountNodeID", "RouteID" }) if (S(a[k]) != null && S(a[k]) != Guid.Empty.ToString()) c[k] = S(a[k]);
 		if (c["RouteID"] != null) c["RouteName"] = S(Find("Routes", "RouteID", S(c["RouteID"]))?["RouteName"]);
 		c["Name"] = $"{S(c["LastName"])}, {S(c["FirstName"])}";

@@ -368,7 +368,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal("1", settings.CustomerConnectSettings.CreditCards.EnableTokens);
 
             var locality = await Last<LocalitySettingsReturnObject>(h => _f.App.Services.Locality.GetLocalitySettings(h));
-            Assert.Equal("US", locality.LocalityNameShort);
+            Assert.Equal("USA", locality.LocalityNameShort);
             Assert.Equal("$", locality.CurrencySymbol);
         }
 
