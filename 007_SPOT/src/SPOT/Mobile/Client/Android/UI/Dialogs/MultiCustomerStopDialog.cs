@@ -74,8 +74,9 @@ namespace SPOT.Mobile.Client.Android.UI.Dialogs
                 view.Visibility = ViewStates.Gone;
                 return;
             }
-            ResourceHelpers.SetFrameworkButtonAttributes(view, button.Text, Settings.Views.General.ButtonAppearance.ButtonFontBold,
+            ResourceHelpers.SetFrameworkButtonAttributes(view, Settings.Views.General.ButtonAppearance.ButtonFontBold,
                 foreColor, backColor1, backColor2, Settings.Views.General.ButtonAppearance.CornerRadiusFactor);
+            view.Text = button.Text;
             view.Click += (sender, e) => button.OnClick?.Invoke(sender, this);
         }
 

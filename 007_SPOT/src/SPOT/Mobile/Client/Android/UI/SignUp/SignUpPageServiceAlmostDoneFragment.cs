@@ -489,7 +489,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
 
 		private void OnAddressChanged(object sender, TextChangedEventArgs e)
 		{
-			if (model.RouteValidated)
+			if (model.RouteValidated && _address.Text != CurrentAddressModel?.ToString())
 			{
 				model.BillingInfo.PrimaryAddress = null;
 				this.CurrentAddressModel = null;
