@@ -21,7 +21,7 @@ namespace SPOT.Mobile.Client.Android.Code
                 CreditCardModel[] newCreditCrads = creditCards.Where(c => c.IsNewCard && !string.IsNullOrEmpty(c.CardNumber)).ToArray();
                 if (newCreditCrads.Any())
                 {
-                    string processorName = GetCreditCardProcessorName();
+                    string processorName = await GetCreditCardProcessorName();
                     foreach (CreditCardModel newCreditCrad in newCreditCrads)
                     {
                         CreditCardTokenArgs args = new CreditCardTokenArgs
@@ -50,9 +50,9 @@ namespace SPOT.Mobile.Client.Android.Code
             }
         }
 
-        private string GetCreditCardProcessorName()
+        private async Task<string> GetCreditCardProcessorName()
         {
-            return GetCreditCardSettings().GetAwaiter().GetResult()?.ProcessorName;
+            return (await GetCreditCardSettings())?.ProcessorName;
         }
 
         private bool IsCreditCardTokensEnabled()

@@ -201,7 +201,7 @@ namespace SPOT.Mobile.Client.Android.UI.Address
 
         public void SetModel(AddressModel addressModel, AddressModel primaAddress = null)
         {
-            Model.Address = addressModel;
+            Model.Address = addressModel ?? new AddressModel();
             Model.PrimaryAddress = primaAddress;
             RestoreFromModel();
         }

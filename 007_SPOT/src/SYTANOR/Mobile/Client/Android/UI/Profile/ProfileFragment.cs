@@ -499,9 +499,7 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                 FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.InputFieldFont,
                 FragmentWithContextProperty.Settings.Views.General.InputFieldAppearance.TextColor);
             _serviceType.TextView.Hint = FragmentWithContextProperty.Settings.Views.General.InputFields.ServiceTypeHint.Value;
-            var serviceTypeIcon = FragmentWithContextProperty.Settings.Views.General.InputFields.LockerPINIcon.Value.ImageBytes;
-            var serviceImage = BitmapFactory.DecodeByteArray(serviceTypeIcon, 0, serviceTypeIcon.Length);
-            _serviceType.ImageView.SetImageBitmap(serviceImage);
+            _serviceType.ImageView.SetImageBitmap(FragmentWithContextProperty.Settings.Views.General.InputFields.LockerPINIcon.Bitmap());
 
             _servicePin = view.FindViewById<EditWithIcon>(Resource.Id.fragment_profile_edit_locker_pin);
             _servicePin.SetFrameworkEditWithIconAttributes(
@@ -738,7 +736,7 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
             _llAddressButtonContainer.Visibility = ViewStates.Visible;
             _rlRouteService.Visibility = ViewStates.Visible;
 
-            _isBilingAddressValid = false;
+            _isBilingAddressValid = string.IsNullOrEmpty(Model.Data.BillingAddress?.ToString());
             _isPrimaryAddressValid = false;
             _isDeliveryAddressValid = false;
             _convertToDelivery = true;
