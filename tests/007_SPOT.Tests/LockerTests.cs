@@ -12,43 +12,14 @@ using Xunit;
 
 namespace SPOT.Mobile.Client.Android.Tests
 {
-    // Steps of the locker and loyalty tests: Jane logged in as the login screen keeps her ("remember me"), the app started
-    // from the launcher, a screen opened over home; the server's data put back after a step that changes it.
+    // Steps of the locker and loyalty tests: Jane logged in (HomeTests.LogIn), then a screen opened over home.
     internal static class JaneSteps
     {
         public static void OpenAsJane<T>(this DeviceFixture f) where T : Activity
         {
-            f.Device.Reset();
-            f.Device.Run(async () =>
-            {
-                var storage = f.App.Services.Storage;
-                storage.ClearLocalStorage();
-                var local = storage.GetLocalStorage();
-                local.RememberMe = local.SkipWelcome = true;
-                local.EmailAddress = "jane@example.test";
-                local.Password = "Secret123";
-                storage.SaveLocalStorage(local);
-                await f.App.Services.Customer.Login(local.EmailAddress, local.Password);
-            }).GetAwaiter().GetResult();
-            f.Device.Launch();
+            HomeTests.LogIn(f, "jane@example.test", "Secret123");
             f.Device.Run(() => f.Device.Top.StartActivity(new Intent(f.Device.Top, typeof(T))));
             f.Device.Settle();
-        }
-
-        public static void KeepingServerData(this DeviceFixture f, Action step)
-        {
-            var saved = f.Server.Data.DeepClone().AsObject();
-            try
-            {
-                step();
-            }
-            finally
-            {
-                foreach (var key in f.Server.Data.Select(p => p.Key).ToList())
-                {
-                    f.Server.Data[key] = saved[key]?.DeepClone();
-                }
-            }
         }
 
         public static JsonNode Locker(this DeviceFixture f, string key) =>
@@ -68,7 +39,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         private AndroidDevice.Device Device => _fixture.Device;
 
         [Fact]
-        public void DropOff_ScannedLockerWithInstructions_IsPlaced() => _fixture.KeepingServerData(() =>
+        public void DropOff_ScannedLockerWithInstructions_IsPlaced() => HomeTests.Restoring(_fixture, () =>
         {
             _fixture.OpenAsJane<LockerOrderActivity>();
             Device.Tap("dialogInstructions_ok");
@@ -115,7 +86,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         [Fact]
-        public void DropOff_TypedBarcode_UnknownOneAndOccupiedLockerRefused() => _fixture.KeepingServerData(() =>
+        public void DropOff_TypedBarcode_UnknownOneAndOccupiedLockerRefused() => HomeTests.Restoring(_fixture, () =>
         {
             _fixture.OpenAsJane<LockerOrderActivity>();
             Device.Tap("dialogInstructions_ok");
