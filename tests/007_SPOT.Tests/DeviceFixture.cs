@@ -1,6 +1,8 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Text.Json.Nodes;
 using System.Net;
 using System.Net.Sockets;
 using AndroidDevice;
@@ -40,14 +42,79 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         /// <summary>
-        /// A fresh start of the app from the launcher, logged out unless a test logs in.
+        /// A fresh start of the app from the launcher with nobody logged in: the menu's log out (a test may have left a customer
+        /// logged in), no cached data, no remember-me storage.
         /// </summary>
         public void Launch()
         {
             Device.Reset();
-            Device.Run(() => App.Services.Storage.ClearLocalStorage());
+            Device.Run(async () =>
+            {
+                await App.Services.Customer.Logout(App.Context.AppInstance.AppID);
+                App.SPOTAPIManager.ClearCache();
+                App.Services.Storage.ClearLocalStorage();
+            }).GetAwaiter().GetResult();
             Device.Launch();
         }
+
+        /// <summary>
+        /// Logs in as the login screen does with "remember me" (the credentials stay on the device), then starts from the launcher.
+        /// </summary>
+        public void LogIn(string email, string password)
+        {
+            Device.Reset();
+            Device.Run(async () =>
+            {
+                var storage = App.Services.Storage;
+                storage.ClearLocalStorage();
+                var local = storage.GetLocalStorage();
+                local.RememberMe = local.SkipWelcome = true;
+                local.EmailAddress = email;
+                local.Password = password;
+                storage.SaveLocalStorage(local);
+                await App.Services.Customer.Login(email, password);
+            }).GetAwaiter().GetResult();
+            Device.Launch();
+        }
+
+        /// <summary>
+        /// The server's data as it was before the step, whatever the step changed.
+        /// </summary>
+        public void Restoring(Action step)
+        {
+            var saved = Server.Data.DeepClone().AsObject();
+            try
+            {
+                step();
+            }
+            finally
+            {
+                foreach (var key in Server.Data.Select(p => p.Key).ToList())
+                {
+                    Server.Data[key] = saved[key]?.DeepClone();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Closes the dialogs over the screen (the back key), saying what their titles were.
+        /// </summary>
+        public List<string> CloseDialogs()
+        {
+            var titles = new List<string>();
+            for (int i = 0; i < 9 && Device.TopDialog != null; i++)
+            {
+                titles.Add(Text("dialog_title") ?? Text("title"));
+                Device.Back();
+            }
+            return titles;
+        }
+
+        /// <summary>
+        /// A customer's record on the server, by e-mail address or id.
+        /// </summary>
+        public JsonObject Customer(string emailOrId) => Server.Data["Customers"].AsArray().OfType<JsonObject>()
+            .FirstOrDefault(c => (string)c["EmailAddress"] == emailOrId || (string)c["CustomerID"] == emailOrId);
 
         public string Screen => Device.Describe();
         public string Text(string id, int occurrence = 0) => (Device.Find(id, occurrence) as global::Android.Widget.TextView)?.Text;

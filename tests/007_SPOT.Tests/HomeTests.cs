@@ -21,59 +21,6 @@ namespace SPOT.Mobile.Client.Android.Tests
             _fixture = fixture;
         }
 
-        // Logs in as the login screen does with "remember me" (the credentials stay on the device), then starts from the launcher.
-        internal static void LogIn(DeviceFixture f, string email, string password)
-        {
-            f.Device.Reset();
-            f.Device.Run(async () =>
-            {
-                var storage = f.App.Services.Storage;
-                storage.ClearLocalStorage();
-                var local = storage.GetLocalStorage();
-                local.RememberMe = local.SkipWelcome = true;
-                local.EmailAddress = email;
-                local.Password = password;
-                storage.SaveLocalStorage(local);
-                await f.App.Services.Customer.Login(email, password);
-            }).GetAwaiter().GetResult();
-            f.Device.Launch();
-        }
-
-        // A fresh start from the launcher after the menu's Log Out (DeviceFixture.Launch keeps a session a test left).
-        private void LaunchLoggedOut()
-        {
-            _fixture.Device.Run(() => _fixture.App.Services.Customer.Logout(_fixture.App.Context.AppInstance.AppID)).GetAwaiter().GetResult();
-            _fixture.Launch();
-        }
-
-        internal static void CloseDialogs(DeviceFixture f)
-        {
-            while (f.Device.TopDialog != null)
-            {
-                f.Device.Tap("dialog_negative_button");
-            }
-        }
-
-        // The server's data as it was before the step, whatever the step changed.
-        internal static void Restoring(DeviceFixture f, Action step)
-        {
-            var saved = f.Server.Data.DeepClone().AsObject();
-            try
-            {
-                step();
-            }
-            finally
-            {
-                foreach (var key in f.Server.Data.Select(p => p.Key).ToList())
-                {
-                    f.Server.Data[key] = saved[key]?.DeepClone();
-                }
-            }
-        }
-
-        internal static JsonObject Customer(DeviceFixture f, string email) =>
-            f.Server.Data["Customers"].AsArray().Single(c => (string)c["EmailAddress"] == email).AsObject();
-
         private void Push(string title, string action) => _fixture.Device.Push(new Dictionary<string, string>
         {
             ["gcm.notification.title"] = title, ["gcm.notification.body"] = "Come and see", ["velrenia_action"] = action
@@ -82,7 +29,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void Home_GreetsTheCustomer_AndOffersToScheduleTheDeliveryOfReadyOrders()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
+            _fixture.LogIn("jane@example.test", "Secret123");
 
             Assert.Contains("Jane", _fixture.Device.Run(() => _fixture.Device.Top.FindViewById<global::Android.Widget.TextView>(Resource.Id.welcomeCaption).Text));
             Assert.Equal("Orders ready", _fixture.Text("dialog_title"));
@@ -95,8 +42,8 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void Menu_EachItemOpensItsScreen()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
-            CloseDialogs(_fixture);
+            _fixture.LogIn("jane@example.test", "Secret123");
+            _fixture.CloseDialogs();
 
             var screens = new[] { "ProfileActivity", "OrderActivity", "RoutePickupActivity", "LockerOrderActivity", "OrderActivity",
                 "CouponActivity", "GiftCardsActivity", "FreeCleaningActivity", "PricingActivity", "HelpActivity" };
@@ -114,10 +61,10 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void UnpaidLockerOrder_PayNowPaysIt_AndShowsTheReadyOrders()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
+            _fixture.LogIn("jane@example.test", "Secret123");
             _fixture.Device.Tap("dialog_negative_button");
 
-            Restoring(_fixture, () =>
+            _fixture.Restoring(() =>
             {
                 Assert.Equal("Unpaid Orders Ready", _fixture.Text("dialog_title"));
                 _fixture.Device.Tap("dialog_active_button");
@@ -133,12 +80,12 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void PayNow_RefusedByTheServer_ShowsItsMessage()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
+            _fixture.LogIn("jane@example.test", "Secret123");
             _fixture.Device.Tap("dialog_negative_button");
 
-            Restoring(_fixture, () =>
+            _fixture.Restoring(() =>
             {
-                foreach (var card in Customer(_fixture, "jane@example.test")["CreditCards"].AsArray())
+                foreach (var card in _fixture.Customer("jane@example.test")["CreditCards"].AsArray())
                 {
                     card["CardDisabled"] = true;
                 }
@@ -150,7 +97,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void ExpiredCard_WarnsAndOffersToUpdateTheCards()
         {
-            LogIn(_fixture, "john@example.test", "Pass4567");
+            _fixture.LogIn("john@example.test", "Pass4567");
 
             Assert.Equal(AndroidApp.Settings.Views.Menu.CCOFExpiredWarning.Value, _fixture.Text("dialog_text"));
             _fixture.Device.Tap("dialog_active_button");
@@ -160,14 +107,14 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void Widget_ButtonsOpenTheirScreens()
         {
-            LaunchLoggedOut();
+            _fixture.Launch();
             _fixture.Device.Home();
             _fixture.Device.UpdateWidget();
             _fixture.Device.RunJobs();
             _fixture.Device.TapWidget("widget_login_btn");
             Assert.IsType<LoginActivity>(_fixture.Device.Top);
 
-            LogIn(_fixture, "jane@example.test", "Secret123");
+            _fixture.LogIn("jane@example.test", "Secret123");
             _fixture.Device.Home();
             _fixture.Device.RunJobs();
             _fixture.Device.TapWidget("widget_pickup_btn");
@@ -186,8 +133,8 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void Push_ADialogInFront_ElseANotificationThatOpensItsScreen()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
-            CloseDialogs(_fixture);
+            _fixture.LogIn("jane@example.test", "Secret123");
+            _fixture.CloseDialogs();
 
             Push("Pickup", "pickuprequest");
             Assert.Equal("Pickup", _fixture.Text("dialog_title"));
@@ -199,7 +146,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             _fixture.Device.TapNotification(1);
             Assert.IsType<OnMyWayActivity>(_fixture.Device.Top);
 
-            LaunchLoggedOut();
+            _fixture.Launch();
             Push("Ready", "onmyway");
             _fixture.Device.TapNotification(1);
             Assert.IsType<WelcomeActivity>(_fixture.Device.Top);

@@ -12,12 +12,12 @@ using Xunit;
 
 namespace SPOT.Mobile.Client.Android.Tests
 {
-    // Steps of the locker and loyalty tests: Jane logged in (HomeTests.LogIn), then a screen opened over home.
+    // Steps of the locker and loyalty tests: Jane logged in (DeviceFixture.LogIn), then a screen opened over home.
     internal static class JaneSteps
     {
         public static void OpenAsJane<T>(this DeviceFixture f) where T : Activity
         {
-            HomeTests.LogIn(f, "jane@example.test", "Secret123");
+            f.LogIn("jane@example.test", "Secret123");
             f.Device.Run(() => f.Device.Top.StartActivity(new Intent(f.Device.Top, typeof(T))));
             f.Device.Settle();
         }
@@ -39,7 +39,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         private AndroidDevice.Device Device => _fixture.Device;
 
         [Fact]
-        public void DropOff_ScannedLockerWithInstructions_IsPlaced() => HomeTests.Restoring(_fixture, () =>
+        public void DropOff_ScannedLockerWithInstructions_IsPlaced() => _fixture.Restoring(() =>
         {
             _fixture.OpenAsJane<LockerOrderActivity>();
             Device.Tap("dialogInstructions_ok");
@@ -86,7 +86,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         [Fact]
-        public void DropOff_TypedBarcode_UnknownOneAndOccupiedLockerRefused() => HomeTests.Restoring(_fixture, () =>
+        public void DropOff_TypedBarcode_UnknownOneAndOccupiedLockerRefused() => _fixture.Restoring(() =>
         {
             _fixture.OpenAsJane<LockerOrderActivity>();
             Device.Tap("dialogInstructions_ok");

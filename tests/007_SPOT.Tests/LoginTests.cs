@@ -14,18 +14,12 @@ using Xunit;
 namespace SPOT.Mobile.Client.Android.Tests
 {
     /// <summary>
-    /// The steps the start and login tests share: a launch with nobody logged in, a login by email, the menu's log out,
+    /// The steps the start and login tests share: a login by email, the menu's log out,
     /// a setting switched for one test, the server out of reach.
     /// </summary>
     internal static class LoginSteps
     {
         public static AppSettings Settings => AndroidApp.Settings;
-
-        public static void LoggedOutLaunch(this DeviceFixture f)
-        {
-            f.Device.Run(() => f.App.SPOTAPIManager.ClearCache());
-            f.Launch();
-        }
 
         // The launcher icon again, the app's data kept (as after the task was swiped away).
         public static void Relaunch(this DeviceFixture f)
@@ -36,7 +30,7 @@ namespace SPOT.Mobile.Client.Android.Tests
 
         public static void EmailLogin(this DeviceFixture f, string email, string password, bool remember = false)
         {
-            f.LoggedOutLaunch();
+            f.Launch();
             f.Device.Tap("activityWelcomeBtnLogin");
             f.Device.Tap("loginEmailButton");
             f.Device.Type("txtEmail", email);
@@ -48,18 +42,6 @@ namespace SPOT.Mobile.Client.Android.Tests
             f.Device.Tap("btnSend");
         }
 
-        // Closes the dialogs over the screen (the back key), saying what their titles were.
-        public static List<string> CloseDialogs(this DeviceFixture f)
-        {
-            var titles = new List<string>();
-            for (int i = 0; i < 9 && f.Device.TopDialog != null; i++)
-            {
-                titles.Add(f.Text("dialog_title") ?? f.Text("title"));
-                f.Device.Back();
-            }
-            return titles;
-        }
-
         public static void LogOutFromMenu(this DeviceFixture f)
         {
             f.CloseDialogs();
@@ -69,9 +51,6 @@ namespace SPOT.Mobile.Client.Android.Tests
         public static string Field(this DeviceFixture f, string id) => (f.Device.Find(id) as EditWithIcon)?.Text ?? f.Text(id);
 
         public static string CustomerID(this DeviceFixture f) => f.App.Services.Customer.GetCustomerID();
-
-        public static JsonObject Customer(this DeviceFixture f, string id) =>
-            f.Server.Data["Customers"].AsArray().OfType<JsonObject>().First(c => (string)c["CustomerID"] == id);
 
         // A setting as the build would give it (at the app instance's level); null takes the override away.
         public static void Set(this DeviceFixture f, BooleanProperty setting, bool? value)
@@ -145,7 +124,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void SmsLogin_TakesTheCodeTheServerSent_NotAWrongOne()
         {
-            _f.LoggedOutLaunch();
+            _f.Launch();
             D.Tap("activityWelcomeBtnLogin");
             D.Tap("loginPhoneButton");
             D.Tap("tv_login_step1_send_code");
@@ -174,7 +153,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void FacebookLogin_TheServerKnowsWhoseTokenItIs()
         {
-            _f.LoggedOutLaunch();
+            _f.Launch();
             D.Tap("activityWelcomeBtnLogin");
             D.Tap("loginFBButton");
             D.Answer("facebook", "fb-token-john");
@@ -223,7 +202,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             var john = _f.Customer(John);
             try
             {
-                _f.LoggedOutLaunch();
+                _f.Launch();
                 D.Tap("activityWelcomeBtnLogin");
                 D.Tap("loginEmailButton");
                 D.Tap("btnForgot");
@@ -259,7 +238,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             var lee = _f.Customer("c0000000-0000-0000-0000-000000000004");
             try
             {
-                _f.LoggedOutLaunch();
+                _f.Launch();
                 D.Tap("activityWelcomeBtnLogin");
                 D.Tap("loginPhoneButton");
                 D.Type("et_login_step1_phone", "2175550333");

@@ -62,7 +62,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         [Fact]
-        public void Coupons_PromoCode_EmptyUnknownAndRedeemed() => HomeTests.Restoring(_fixture, () =>
+        public void Coupons_PromoCode_EmptyUnknownAndRedeemed() => _fixture.Restoring(() =>
         {
             _fixture.OpenAsJane<CouponActivity>();
             Device.Tap("couponCodeRedeem");
@@ -80,7 +80,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         });
 
         [Fact]
-        public void GiftCards_ListDetailWithBarcodeAndLink() => HomeTests.Restoring(_fixture, () =>
+        public void GiftCards_ListDetailWithBarcodeAndLink() => _fixture.Restoring(() =>
         {
             _fixture.OpenAsJane<GiftCardsActivity>();
             Assert.Equal("6001001500", _fixture.Text("tvCardNumberValue", 1));
@@ -103,7 +103,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         });
 
         [Fact]
-        public void ReferAFriend_CodeThenInvites_FromContactsAndErrors() => HomeTests.Restoring(_fixture, () =>
+        public void ReferAFriend_CodeThenInvites_FromContactsAndErrors() => _fixture.Restoring(() =>
         {
             Device.Contacts.Clear();
             Device.Contacts.Add(("Carl Cole", "carl@example.test", null));
@@ -138,7 +138,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         [Fact]
-        public void Help_StoreContactsLinksAboutAndFeedback() => HomeTests.Restoring(_fixture, () =>
+        public void Help_StoreContactsLinksAboutAndFeedback() => _fixture.Restoring(() =>
         {
             _fixture.OpenAsJane<HelpActivity>();
             foreach (var (row, target) in new[] { (1, "tel:217-555-0100"), (3, "https://mainstreet.store.test/faq"), (4, "https://mainstreet.store.test") })

@@ -4,7 +4,6 @@ using System.Linq;
 using SPOT.Mobile.Client.Android.UI.Login;
 using SPOT.Mobile.Client.Core.Data.Infrastructure;
 using Xunit;
-using static SPOT.Mobile.Client.Android.Tests.HomeTests;
 
 namespace SPOT.Mobile.Client.Android.Tests
 {
@@ -21,8 +20,8 @@ namespace SPOT.Mobile.Client.Android.Tests
 
         private void OpenJanesReadyOrders()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
-            CloseDialogs(_fixture);
+            _fixture.LogIn("jane@example.test", "Secret123");
+            _fixture.CloseDialogs();
             _fixture.Device.Tap("lvMenu", 4);
         }
 
@@ -46,14 +45,14 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void MyOrders_SessionDroppedAndPasswordChanged_SendsToLogin()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
-            CloseDialogs(_fixture);
+            _fixture.LogIn("jane@example.test", "Secret123");
+            _fixture.CloseDialogs();
 
-            Restoring(_fixture, () =>
+            _fixture.Restoring(() =>
             {
                 // The server forgets the session, the password changes on another device, and two minutes pass.
                 _fixture.Device.Run(() => _fixture.App.SPOTAPIClient.Logout()).GetAwaiter().GetResult();
-                Customer(_fixture, "jane@example.test")["Password"] = "Changed1";
+                _fixture.Customer("jane@example.test")["Password"] = "Changed1";
                 var sessions = DB.Instance(_fixture.App.SQLiteDBConnectionProvider).SessionStorage;
                 var session = sessions.GetSessionOrNull();
                 session.Timestamp = DateTime.Now.AddMinutes(-2);
@@ -68,7 +67,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void OnMyWay_FromTheReadyOrders_TellsTheStoreWhenTheCustomerWillArrive()
         {
-            Restoring(_fixture, () =>
+            _fixture.Restoring(() =>
             {
                 // No hours: open whenever the test runs.
                 _fixture.Server.Data["Stores"].AsArray().Single(s => (string)s["StoreID"] == MainStreet)["HoursOfOperationList"] = null;
@@ -90,10 +89,10 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void OnMyWay_WithoutACardOnFile_AsksForWhatTheCashCreditLeavesDue()
         {
-            Restoring(_fixture, () =>
+            _fixture.Restoring(() =>
             {
                 OpenJanesReadyOrders();
-                foreach (var card in Customer(_fixture, "jane@example.test")["CreditCards"].AsArray())
+                foreach (var card in _fixture.Customer("jane@example.test")["CreditCards"].AsArray())
                 {
                     card["CardDisabled"] = true;
                 }
@@ -107,10 +106,10 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void PickupRequest_SchedulesTheChosenVisitWithInstructions_ThenCancelsIt()
         {
-            LogIn(_fixture, "jane@example.test", "Secret123");
-            CloseDialogs(_fixture);
+            _fixture.LogIn("jane@example.test", "Secret123");
+            _fixture.CloseDialogs();
 
-            Restoring(_fixture, () =>
+            _fixture.Restoring(() =>
             {
                 _fixture.Device.Tap("lvMenu", 2);
                 _fixture.Device.Tap("lvRouteVisits", 2);

@@ -21,21 +21,10 @@ namespace SPOT.Mobile.Client.Android.Tests
 
         private Device D => _f.Device;
 
-        private JsonObject Customer(string email) =>
-            _f.Server.Data["Customers"].AsArray().OfType<JsonObject>().FirstOrDefault(c => (string)c["EmailAddress"] == email);
-
-        // A start from the launcher with nobody logged in (an earlier test may have left a customer logged in).
-        private void Launch()
-        {
-            D.Reset();
-            D.Run(() => _f.App.Services.Customer.Logout(_f.App.Context.AppInstance.AppID)).GetAwaiter().GetResult();
-            _f.Launch();
-        }
-
         // The welcome page filled in; the service is picked by its caption, as a finger does.
         private void Welcome(string email, string phone, string service = null)
         {
-            Launch();
+            _f.Launch();
             D.Tap("activityWelcomeBtnCreateAccount");
             D.Type("tv_first_name", "Ann");
             D.Type("tv_last_name", "Lee");
@@ -77,7 +66,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             Assert.Equal("Sign Up Complete", _f.Text("dialog_title"));
             D.Tap("dialog_active_button");
             Assert.IsType<HomeActivity>(D.Top);
-            var customer = Customer("store@signup.test");
+            var customer = _f.Customer("store@signup.test");
             Assert.Equal("5a000000-0000-0000-0000-000000000002", (string)customer["AccountNodeID"]);
             Assert.Equal("Visa *1111", (string)customer["CreditCards"][0]["CardInfo"]);
             Assert.True((bool)customer["CreditCards"][0]["CardIsToken"]);
@@ -99,7 +88,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             ConfirmWithTerms();
             D.Tap("dialog_active_button");
 
-            var customer = Customer("route@signup.test");
+            var customer = _f.Customer("route@signup.test");
             Assert.Equal("North Route", (string)customer["RouteName"]);
             Assert.Equal("200 Tower Ave", (string)customer["PrimaryAddress"]["Address1"]);
             Assert.Contains(_f.Server.Data["ServicePlanCustomers"].AsArray(), p => (string)p["CustomerID"] == (string)customer["CustomerID"]
@@ -110,7 +99,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void Fields_EmailInUse_InvalidCard_AndTheTokenServersRefusal()
         {
-            Launch();
+            _f.Launch();
             D.Tap("activityWelcomeBtnCreateAccount");
             Assert.Contains("tv_email EditText", _f.Screen);
             D.Tap("signup_next");
@@ -135,7 +124,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             D.Type("almostdone_card_expiration", "0130");
             ConfirmWithTerms();
             Assert.Equal("Unable to tokenize card.\n\nCard number is invalid.", _f.Text("dialog_text"));
-            Assert.Null(Customer("locker@signup.test"));
+            Assert.Null(_f.Customer("locker@signup.test"));
             Assert.Empty(D.Crashes);
         }
     }

@@ -24,7 +24,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void FirstRun_SplashLoadsSettingsAndShowsWelcome()
         {
-            _fixture.LoggedOutLaunch();
+            _fixture.Launch();
 
             Assert.IsType<WelcomeActivity>(_fixture.Device.Top);
             Assert.Empty(_fixture.Device.Crashes);
@@ -48,11 +48,11 @@ namespace SPOT.Mobile.Client.Android.Tests
             var context = global::Android.App.Application.Context;
             var now = DateTimeOffset.Now.ToUnixTimeSeconds();
             context.SetSettingsTimestampKey(now - 3600);
-            _fixture.LoggedOutLaunch();
+            _fixture.Launch();
             Assert.Equal(now - 3600, context.GetSettingsTimestampKey());
 
             context.SetSettingsTimestampKey(now - 90000);
-            _fixture.LoggedOutLaunch();
+            _fixture.Launch();
             Assert.InRange(context.GetSettingsTimestampKey(), now, now + 600);
             Assert.IsType<WelcomeActivity>(D.Top);
         }
@@ -60,12 +60,12 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void Offline_TheSplashShowsItsValuesAndTheOfflineDialog_RetryGoesOn()
         {
-            var context = global::Android.App.Application.Context;
-            context.SetSettingsTimestampKey(0);
+            _fixture.Launch();
+            global::Android.App.Application.Context.SetSettingsTimestampKey(0);
             _fixture.Offline(true);
             try
             {
-                _fixture.LoggedOutLaunch();
+                _fixture.Relaunch();
                 Assert.IsType<QuickSplashActivity>(D.Top);
                 Assert.Equal("VELRENIA", D.Run(() => D.Top.FindViewById<TextView>(2131231080).Text));
                 Assert.Equal(LoginSteps.Settings.Views.General.AlertsErrors.OfflineAlertTitle.Value, _fixture.Text("dialog_title"));
@@ -86,7 +86,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             _fixture.Set(LoginSteps.Settings.System.Franchise.FranchiseIsContainerApp, true);
             try
             {
-                _fixture.LoggedOutLaunch();
+                _fixture.Launch();
                 Assert.IsType<FranchiseActivity>(D.Top);
                 D.Back();
                 Assert.Contains("[1] storeName \"Lakeside\"", _fixture.Screen);
