@@ -1,6 +1,6 @@
-// Stand-in for Mono.Android's Android.Animation animators and the Android.Views.Animations interpolators: as with view
-// animations, an animator runs to its end at once (nothing is drawn): its target gets the last value when it starts,
-// and it ends on the next message of the UI thread unless it is cancelled first.
+// Stand-in for Mono.Android's Android.Animation animators and the Android.Views.Animations interpolators: an animator
+// runs to its end at once (nothing is drawn): its target gets the last value when it starts, and it ends on the next
+// message of the UI thread unless it is cancelled first.
 using System;
 using System.Reflection;
 using Android.OS;

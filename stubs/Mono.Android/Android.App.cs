@@ -52,7 +52,6 @@ namespace Android.App
         }
 
         public void RegisterActivityLifecycleCallbacks(IActivityLifecycleCallbacks callback) => callbacks.Add(callback);
-        public void UnregisterActivityLifecycleCallbacks(IActivityLifecycleCallbacks callback) => callbacks.Remove(callback);
 
         internal void Notify(Action<IActivityLifecycleCallbacks> call)
         {
@@ -224,8 +223,6 @@ namespace Android.App
             return false;
         }
 
-        public virtual bool OnCreateOptionsMenu(IMenu menu) => false;
-
         public virtual bool OnOptionsItemSelected(IMenuItem item)
         {
             if (item.ItemId == Android.Resource.Id.Home)
@@ -242,10 +239,6 @@ namespace Android.App
         }
 
         public virtual void OnLowMemory()
-        {
-        }
-
-        public virtual void OnWindowFocusChanged(bool hasFocus)
         {
         }
 
@@ -291,23 +284,9 @@ namespace Android.App
             }
         }
 
-        public void FinishAffinity() => Device.System.FinishTask(this);
-
-        public bool MoveTaskToBack(bool nonRoot)
-        {
-            Device.System.GoHome();
-            return true;
-        }
-
-        public void OverridePendingTransition(int enterAnim, int exitAnim)
-        {
-        }
-
         // The stand-in device grants every permission it is asked for.
         public void RequestPermissions(string[] permissions, int requestCode) =>
             Looper.MainLooper.Post(() => OnRequestPermissionsResult(requestCode, permissions, permissions.Select(p => Permission.Granted).ToArray()));
-
-        public bool ShouldShowRequestPermissionRationale(string permission) => false;
 
         // The device's side of the lifecycle: each call moves the activity and its fragments one step, as Android does.
         internal void DispatchCreate(Bundle savedInstanceState)
@@ -441,15 +420,12 @@ namespace Android.App
     {
         public bool IsShowing { get; private set; } = true;
         public string Title { get; set; }
-        public View CustomView { get; private set; }
 
         public void Show() => IsShowing = true;
         public void Hide() => IsShowing = false;
         public void SetDisplayHomeAsUpEnabled(bool value)
         {
         }
-
-        public void SetCustomView(View view) => CustomView = view;
 
         public class LayoutParams : ViewGroup.MarginLayoutParams
         {
@@ -481,15 +457,9 @@ namespace Android.App
         public string Tag => Record.Tag;
         public bool IsAdded => Record.Engine != null && !Record.Removing;
         public bool IsDetached => Record.Detached;
-        public bool IsRemoving => Record.Removing;
         public bool IsHidden => Record.Hidden;
-        public bool IsResumed => Record.State == FragmentState.Resumed;
         public bool IsVisible => IsAdded && !IsHidden && View != null && Record.State >= FragmentState.Started;
-        public bool IsInLayout => Record.InLayout;
         public virtual bool UserVisibleHint { get; set; } = true;
-        public bool RetainInstance { get; set; }
-        public bool HasOptionsMenu { get; private set; }
-        public Fragment ParentFragment => Record.Engine?.Parent as Fragment;
         public Fragment TargetFragment { get; private set; }
         public int TargetRequestCode { get; private set; }
         public FragmentManager FragmentManager => Record.Engine == null ? null : new FragmentManager(Record.Engine);
@@ -503,7 +473,6 @@ namespace Android.App
             TargetRequestCode = requestCode;
         }
 
-        public void SetHasOptionsMenu(bool hasMenu) => HasOptionsMenu = hasMenu;
         public virtual void SetMenuVisibility(bool menuVisible)
         {
         }
@@ -643,7 +612,6 @@ namespace Android.App
         public FragmentTransaction AddToBackStack(string name) { core.AddToBackStack(); return this; }
         public FragmentTransaction SetCustomAnimations(int enter, int exit) => this;
         public FragmentTransaction SetCustomAnimations(int enter, int exit, int popEnter, int popExit) => this;
-        public FragmentTransaction SetTransition(int transit) => this;
         public int Commit() => core.Commit();
         public int CommitAllowingStateLoss() => core.Commit();
         public void CommitNow() => core.CommitNow();
@@ -662,15 +630,10 @@ namespace Android.App
         public bool Cancelable { get => core.Cancelable; set => core.Cancelable = value; }
         public bool ShowsDialog { get => core.ShowsDialog; set => core.ShowsDialog = value; }
 
-        public void SetStyle(DialogFragmentStyle style, int theme)
-        {
-        }
-
         public virtual Dialog OnCreateDialog(Bundle savedInstanceState) => new Dialog(Activity);
 
         public virtual void Show(FragmentManager manager, string tag) => manager.BeginTransaction().Add(this, tag).Commit();
         public virtual void Dismiss() => core.Dismiss(() => FragmentManager?.BeginTransaction().Remove(this).CommitAllowingStateLoss());
-        public void DismissAllowingStateLoss() => Dismiss();
 
         public virtual void OnDismiss(IDialogInterface dialog) => core.OnDismiss(() => FragmentManager?.BeginTransaction().Remove(this).CommitAllowingStateLoss());
 
@@ -701,14 +664,6 @@ namespace Android.App
             base.OnDestroyView();
             core.Destroy();
         }
-    }
-
-    public enum DialogFragmentStyle
-    {
-        Normal = 0,
-        NoTitle = 1,
-        NoFrame = 2,
-        NoInput = 3
     }
 
     // A dialog window over its activity: its own view tree, shown and dismissed through the device.
@@ -773,9 +728,6 @@ namespace Android.App
         public bool RequestWindowFeature(int featureId) => true;
         public void SetTitle(string title) => Title = title;
         public void SetCancelable(bool flag) => Cancelable = flag;
-        public void SetCanceledOnTouchOutside(bool cancel)
-        {
-        }
 
         public void SetOnDismissListener(IDialogInterfaceOnDismissListener listener) => dismissListener = listener;
         public void SetOnCancelListener(IDialogInterfaceOnCancelListener listener) => cancelListener = listener;
@@ -907,7 +859,6 @@ namespace Android.App
             public Builder SetIcon(int iconId) => this;
             public Builder SetPositiveButton(string text, EventHandler<DialogClickEventArgs> handler) { dialog.Content.SetButton((int)DialogButtonType.Positive, text, handler); return this; }
             public Builder SetNegativeButton(string text, EventHandler<DialogClickEventArgs> handler) { dialog.Content.SetButton((int)DialogButtonType.Negative, text, handler); return this; }
-            public Builder SetNeutralButton(string text, EventHandler<DialogClickEventArgs> handler) { dialog.Content.SetButton((int)DialogButtonType.Neutral, text, handler); return this; }
             public Builder SetPositiveButton(int textId, EventHandler<DialogClickEventArgs> handler) => SetPositiveButton(dialog.Context.GetString(textId), handler);
             public Builder SetNegativeButton(int textId, EventHandler<DialogClickEventArgs> handler) => SetNegativeButton(dialog.Context.GetString(textId), handler);
             public Builder SetItems(string[] items, EventHandler<DialogClickEventArgs> handler) { dialog.Content.SetItems(items, handler); return this; }
@@ -931,9 +882,6 @@ namespace Android.App
         }
 
         public bool Indeterminate { get; set; }
-        public void SetProgressStyle(ProgressDialogStyle style)
-        {
-        }
 
         public static ProgressDialog Show(Context context, string title, string message)
         {
@@ -943,12 +891,6 @@ namespace Android.App
             dialog.Show();
             return dialog;
         }
-    }
-
-    public enum ProgressDialogStyle
-    {
-        Spinner = 0,
-        Horizontal = 1
     }
 
     // The date picker: a dialog whose DatePicker the person sets, and a button that hands the date on.
@@ -1007,16 +949,11 @@ namespace Android.App
         public virtual void OnDestroy()
         {
         }
-
-        public virtual Android.OS.IBinder OnBind(Intent intent) => null;
-
-        public void StopSelf() => OnDestroy();
     }
 
     public enum StartCommandResult
     {
-        NotSticky = 2,
-        Sticky = 1
+        NotSticky = 2
     }
 
     [Flags]
@@ -1060,10 +997,7 @@ namespace Android.App
     public enum PendingIntentFlags
     {
         None = 0,
-        OneShot = 0x40000000,
-        NoCreate = 0x20000000,
-        CancelCurrent = 0x10000000,
-        UpdateCurrent = 0x08000000
+        OneShot = 0x40000000
     }
 
     public class Notification : Java.Lang.Object
@@ -1093,7 +1027,6 @@ namespace Android.App
             public Builder SetAutoCancel(bool autoCancel) { notification.AutoCancel = autoCancel; return this; }
             public Builder SetSound(Android.Net.Uri sound) => this;
             public Builder SetContentIntent(PendingIntent intent) { notification.ContentIntent = intent; return this; }
-            public Builder SetChannelId(string channelId) { notification.ChannelId = channelId; return this; }
             public Notification Build() => notification;
         }
     }
@@ -1102,9 +1035,7 @@ namespace Android.App
     {
         None = 0,
         Min = 1,
-        Low = 2,
         Default = 3,
-        High = 4,
         Max = 5
     }
 
@@ -1136,7 +1067,6 @@ namespace Android.App
         public void CancelAll() => Device.System.CancelNotification(null, null);
         public void CreateNotificationChannel(NotificationChannel channel) => Device.System.Channels[channel.Id] = channel;
         public void DeleteNotificationChannel(string channelId) => Device.System.Channels.Remove(channelId);
-        public NotificationChannel GetNotificationChannel(string channelId) => Device.System.Channels.TryGetValue(channelId, out var channel) ? channel : null;
     }
 
     [AttributeUsage(AttributeTargets.Class)]
@@ -1151,7 +1081,6 @@ namespace Android.App
         public ScreenOrientation ScreenOrientation { get; set; }
         public LaunchMode LaunchMode { get; set; }
         public SoftInput WindowSoftInputMode { get; set; }
-        public ConfigChanges ConfigurationChanges { get; set; }
         public bool Exported { get; set; }
     }
 
@@ -1160,7 +1089,6 @@ namespace Android.App
     {
         public string Label { get; set; }
         public string Theme { get; set; }
-        public bool AllowBackup { get; set; }
     }
 
     [AttributeUsage(AttributeTargets.Class)]
@@ -1186,7 +1114,6 @@ namespace Android.App
         public string DataHost { get; set; }
         public string DataPathPrefix { get; set; }
         public string DataPath { get; set; }
-        public string DataMimeType { get; set; }
         public bool AutoVerify { get; set; }
         public int Priority { get; set; }
         public string Label { get; set; }
@@ -1229,8 +1156,7 @@ namespace Android.App.Job
     public enum NetworkType
     {
         None = 0,
-        Any = 1,
-        Unmetered = 2
+        Any = 1
     }
 
     public class JobInfo : Java.Lang.Object
@@ -1257,7 +1183,6 @@ namespace Android.App.Job
 
             public Builder SetRequiredNetworkType(NetworkType networkType) { info.NetworkType = networkType; return this; }
             public Builder SetPeriodic(long intervalMillis) { info.IntervalMillis = intervalMillis; return this; }
-            public Builder SetPersisted(bool isPersisted) => this;
             public JobInfo Build() => info;
         }
     }

@@ -41,15 +41,6 @@ namespace Android.Content
         public virtual string PackageName => Device.Current?.PackageName ?? "android.stand.in";
         public virtual PackageManager PackageManager => new PackageManager();
         public virtual ContentResolver ContentResolver => new ContentResolver();
-        public virtual Java.IO.File FilesDir => Folder("files");
-        public virtual Java.IO.File CacheDir => Folder("cache");
-
-        Java.IO.File Folder(string name)
-        {
-            var dir = new Java.IO.File(System.IO.Path.Combine(Device.Current?.DataDirectory ?? System.IO.Path.Combine(System.IO.Path.GetTempPath(), "android-stand-in", "data"), name));
-            dir.Mkdirs();
-            return dir;
-        }
 
         public string GetString(int resId) => Resources.GetString(resId);
         public string GetString(int resId, params Java.Lang.Object[] formatArgs) => string.Format(Resources.GetString(resId), formatArgs);
@@ -108,8 +99,6 @@ namespace Android.Content
         }
 
         public Context BaseContext => baseContext ?? this;
-
-        protected virtual void AttachBaseContext(Context @base) => baseContext = @base;
     }
 
     public enum FileCreationMode
@@ -139,7 +128,6 @@ namespace Android.Content
 
         public string PackageName { get; }
         public string ClassName { get; }
-        public string ShortClassName => ClassName;
     }
 
     [Flags]
@@ -149,10 +137,7 @@ namespace Android.Content
         SingleTop = 0x20000000,
         NewTask = 0x10000000,
         ClearTop = 0x04000000,
-        ForwardResult = 0x02000000,
         BroughtToFront = 0x00400000,
-        ReorderToFront = 0x00020000,
-        NoAnimation = 0x00010000,
         ClearTask = 0x00008000
     }
 
@@ -216,7 +201,6 @@ namespace Android.Content
 
         public string Action { get; set; }
         public Android.Net.Uri Data { get; set; }
-        public string DataString => Data?.ToString();
         public string Type { get; set; }
         public ActivityFlags Flags { get; set; }
         public ComponentName Component { get; set; }
@@ -270,12 +254,6 @@ namespace Android.Content
             return this;
         }
 
-        public Intent SetClass(Context packageContext, Type type) => SetComponent(new ComponentName(packageContext, type));
-        public Intent SetPackage(string package) => this;
-
-        public bool HasExtra(string name) => extras?.ContainsKey(name) == true;
-        public void RemoveExtra(string name) => extras?.Remove(name);
-
         public Intent PutExtra(string name, string value) { Put().PutString(name, value); return this; }
         public Intent PutExtra(string name, int value) { Put().PutInt(name, value); return this; }
         public Intent PutExtra(string name, long value) { Put().PutLong(name, value); return this; }
@@ -287,7 +265,6 @@ namespace Android.Content
         public Intent PutExtra(string name, Bundle value) { Put().PutBundle(name, value); return this; }
         public Intent PutExtra(string name, IParcelable value) { Put().PutParcelable(name, value); return this; }
         public Intent PutExtra(string name, Java.IO.ISerializable value) { Put().PutSerializable(name, value); return this; }
-        public Intent PutStringArrayListExtra(string name, IList<string> value) { Put().PutStringArrayList(name, value); return this; }
 
         public Intent PutExtras(Bundle bundle)
         {
@@ -306,16 +283,9 @@ namespace Android.Content
 
         public string GetStringExtra(string name) => extras?.GetString(name);
         public int GetIntExtra(string name, int defaultValue) => extras == null ? defaultValue : extras.GetInt(name, defaultValue);
-        public long GetLongExtra(string name, long defaultValue) => extras == null ? defaultValue : extras.GetLong(name, defaultValue);
         public bool GetBooleanExtra(string name, bool defaultValue) => extras == null ? defaultValue : extras.GetBoolean(name, defaultValue);
-        public double GetDoubleExtra(string name, double defaultValue) => extras == null ? defaultValue : extras.GetDouble(name, defaultValue);
-        public string[] GetStringArrayExtra(string name) => extras?.GetStringArray(name);
         public IList<string> GetStringArrayListExtra(string name) => extras?.GetStringArrayList(name);
-        public Bundle GetBundleExtra(string name) => extras?.GetBundle(name);
         public Java.Lang.Object GetParcelableExtra(string name) => extras?.GetParcelable(name);
-        public Java.IO.ISerializable GetSerializableExtra(string name) => extras?.GetSerializable(name);
-
-        public static Intent CreateChooser(Intent target, string title) => target;
 
         // The activity that would take the intent: the app's own, or (the stand-in records intents to other apps) another app.
         public ComponentName ResolveActivity(Android.Content.PM.PackageManager pm) =>
@@ -576,47 +546,17 @@ namespace Android.Content.PM
         Landscape = 0,
         Portrait = 1,
         User = 2,
-        Behind = 3,
-        Sensor = 4,
-        Nosensor = 5
+        Sensor = 4
     }
 
     public enum LaunchMode
     {
         Multiple = 0,
-        SingleTop = 1,
-        SingleTask = 2,
-        SingleInstance = 3
-    }
-
-    [Flags]
-    public enum ConfigChanges
-    {
-        Orientation = 0x80,
-        ScreenSize = 0x400
-    }
-
-    [Flags]
-    public enum PackageInfoFlags
-    {
-        None = 0
-    }
-
-    public class PackageInfo : Java.Lang.Object
-    {
-        public string PackageName { get; set; }
-        public string VersionName { get; set; }
-        public int VersionCode { get; set; }
-        public long FirstInstallTime { get; set; }
+        SingleTop = 1
     }
 
     public class PackageManager : Java.Lang.Object
     {
-        public PackageInfo GetPackageInfo(string packageName, PackageInfoFlags flags) =>
-            new PackageInfo { PackageName = packageName, VersionName = Device.Current?.VersionName ?? "1.0", VersionCode = 1 };
-
-        // Another app that could take an intent: the stand-in records such intents, so there is always one.
-        public Intent GetLaunchIntentForPackage(string packageName) => null;
     }
 }
 
@@ -665,7 +605,6 @@ namespace Android.Content.Res
         public AssetManager Assets { get; } = new AssetManager();
 
         public string GetString(int id) => Device.Current?.Package.GetValue("string", id) ?? throw new NotFoundException("String resource ID #0x" + id.ToString("x"));
-        public string GetResourceEntryName(int id) => Device.Current?.Package.GetName(id) ?? throw new NotFoundException("Resource ID #0x" + id.ToString("x"));
         public Drawable GetDrawable(int id) => new Drawable();
         public Drawable GetDrawable(int id, Theme theme) => new Drawable();
         public Color GetColor(int id) => new Color(Device.Current?.Package.GetColor(id) ?? 0);

@@ -1,7 +1,6 @@
 // Stand-in for Mono.Android's Android.Graphics and Android.Graphics.Drawables types: colours, bitmaps (pixel data kept,
 // nothing drawn), typefaces and drawables that keep what is set on them.
 using System;
-using System.IO;
 using Android.Content.Res;
 using Android.Views;
 
@@ -12,10 +11,6 @@ namespace Android.Graphics
         public Color(int argb)
         {
             value = argb;
-        }
-
-        public Color(int r, int g, int b) : this(r, g, b, 255)
-        {
         }
 
         public Color(int r, int g, int b, int a)
@@ -36,14 +31,6 @@ namespace Android.Graphics
 
         public int ToArgb() => value;
         public static implicit operator int(Color color) => color.value;
-        public static Color Argb(int alpha, int red, int green, int blue) => new Color(red, green, blue, alpha);
-        public static Color Rgb(int red, int green, int blue) => new Color(red, green, blue);
-        public static Color ParseColor(string colorString)
-        {
-            var hex = colorString.TrimStart('#');
-            var value = Convert.ToUInt32(hex, 16);
-            return new Color((int)(hex.Length <= 6 ? value | 0xff000000 : value));
-        }
 
         public static Color Transparent => new Color(0);
         public static Color White => new Color(unchecked((int)0xffffffff));
@@ -51,7 +38,6 @@ namespace Android.Graphics
         public static Color Blue => new Color(unchecked((int)0xff0000ff));
         public static Color Red => new Color(unchecked((int)0xffff0000));
         public static Color Gray => new Color(unchecked((int)0xff888888));
-        public static Color LightGray => new Color(unchecked((int)0xffcccccc));
         public static Color DarkGray => new Color(unchecked((int)0xff444444));
         public override string ToString() => "#" + value.ToString("x8");
     }
@@ -61,10 +47,8 @@ namespace Android.Graphics
         public enum Mode
         {
             Clear = 0,
-            Src = 1,
             SrcIn = 5,
-            SrcAtop = 9,
-            Multiply = 13
+            SrcAtop = 9
         }
     }
 
@@ -80,22 +64,6 @@ namespace Android.Graphics
         }
 
         public Color Color { get; }
-    }
-
-    public class Point : Java.Lang.Object
-    {
-        public Point()
-        {
-        }
-
-        public Point(int x, int y)
-        {
-            X = x;
-            Y = y;
-        }
-
-        public int X { get; set; }
-        public int Y { get; set; }
     }
 
     public class Rect : Java.Lang.Object
@@ -145,28 +113,9 @@ namespace Android.Graphics
         public static Bitmap CreateBitmap(Bitmap source, int x, int y, int width, int height, Matrix m, bool filter) => new Bitmap(width, height, source.Data);
         public static Bitmap CreateScaledBitmap(Bitmap src, int dstWidth, int dstHeight, bool filter) => new Bitmap(dstWidth, dstHeight, src.Data);
 
-        public bool Compress(CompressFormat format, int quality, Stream stream)
-        {
-            if (Data != null)
-            {
-                stream.Write(Data, 0, Data.Length);
-            }
-            return true;
-        }
-
-        public void Recycle()
-        {
-        }
-
         public sealed class Config : Java.Lang.Object
         {
             public static Config Argb8888 { get; } = new Config();
-        }
-
-        public enum CompressFormat
-        {
-            Jpeg,
-            Png
         }
 
         internal static Bitmap Decode(byte[] data) => new Bitmap(ImageSize(data).width, ImageSize(data).height, data);
@@ -208,21 +157,10 @@ namespace Android.Graphics
             Array.Copy(data, offset, bytes, 0, length);
             return length == 0 ? null : Bitmap.Decode(bytes);
         }
-
-        public static Bitmap DecodeStream(Stream stream)
-        {
-            using var memory = new MemoryStream();
-            stream.CopyTo(memory);
-            return DecodeByteArray(memory.ToArray(), 0, (int)memory.Length);
-        }
-
-        public static Bitmap DecodeResource(Resources res, int id) => Bitmap.CreateBitmap(1, 1, Bitmap.Config.Argb8888);
     }
 
     public class Matrix : Java.Lang.Object
     {
-        public bool PostRotate(float degrees) => true;
-        public bool PostScale(float sx, float sy) => true;
     }
 
     public class Canvas : Java.Lang.Object
@@ -236,10 +174,6 @@ namespace Android.Graphics
         }
 
         public void DrawBitmap(Bitmap bitmap, float left, float top, Paint paint)
-        {
-        }
-
-        public void DrawColor(Color color)
         {
         }
     }
@@ -273,9 +207,7 @@ namespace Android.Graphics
     public enum TypefaceStyle
     {
         Normal = 0,
-        Bold = 1,
-        Italic = 2,
-        BoldItalic = 3
+        Bold = 1
     }
 
     // A typeface is its family (or font file) name and style; the stand-in draws no text.
@@ -289,10 +221,8 @@ namespace Android.Graphics
 
         public string Family { get; }
         public TypefaceStyle Style { get; }
-        public bool IsBold => Style == TypefaceStyle.Bold || Style == TypefaceStyle.BoldItalic;
 
         public static Typeface Default { get; } = new Typeface("sans-serif", TypefaceStyle.Normal);
-        public static Typeface DefaultBold { get; } = new Typeface("sans-serif", TypefaceStyle.Bold);
         public static Typeface Create(string familyName, TypefaceStyle style) => new Typeface(familyName, style);
         public static Typeface Create(Typeface family, TypefaceStyle style) => new Typeface(family?.Family ?? "sans-serif", style);
         public static Typeface CreateFromAsset(AssetManager mgr, string path) => new Typeface(path, TypefaceStyle.Normal);
@@ -313,8 +243,6 @@ namespace Android.Graphics.Drawables
         public void SetBounds(int left, int top, int right, int bottom) => Bounds = new Rect(left, top, right, bottom);
         public void SetColorFilter(ColorFilter colorFilter) => ColorFilter = colorFilter;
         public void SetColorFilter(Color color, PorterDuff.Mode mode) => ColorFilter = new PorterDuffColorFilter(color, mode);
-        public void SetTint(int tintColor) => ColorFilter = new PorterDuffColorFilter(new Color(tintColor), PorterDuff.Mode.SrcIn);
-        public Drawable Mutate() => this;
     }
 
     public class ColorDrawable : Drawable
@@ -362,7 +290,6 @@ namespace Android.Graphics.Drawables
         public int StrokeWidth { get; private set; }
 
         public void SetColor(int argb) => Colors = new[] { argb };
-        public void SetColors(int[] colors) => Colors = colors;
         public float GradientCenterX { get; private set; } = 0.5f;
         public float GradientCenterY { get; private set; } = 0.5f;
 
@@ -373,18 +300,11 @@ namespace Android.Graphics.Drawables
         }
 
         public void SetCornerRadius(float radius) => CornerRadius = radius;
-        public void SetCornerRadii(float[] radii)
-        {
-        }
 
         public void SetStroke(int width, Color color)
         {
             StrokeWidth = width;
             StrokeColor = color;
-        }
-
-        public void SetShape(ShapeType shape)
-        {
         }
 
         public enum Orientation
@@ -400,14 +320,6 @@ namespace Android.Graphics.Drawables
         }
     }
 
-    public enum ShapeType
-    {
-        Rectangle = 0,
-        Oval = 1,
-        Line = 2,
-        Ring = 3
-    }
-
     public class ScaleDrawable : Drawable
     {
         public ScaleDrawable(Drawable drawable, GravityFlags gravity, float scaleWidth, float scaleHeight)
@@ -416,13 +328,6 @@ namespace Android.Graphics.Drawables
         }
 
         public Drawable Drawable { get; }
-    }
-
-    public class StateListDrawable : Drawable
-    {
-        public void AddState(int[] stateSet, Drawable drawable)
-        {
-        }
     }
 }
 
@@ -436,8 +341,6 @@ namespace Android.Content.Res
         }
 
         public Android.Graphics.Color DefaultColor { get; private set; }
-
-        public static ColorStateList ValueOf(Android.Graphics.Color color) => new ColorStateList(new int[0][], new[] { (int)color });
     }
 }
 

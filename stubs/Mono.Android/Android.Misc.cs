@@ -17,7 +17,6 @@ namespace Android.Net
         }
 
         public static Uri Parse(string uriString) => new Uri(uriString);
-        public static Uri FromParts(string scheme, string ssp, string fragment) => new Uri(scheme + ":" + ssp + (fragment == null ? "" : "#" + fragment));
         public static string Encode(string s) => global::System.Uri.EscapeDataString(s ?? "");
 
         global::System.Uri Parsed => global::System.Uri.TryCreate(text, UriKind.Absolute, out var uri) ? uri : null;
@@ -25,9 +24,7 @@ namespace Android.Net
         public string Scheme => text.Contains(':') ? text.Substring(0, text.IndexOf(':')) : null;
         public string Host => Parsed?.Host;
         public string Path => Parsed?.AbsolutePath;
-        public string LastPathSegment => Path?.TrimEnd('/').Split('/').LastOrDefault();
         public IList<string> PathSegments => (Path ?? "").Split('/', StringSplitOptions.RemoveEmptyEntries);
-        public string GetQueryParameter(string key) => System.Web.HttpUtility.ParseQueryString(Parsed?.Query ?? "")[key];
         public override string ToString() => text;
     }
 
@@ -44,7 +41,6 @@ namespace Android.Net
     {
         public bool IsConnected => true;
         public bool IsAvailable => true;
-        public bool IsConnectedOrConnecting => true;
     }
 }
 
@@ -64,7 +60,6 @@ namespace Android.Database
         }
 
         public virtual void OnChanged() => changed?.Invoke();
-        public virtual void OnInvalidated() => changed?.Invoke();
     }
 
     public interface ICursor : IJavaObject
@@ -137,21 +132,6 @@ namespace Android.Provider
             public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/contacts");
         }
 
-        public static class CommonDataKinds
-        {
-            public static class Email
-            {
-                public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/data/emails");
-                public const string Address = "data1";
-            }
-
-            public static class Phone
-            {
-                public static Android.Net.Uri ContentUri { get; } = Android.Net.Uri.Parse("content://com.android.contacts/data/phones");
-                public const string Number = "data4";
-            }
-        }
-
         // The data table: one row for each piece of a contact (its name, an e-mail, a phone), told apart by mimetype.
         public static class Data
         {
@@ -169,11 +149,6 @@ namespace Android.Provider
                 public const string IsPrimary = "is_primary";
             }
         }
-
-        public static class ContactsColumns
-        {
-            public const string DisplayName = "display_name";
-        }
     }
 
     public static class Settings
@@ -189,8 +164,6 @@ namespace Android.Locations
     // A location provider's state, as a location listener hears it.
     public enum Availability
     {
-        OutOfService = 0,
-        TemporarilyUnavailable = 1,
         Available = 2
     }
 
@@ -204,23 +177,6 @@ namespace Android.Locations
         public string Provider { get; }
         public double Latitude { get; set; }
         public double Longitude { get; set; }
-        public float Accuracy { get; set; }
-
-        public float DistanceTo(Location dest)
-        {
-            var results = new float[1];
-            DistanceBetween(Latitude, Longitude, dest.Latitude, dest.Longitude, results);
-            return results[0];
-        }
-
-        // The great-circle distance in metres.
-        public static void DistanceBetween(double startLatitude, double startLongitude, double endLatitude, double endLongitude, float[] results)
-        {
-            double Rad(double d) => d * Math.PI / 180;
-            var a = Math.Pow(Math.Sin(Rad(endLatitude - startLatitude) / 2), 2) +
-                    Math.Cos(Rad(startLatitude)) * Math.Cos(Rad(endLatitude)) * Math.Pow(Math.Sin(Rad(endLongitude - startLongitude) / 2), 2);
-            results[0] = (float)(6371000 * 2 * Math.Atan2(Math.Sqrt(a), Math.Sqrt(1 - a)));
-        }
     }
 
     public class Address : Java.Lang.Object
@@ -269,8 +225,6 @@ namespace Android.Locations
         {
         }
 
-        public bool IsProviderEnabled(string provider) => true;
-
         public Location GetLastKnownLocation(string provider) => AndroidDevice.Device.Current?.Location is (double lat, double lon)
             ? new Location(provider) { Latitude = lat, Longitude = lon }
             : null;
@@ -281,9 +235,7 @@ namespace Android.Media
 {
     public enum RingtoneType
     {
-        Ringtone = 1,
-        Notification = 2,
-        Alarm = 4
+        Notification = 2
     }
 
     public static class RingtoneManager

@@ -37,8 +37,6 @@ namespace Android.OS
             }
         }
 
-        public static Looper MyLooper() => main != null && System.Threading.Thread.CurrentThread == main.Thread ? main : null;
-
         public Thread Thread { get; }
         public SynchronizationContext Context { get; }
         public bool IsCurrentThread => System.Threading.Thread.CurrentThread == Thread;
@@ -205,7 +203,6 @@ namespace Android.OS
         public int Size() => values.Count;
         public ICollection<string> KeySet() => values.Keys.ToList();
         public bool ContainsKey(string key) => values.ContainsKey(key);
-        public void Remove(string key) => values.Remove(key);
         public void Clear() => values.Clear();
         public void PutAll(Bundle other)
         {
@@ -240,24 +237,19 @@ namespace Android.OS
         public long GetLong(string key, long defaultValue) => Read(key, defaultValue);
         public void PutDouble(string key, double value) => values[key] = value;
         public double GetDouble(string key) => Read(key, 0d);
-        public double GetDouble(string key, double defaultValue) => Read(key, defaultValue);
         public void PutFloat(string key, float value) => values[key] = value;
         public float GetFloat(string key) => Read(key, 0f);
         public void PutBoolean(string key, bool value) => values[key] = value;
         public bool GetBoolean(string key) => Read(key, false);
         public bool GetBoolean(string key, bool defaultValue) => Read(key, defaultValue);
         public void PutStringArray(string key, string[] value) => values[key] = value;
-        public string[] GetStringArray(string key) => Read<string[]>(key, null);
         public void PutIntArray(string key, int[] value) => values[key] = value;
         public int[] GetIntArray(string key) => Read<int[]>(key, null);
-        public void PutStringArrayList(string key, IList<string> value) => values[key] = value?.ToList();
         public IList<string> GetStringArrayList(string key) => Read<List<string>>(key, null);
         public void PutParcelable(string key, IParcelable value) => values[key] = value;
         public Java.Lang.Object GetParcelable(string key) => Read<Java.Lang.Object>(key, null);
         public void PutSerializable(string key, Java.IO.ISerializable value) => values[key] = value;
-        public Java.IO.ISerializable GetSerializable(string key) => Read<Java.IO.ISerializable>(key, null);
         public void PutBundle(string key, Bundle value) => values[key] = value;
-        public Bundle GetBundle(string key) => Read<Bundle>(key, null);
     }
 
     public interface IParcelable : Android.Runtime.IJavaObject
@@ -271,12 +263,9 @@ namespace Android.OS
     public enum BuildVersionCodes
     {
         Lollipop = 21,
-        LollipopMr1 = 22,
         M = 23,
         N = 24,
-        NMr1 = 25,
         O = 26,
-        OMr1 = 27,
         P = 28,
         Q = 29,
         R = 30

@@ -1,12 +1,7 @@
-// Stand-in for Mono.Android's Android.Preferences: the app's default shared preferences.
-using Android.Content;
-
+// Stand-in for Mono.Android's Android.Preferences: the namespace, which the app imports and uses nothing of.
 namespace Android.Preferences
 {
     public static class PreferenceManager
     {
-        // The preferences file Android names after the package.
-        public static ISharedPreferences GetDefaultSharedPreferences(Context context) =>
-            context.GetSharedPreferences(context.PackageName + "_preferences", FileCreationMode.Private);
     }
 }

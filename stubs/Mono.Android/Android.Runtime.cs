@@ -22,9 +22,7 @@ namespace Android.Runtime
 
     public enum JniHandleOwnership
     {
-        DoNotTransfer = 0,
-        TransferLocalRef = 1,
-        TransferGlobalRef = 2
+        DoNotTransfer = 0
     }
 
     public interface IJavaObject : IDisposable
@@ -42,7 +40,6 @@ namespace Android.Runtime
     public sealed class PreserveAttribute : Attribute
     {
         public bool AllMembers { get; set; }
-        public bool Conditional { get; set; }
     }
 
     // The Java name of a bound type or member.
@@ -55,7 +52,6 @@ namespace Android.Runtime
         }
 
         public string Name { get; }
-        public bool DoNotGenerateAcw { get; set; }
     }
 
     // Java's ArrayList as Xamarin binds it: a .NET list.

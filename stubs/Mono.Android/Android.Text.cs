@@ -1,5 +1,5 @@
 // Stand-in for Mono.Android's Android.Text, Android.Text.Style, Android.Text.Method and Android.Util types: text with spans
-// (kept, not drawn), text watchers, input types, attribute sets, display metrics and the framework's log.
+// (kept, not drawn), text change events, input types, attribute sets, display metrics and the framework's log.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -16,29 +16,22 @@ namespace Android.Text
         ClassText = 1,
         ClassNumber = 2,
         ClassPhone = 3,
-        ClassDatetime = 4,
         TextFlagCapCharacters = 0x1000,
         TextFlagCapWords = 0x2000,
         TextFlagCapSentences = 0x4000,
-        TextVariationEmailAddress = 0x20,
-        TextVariationPassword = 0x80,
-        TextVariationVisiblePassword = 0x90,
-        NumberVariationPassword = 0x10
+        TextVariationPassword = 0x80
     }
 
     [Flags]
     public enum SpanTypes
     {
-        InclusiveExclusive = 0x11,
-        InclusiveInclusive = 0x12,
         ExclusiveExclusive = 0x21,
         ExclusiveInclusive = 0x22
     }
 
     public enum FromHtmlOptions
     {
-        ModeLegacy = 0,
-        ModeCompact = 63
+        ModeLegacy = 0
     }
 
     public interface ISpanned : Java.Lang.ICharSequence
@@ -114,27 +107,6 @@ namespace Android.Text
         public static ISpanned FromHtml(string source, FromHtmlOptions flags) => FromHtml(source);
     }
 
-    public static class TextUtils
-    {
-        public static bool IsEmpty(string str) => string.IsNullOrEmpty(str);
-        public static bool IsEmpty(Java.Lang.ICharSequence str) => string.IsNullOrEmpty(str?.ToString());
-
-        public enum TruncateAt
-        {
-            Start,
-            Middle,
-            End,
-            Marquee
-        }
-    }
-
-    public interface ITextWatcher : IJavaObject
-    {
-        void AfterTextChanged(IEditable s);
-        void BeforeTextChanged(Java.Lang.ICharSequence s, int start, int count, int after);
-        void OnTextChanged(Java.Lang.ICharSequence s, int start, int before, int count);
-    }
-
     public class TextChangedEventArgs : EventArgs
     {
         public TextChangedEventArgs(Java.Lang.ICharSequence text, int start, int beforeCount, int afterCount)
@@ -159,10 +131,6 @@ namespace Android.Text
         }
 
         public IEditable Editable { get; }
-    }
-
-    public interface IInputFilter : IJavaObject
-    {
     }
 
     public interface ITransformationMethod : IJavaObject
@@ -258,15 +226,13 @@ namespace Android.Util
         public float ScaledDensity { get; set; } = 1f;
         public int WidthPixels { get; set; } = 1080;
         public int HeightPixels { get; set; } = 1920;
-        public int DensityDpi => (int)(160 * Density);
     }
 
     public enum ComplexUnitType
     {
         Px = 0,
         Dip = 1,
-        Sp = 2,
-        Pt = 3
+        Sp = 2
     }
 
     public static class TypedValue
@@ -279,7 +245,6 @@ namespace Android.Util
     {
         public static int Debug(string tag, string msg) => Write("D", tag, msg);
         public static int Info(string tag, string msg) => Write("I", tag, msg);
-        public static int Warn(string tag, string msg) => Write("W", tag, msg);
         public static int Error(string tag, string msg) => Write("E", tag, msg);
 
         // The device's log goes to standard error.
@@ -294,7 +259,6 @@ namespace Android.Util
     public enum Base64Flags
     {
         Default = 0,
-        NoPadding = 1,
         NoWrap = 2
     }
 

@@ -34,10 +34,8 @@ namespace Android.Views
 
     public class View : Java.Lang.Object
     {
-        readonly Dictionary<int, Java.Lang.Object> keyedTags = new Dictionary<int, Java.Lang.Object>();
         IOnClickListener clickListener;
         IOnLongClickListener longClickListener;
-        IOnTouchListener touchListener;
         ViewTreeObserver treeObserver;
 
         public View(Context context) : this(context, null)
@@ -82,7 +80,6 @@ namespace Android.Views
         public float Rotation { get; set; }
         public StateListAnimator StateListAnimator { get; set; }
         public bool Clickable { get; set; }
-        public bool LongClickable { get; set; }
         public bool Focusable { get; set; }
         public bool FocusableInTouchMode { get; set; }
         public bool Selected { get; set; }
@@ -92,7 +89,6 @@ namespace Android.Views
         public bool IsShown => Visibility == ViewStates.Visible && (Parent is View parent ? parent.IsShown : Parent != null || Window != null);
         public int Width => 0;
         public int Height => 0;
-        public int MeasuredWidth => 0;
         public int MeasuredHeight => 0;
         public int Left => 0;
         public int Top => 0;
@@ -100,7 +96,6 @@ namespace Android.Views
         public int PaddingTop { get; private set; }
         public int PaddingRight { get; private set; }
         public int PaddingBottom { get; private set; }
-        public int MinimumHeight { get; set; }
         public int MinimumWidth { get; set; }
         public Android.Views.Animations.Animation Animation { get; set; }
         public Android.OS.IBinder WindowToken => null;
@@ -115,12 +110,8 @@ namespace Android.Views
         public event EventHandler<KeyEventArgs> KeyPress;
         public event EventHandler<DragEventArgs> Drag;
 
-        public Java.Lang.Object GetTag(int key) => keyedTags.TryGetValue(key, out var value) ? value : null;
-        public void SetTag(int key, Java.Lang.Object tag) => keyedTags[key] = tag;
-
         public void SetOnClickListener(IOnClickListener listener) => clickListener = listener;
         public void SetOnLongClickListener(IOnLongClickListener listener) => longClickListener = listener;
-        public void SetOnTouchListener(IOnTouchListener listener) => touchListener = listener;
 
         public void SetPadding(int left, int top, int right, int bottom)
         {
@@ -133,7 +124,6 @@ namespace Android.Views
         public void SetBackgroundColor(Color color) => Background = new ColorDrawable(color);
         public void SetBackgroundResource(int resid) => Background = Resources.GetDrawable(resid);
         public void SetBackgroundDrawable(Drawable background) => Background = background;
-        public void SetMinimumHeight(int minHeight) => MinimumHeight = minHeight;
 
         public void SetMinimumWidth(int minWidth) => MinimumWidth = minWidth;
 
@@ -144,9 +134,6 @@ namespace Android.Views
 
         // The window fills the 1080 x 1920 screen.
         public void GetWindowVisibleDisplayFrame(Rect outRect) => outRect.Set(0, 0, 1080, 1920);
-        public void SetLayerType(LayerType layerType, Paint paint)
-        {
-        }
 
         // A tap: what the user's finger does, as Android turns it into a click.
         public virtual bool PerformClick()
@@ -160,8 +147,6 @@ namespace Android.Views
             Click?.Invoke(this, EventArgs.Empty);
             return handled;
         }
-
-        public bool CallOnClick() => PerformClick();
 
         internal bool HandlesClick => clickListener != null || Click != null;
 
@@ -187,10 +172,6 @@ namespace Android.Views
         // Hands a touch to the view's touch handlers; true when one handled it.
         public virtual bool DispatchTouchEvent(MotionEvent e)
         {
-            if (touchListener != null && touchListener.OnTouch(this, e))
-            {
-                return true;
-            }
             if (Touch != null)
             {
                 var args = new TouchEventArgs(true, e);
@@ -242,8 +223,6 @@ namespace Android.Views
         public T FindViewById<T>(int id) where T : View => (T)FindViewTraversal(id);
 
         protected internal virtual View FindViewTraversal(int id) => id == Id ? this : null;
-
-        public View FindViewWithTag(Java.Lang.Object tag) => Descendants().FirstOrDefault(v => Equals(v.Tag, tag));
 
         internal virtual IEnumerable<View> Descendants()
         {
@@ -297,29 +276,7 @@ namespace Android.Views
         {
         }
 
-        // Animations end at once: nothing is drawn.
-        public void StartAnimation(Android.Views.Animations.Animation animation) => animation?.Run(this);
-        public void ClearAnimation()
-        {
-        }
-
         public ViewPropertyAnimator Animate() => new ViewPropertyAnimator(this);
-
-        protected virtual void OnDraw(Canvas canvas)
-        {
-        }
-
-        protected virtual void OnMeasure(int widthMeasureSpec, int heightMeasureSpec)
-        {
-        }
-
-        protected virtual void OnLayout(bool changed, int left, int top, int right, int bottom)
-        {
-        }
-
-        protected virtual void OnSizeChanged(int w, int h, int oldw, int oldh)
-        {
-        }
 
         protected virtual void OnFinishInflate()
         {
@@ -335,11 +292,6 @@ namespace Android.Views
         public interface IOnLongClickListener : IJavaObject
         {
             bool OnLongClick(View v);
-        }
-
-        public interface IOnTouchListener : IJavaObject
-        {
-            bool OnTouch(View v, MotionEvent e);
         }
 
         public class DragShadowBuilder : Java.Lang.Object
@@ -406,25 +358,6 @@ namespace Android.Views
             public Keycode KeyCode { get; }
             public KeyEvent Event { get; }
         }
-
-        public static class MeasureSpec
-        {
-            public static int MakeMeasureSpec(int size, MeasureSpecMode mode) => size;
-        }
-    }
-
-    public enum MeasureSpecMode
-    {
-        Unspecified = 0,
-        Exactly = 0x40000000,
-        AtMost = unchecked((int)0x80000000)
-    }
-
-    public enum LayerType
-    {
-        None = 0,
-        Software = 1,
-        Hardware = 2
     }
 
     public class ViewGroup : View, IViewParent, IViewManager
@@ -448,9 +381,7 @@ namespace Android.Views
         }
 
         public int ChildCount => children.Count;
-        public DescendantFocusability DescendantFocusability { get; set; }
         public View GetChildAt(int index) => index >= 0 && index < children.Count ? children[index] : null;
-        public int IndexOfChild(View child) => children.IndexOf(child);
 
         public virtual void AddView(View child) => AddView(child, -1, child.LayoutParameters);
         public virtual void AddView(View child, int index) => AddView(child, index, child.LayoutParameters);
@@ -476,8 +407,6 @@ namespace Android.Views
             }
         }
 
-        public virtual void RemoveViewAt(int index) => RemoveView(children[index]);
-
         public virtual void RemoveAllViews()
         {
             foreach (var child in children.ToList())
@@ -485,8 +414,6 @@ namespace Android.Views
                 RemoveView(child);
             }
         }
-
-        public void RemoveAllViewsInLayout() => RemoveAllViews();
 
         public virtual bool OnInterceptTouchEvent(MotionEvent ev) => false;
 
@@ -566,25 +493,7 @@ namespace Android.Views
             }
 
             public int LeftMargin { get; set; }
-            public int TopMargin { get; set; }
-            public int RightMargin { get; set; }
-            public int BottomMargin { get; set; }
-
-            public void SetMargins(int left, int top, int right, int bottom)
-            {
-                LeftMargin = left;
-                TopMargin = top;
-                RightMargin = right;
-                BottomMargin = bottom;
-            }
         }
-    }
-
-    public enum DescendantFocusability
-    {
-        BeforeDescendants = 0x20000,
-        AfterDescendants = 0x40000,
-        BlockDescendants = 0x60000
     }
 
     public class ViewTreeObserver : Java.Lang.Object
@@ -622,7 +531,6 @@ namespace Android.Views
         public ViewPropertyAnimator ScaleY(float value) { view.ScaleY = value; return this; }
         public ViewPropertyAnimator Rotation(float value) { view.Rotation = value; return this; }
         public ViewPropertyAnimator SetDuration(long duration) => this;
-        public ViewPropertyAnimator SetStartDelay(long delay) => this;
         public ViewPropertyAnimator WithEndAction(Java.Lang.IRunnable runnable) { view.Post(runnable.Run); return this; }
         public ViewPropertyAnimator WithEndAction(Action action) { view.Post(action); return this; }
         public void Start()
@@ -645,10 +553,6 @@ namespace Android.Views
         }
 
         public Resources.Theme Theme { get; } = new Resources.Theme();
-
-        public virtual void SetTheme(int resid)
-        {
-        }
     }
 
     // Builds views from the app's layout resources (the layout XML embedded in the app assembly).
@@ -710,21 +614,14 @@ namespace Android.Views
         }
 
         public void AddFlags(WindowManagerFlags flags) => Flags |= flags;
-        public void ClearFlags(WindowManagerFlags flags) => Flags &= ~flags;
         public void SetFlags(WindowManagerFlags flags, WindowManagerFlags mask) => Flags = (Flags & ~mask) | (flags & mask);
         public void SetSoftInputMode(SoftInput mode) => SoftInputMode = mode;
         public void SetStatusBarColor(Color color) => StatusBarColor = color;
         public void SetBackgroundDrawable(Drawable drawable) => DecorView.Background = drawable;
-        public void SetBackgroundDrawableResource(int resId) => DecorView.Background = Context.Resources.GetDrawable(resId);
-        public void SetLayout(int width, int height)
-        {
-        }
 
         public void SetGravity(GravityFlags gravity)
         {
         }
-
-        public bool RequestFeature(WindowFeatures featureId) => true;
     }
 
     public class WindowManagerLayoutParams : ViewGroup.LayoutParams
@@ -734,8 +631,6 @@ namespace Android.Views
         }
 
         public GravityFlags Gravity { get; set; }
-        public float DimAmount { get; set; }
-        public int WindowAnimations { get; set; }
     }
 
     public interface IWindowManager : IViewManager
@@ -748,12 +643,6 @@ namespace Android.Views
     {
         public int Width => 1080;
         public int Height => 1920;
-
-        public void GetSize(Point outSize)
-        {
-            outSize.X = Width;
-            outSize.Y = Height;
-        }
 
         public void GetMetrics(DisplayMetrics outMetrics)
         {
@@ -768,8 +657,6 @@ namespace Android.Views
     public enum WindowManagerFlags
     {
         KeepScreenOn = 0x80,
-        Fullscreen = 0x400,
-        TranslucentStatus = 0x4000000,
         DrawsSystemBarBackgrounds = unchecked((int)0x80000000)
     }
 
@@ -782,15 +669,10 @@ namespace Android.Views
     [Flags]
     public enum SoftInput
     {
-        StateUnspecified = 0,
         StateUnchanged = 1,
         StateHidden = 2,
-        StateAlwaysHidden = 3,
-        StateVisible = 4,
-        StateAlwaysVisible = 5,
         AdjustResize = 0x10,
-        AdjustPan = 0x20,
-        AdjustNothing = 0x30
+        AdjustPan = 0x20
     }
 
     [Flags]
@@ -836,7 +718,6 @@ namespace Android.Views
         public Keycode KeyCode { get; }
         public bool IsTracking { get; private set; }
         public bool IsCanceled => false;
-        public int RepeatCount => 0;
 
         public void StartTracking() => IsTracking = true;
     }
@@ -871,11 +752,8 @@ namespace Android.Views
         }
 
         public MotionEventActions Action { get; }
-        public MotionEventActions ActionMasked => Action;
         public float X { get; }
         public float Y { get; }
-        public float RawX => X;
-        public float RawY => Y;
 
         public static MotionEvent Obtain(long downTime, long eventTime, MotionEventActions action, float x, float y, MetaKeyStates metaState)
             => new MotionEvent(action, x, y);
@@ -929,7 +807,6 @@ namespace Android.Views.InputMethods
         Unspecified = 0,
         None = 1,
         Go = 2,
-        Search = 3,
         Send = 4,
         Next = 5,
         Done = 6
@@ -938,9 +815,7 @@ namespace Android.Views.InputMethods
     [Flags]
     public enum HideSoftInputFlags
     {
-        None = 0,
-        ImplicitOnly = 1,
-        NotAlways = 2
+        None = 0
     }
 
     [Flags]
@@ -968,86 +843,22 @@ namespace Android.Views.InputMethods
         public bool HideSoftInputFromWindow(Android.OS.IBinder windowToken, HideSoftInputFlags flags) => true;
         public bool ShowSoftInput(View view, ShowFlags flags) => true;
         public bool ShowSoftInput(View view, ShowSoftInputFlags flags) => true;
-        public void ToggleSoftInput(ShowFlags showFlags, HideSoftInputFlags hideFlags)
-        {
-        }
     }
 }
 
 namespace Android.Views.Animations
 {
-    // An animation runs to its end at once: its end state is set and its listeners are told.
+    // A view animation keeps its settings: nothing is drawn, so nothing runs it.
     public class Animation : Java.Lang.Object
     {
         public long Duration { get; set; }
-        public bool FillAfter { get; set; }
         public IInterpolator Interpolator { get; set; }
-
-        public event EventHandler<AnimationStartEventArgs> AnimationStart;
-        public event EventHandler<AnimationEndEventArgs> AnimationEnd;
-
-        public void SetAnimationListener(IAnimationListener listener) => Listener = listener;
-        IAnimationListener Listener { get; set; }
-
-        protected virtual void Apply(View view)
-        {
-        }
-
-        internal void Run(View view)
-        {
-            AnimationStart?.Invoke(this, new AnimationStartEventArgs(this));
-            Listener?.OnAnimationStart(this);
-            Apply(view);
-            view.Post(() =>
-            {
-                AnimationEnd?.Invoke(this, new AnimationEndEventArgs(this));
-                Listener?.OnAnimationEnd(this);
-            });
-        }
-
-        public interface IAnimationListener : IJavaObject
-        {
-            void OnAnimationStart(Animation animation);
-            void OnAnimationEnd(Animation animation);
-            void OnAnimationRepeat(Animation animation);
-        }
-
-        public class AnimationStartEventArgs : EventArgs
-        {
-            public AnimationStartEventArgs(Animation animation)
-            {
-                Animation = animation;
-            }
-
-            public Animation Animation { get; }
-        }
-
-        public class AnimationEndEventArgs : EventArgs
-        {
-            public AnimationEndEventArgs(Animation animation)
-            {
-                Animation = animation;
-            }
-
-            public Animation Animation { get; }
-        }
     }
 
     public class AlphaAnimation : Animation
     {
-        readonly float to;
-
         public AlphaAnimation(float fromAlpha, float toAlpha)
         {
-            to = toAlpha;
-        }
-
-        protected override void Apply(View view)
-        {
-            if (FillAfter)
-            {
-                view.Alpha = to;
-            }
         }
     }
 
@@ -1060,10 +871,5 @@ namespace Android.Views.Animations
 
     public interface IInterpolator : ITimeInterpolator
     {
-    }
-
-    public static class AnimationUtils
-    {
-        public static Animation LoadAnimation(Context context, int id) => new Animation();
     }
 }

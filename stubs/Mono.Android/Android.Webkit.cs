@@ -104,18 +104,13 @@ namespace Android.Webkit
             }
 
             public static LayoutAlgorithm Normal { get; } = new LayoutAlgorithm("NORMAL");
-            public static LayoutAlgorithm SingleColumn { get; } = new LayoutAlgorithm("SINGLE_COLUMN");
-            public static LayoutAlgorithm NarrowColumns { get; } = new LayoutAlgorithm("NARROW_COLUMNS");
-            public static LayoutAlgorithm TextAutosizing { get; } = new LayoutAlgorithm("TEXT_AUTOSIZING");
             public override string ToString() => name;
         }
     }
 
     public enum MixedContentHandling
     {
-        AlwaysAllow = 0,
-        NeverAllow = 1,
-        CompatibilityMode = 2
+        NeverAllow = 1
     }
 
     public interface IValueCallback : IJavaObject

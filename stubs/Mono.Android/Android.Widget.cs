@@ -135,21 +135,11 @@ namespace Android.Widget
 
             public void AddRule(LayoutRules verb) => rules[verb] = -1;
             public void AddRule(LayoutRules verb, int subject) => rules[verb] = subject;
-            public void RemoveRule(LayoutRules verb) => rules.Remove(verb);
         }
     }
 
     public enum LayoutRules
     {
-        LeftOf = 0,
-        RightOf = 1,
-        Above = 2,
-        Below = 3,
-        AlignParentLeft = 9,
-        AlignParentTop = 10,
-        AlignParentRight = 11,
-        AlignParentBottom = 12,
-        CenterInParent = 13,
         CenterHorizontal = 14,
         CenterVertical = 15
     }
@@ -163,31 +153,11 @@ namespace Android.Widget
         public ScrollView(Context context, IAttributeSet attrs) : base(context, attrs)
         {
         }
-
-        public void SmoothScrollTo(int x, int y)
-        {
-        }
-
-        public bool FullScroll(FocusSearchDirection direction) => true;
-    }
-
-    public enum FocusSearchDirection
-    {
-        Up = 33,
-        Down = 130
-    }
-
-    public enum TextViewBufferType
-    {
-        Normal = 0,
-        Spannable = 1,
-        Editable = 2
     }
 
     public class TextView : View
     {
         readonly Drawable[] compoundDrawables = new Drawable[4];
-        readonly List<ITextWatcher> watchers = new List<ITextWatcher>();
         string text = "";
         Java.Lang.ICharSequence formatted;
 
@@ -222,24 +192,12 @@ namespace Android.Widget
                 var now = value ?? "";
                 var before = new TextChangedEventArgs(new Java.Lang.String(old), 0, old.Length, now.Length);
                 BeforeTextChanged?.Invoke(this, before);
-                foreach (var watcher in watchers.ToList())
-                {
-                    watcher.BeforeTextChanged(new Java.Lang.String(old), 0, old.Length, now.Length);
-                }
                 text = now;
                 formatted = null;
                 var args = new TextChangedEventArgs(new Java.Lang.String(now), 0, old.Length, now.Length);
                 TextChanged?.Invoke(this, args);
-                foreach (var watcher in watchers.ToList())
-                {
-                    watcher.OnTextChanged(new Java.Lang.String(now), 0, old.Length, now.Length);
-                }
                 var editable = new SpannableStringBuilder(now);
                 AfterTextChanged?.Invoke(this, new AfterTextChangedEventArgs(editable));
-                foreach (var watcher in watchers.ToList())
-                {
-                    watcher.AfterTextChanged(editable);
-                }
             }
         }
 
@@ -262,12 +220,10 @@ namespace Android.Widget
         public GravityFlags Gravity { get; set; }
         public InputTypes InputType { get; set; }
         public ImeAction ImeOptions { get; set; }
-        public int MaxLines { get; set; }
         public IEditable EditableText => new SpannableStringBuilder(Text);
         public int Length() => Text.Length;
         public ITransformationMethod TransformationMethod { get; set; }
         public IMovementMethod MovementMethod { get; set; }
-        public TextUtils.TruncateAt Ellipsize { get; set; }
         public bool IsAllCaps { get; private set; }
         public PaintFlags PaintFlags { get; set; }
         public int SelectionStart { get; private set; }
@@ -283,7 +239,6 @@ namespace Android.Widget
 
         public void SetText(int resid) => Text = Context.GetString(resid);
         public void Append(string value) => Text += value;
-        public void SetHint(int resid) => Hint = Context.GetString(resid);
         public void SetTextColor(Color color) => CurrentTextColor = color;
         public void SetTextColor(Android.Content.Res.ColorStateList colors) => CurrentTextColor = colors.DefaultColor;
         public void SetHintTextColor(Color color) => CurrentHintTextColor = color;
@@ -292,23 +247,6 @@ namespace Android.Widget
         public void SetTypeface(Typeface tf, TypefaceStyle style) => Typeface = tf;
         public void SetAllCaps(bool allCaps) => IsAllCaps = allCaps;
         public void SetMaxEms(int maxEms)
-        {
-        }
-
-        public void SetMaxLines(int maxLines) => MaxLines = maxLines;
-        public void SetLines(int lines)
-        {
-        }
-
-        public void SetSingleLine(bool singleLine)
-        {
-        }
-
-        public void SetLinkTextColor(Color color)
-        {
-        }
-
-        public void SetFilters(IInputFilter[] filters)
         {
         }
 
@@ -325,14 +263,7 @@ namespace Android.Widget
         {
         }
 
-        public void SetCompoundDrawablePadding(int pad)
-        {
-        }
-
         public Drawable[] GetCompoundDrawables() => (Drawable[])compoundDrawables.Clone();
-
-        public void AddTextChangedListener(ITextWatcher watcher) => watchers.Add(watcher);
-        public void RemoveTextChangedListener(ITextWatcher watcher) => watchers.Remove(watcher);
 
         // The keyboard's action key (Done, Next, Go...): what the person's "done" command presses.
         public bool OnEditorAction(ImeAction action)
@@ -392,7 +323,6 @@ namespace Android.Widget
         }
 
         public IEditable Editable => EditableText;
-        public void SelectAll() => SetSelection(Text.Length);
     }
 
     public class Button : TextView
@@ -448,14 +378,10 @@ namespace Android.Widget
                 {
                     isChecked = value;
                     CheckedChange?.Invoke(this, new CheckedChangeEventArgs(this, value));
-                    listener?.OnCheckedChanged(this, value);
                 }
             }
         }
 
-        ICompoundButtonOnCheckedChangeListener listener;
-
-        public void SetOnCheckedChangeListener(ICompoundButtonOnCheckedChangeListener listener) => this.listener = listener;
         public void Toggle() => Checked = !Checked;
 
         // A tap toggles the button, then clicks.
@@ -468,10 +394,6 @@ namespace Android.Widget
             Toggle();
             base.PerformClick();
             return true;
-        }
-
-        public void SetButtonDrawable(Drawable drawable)
-        {
         }
 
         public class CheckedChangeEventArgs : EventArgs
@@ -491,11 +413,6 @@ namespace Android.Widget
     {
         bool Checked { get; set; }
         void Toggle();
-    }
-
-    public interface ICompoundButtonOnCheckedChangeListener : IJavaObject
-    {
-        void OnCheckedChanged(CompoundButton buttonView, bool isChecked);
     }
 
     public class CheckBox : CompoundButton
@@ -518,9 +435,6 @@ namespace Android.Widget
         public Switch(Context context, IAttributeSet attrs) : base(context, attrs)
         {
         }
-
-        public string TextOn { get; set; }
-        public string TextOff { get; set; }
     }
 
     public class RadioButton : CompoundButton
@@ -563,24 +477,17 @@ namespace Android.Widget
         {
         }
 
-        // The picture last set: a bitmap, a drawable or a resource id.
+        // The picture last set: a bitmap.
         public Drawable Drawable { get; private set; }
         public Bitmap Bitmap => (Drawable as BitmapDrawable)?.Bitmap;
         public ColorFilter ColorFilter { get; private set; }
         ScaleType scaleType = ScaleType.FitCenter;
 
         public virtual void SetImageBitmap(Bitmap bm) => Drawable = bm == null ? null : new BitmapDrawable(Resources, bm);
-        public virtual void SetImageDrawable(Drawable drawable) => Drawable = drawable;
-        public virtual void SetImageResource(int resId) => Drawable = Resources.GetDrawable(resId);
         public void SetColorFilter(Color color, PorterDuff.Mode mode) => ColorFilter = new PorterDuffColorFilter(color, mode);
         public void SetColorFilter(Color color) => ColorFilter = new PorterDuffColorFilter(color, PorterDuff.Mode.SrcAtop);
         public void SetColorFilter(ColorFilter filter) => ColorFilter = filter;
-        public void ClearColorFilter() => ColorFilter = null;
         public void SetScaleType(ScaleType scaleType) => this.scaleType = scaleType;
-        public ScaleType GetScaleType() => scaleType;
-        public void SetAdjustViewBounds(bool adjust)
-        {
-        }
 
         public sealed class ScaleType : Java.Lang.Enum
         {
@@ -590,12 +497,8 @@ namespace Android.Widget
 
             public static ScaleType Matrix { get; } = new ScaleType("MATRIX");
             public static ScaleType FitXy { get; } = new ScaleType("FIT_XY");
-            public static ScaleType FitStart { get; } = new ScaleType("FIT_START");
             public static ScaleType FitCenter { get; } = new ScaleType("FIT_CENTER");
-            public static ScaleType FitEnd { get; } = new ScaleType("FIT_END");
             public static ScaleType Center { get; } = new ScaleType("CENTER");
-            public static ScaleType CenterCrop { get; } = new ScaleType("CENTER_CROP");
-            public static ScaleType CenterInside { get; } = new ScaleType("CENTER_INSIDE");
         }
     }
 
@@ -629,8 +532,6 @@ namespace Android.Widget
         public int Progress { get; set; }
         public int Max { get; set; } = 100;
         public bool Indeterminate { get; set; }
-        public Drawable IndeterminateDrawable { get; set; }
-        public Drawable ProgressDrawable { get; set; }
     }
 
     // Stars the person sets (0 to NumStars).
@@ -735,8 +636,6 @@ namespace Android.Widget
         public virtual int GetItemViewType(int position) => 0;
         public virtual bool HasStableIds => false;
         public virtual bool IsEmpty => Count == 0;
-        public virtual bool AreAllItemsEnabled() => true;
-        public virtual bool IsEnabled(int position) => true;
 
         public void RegisterDataSetObserver(Android.Database.DataSetObserver observer) => observers.Add(observer);
         public void UnregisterDataSetObserver(Android.Database.DataSetObserver observer) => observers.Remove(observer);
@@ -748,8 +647,6 @@ namespace Android.Widget
                 observer.OnChanged();
             }
         }
-
-        public virtual void NotifyDataSetInvalidated() => NotifyDataSetChanged();
     }
 
     public abstract class BaseAdapter<T> : BaseAdapter
@@ -774,7 +671,6 @@ namespace Android.Widget
         readonly int textViewResourceId;
         readonly List<object> original;
         List<object> shown;
-        int dropDownResource;
 
         public ArrayAdapter(Context context, int resource) : this(context, resource, 0, new List<object>())
         {
@@ -796,7 +692,6 @@ namespace Android.Widget
         {
             Context = context;
             this.resource = resource;
-            dropDownResource = resource;
             this.textViewResourceId = textViewResourceId;
             original = objects;
             shown = objects;
@@ -816,12 +711,6 @@ namespace Android.Widget
             NotifyDataSetChanged();
         }
 
-        public void AddAll(IEnumerable items)
-        {
-            original.AddRange(items.Cast<object>());
-            NotifyDataSetChanged();
-        }
-
         public void Clear()
         {
             original.Clear();
@@ -829,11 +718,7 @@ namespace Android.Widget
             NotifyDataSetChanged();
         }
 
-        public int GetPosition(object item) => shown.IndexOf(item);
-        public void SetDropDownViewResource(int resource) => dropDownResource = resource;
-
         public override View GetView(int position, View convertView, ViewGroup parent) => Row(position, convertView, parent, resource);
-        public override View GetDropDownView(int position, View convertView, ViewGroup parent) => Row(position, convertView, parent, dropDownResource);
 
         View Row(int position, View convertView, ViewGroup parent, int layout)
         {
@@ -958,18 +843,13 @@ namespace Android.Widget
         }
 
         public event EventHandler<ItemClickEventArgs> ItemClick;
-        public event EventHandler<ItemLongClickEventArgs> ItemLongClick;
         public event EventHandler<ItemSelectedEventArgs> ItemSelected;
         public event EventHandler<NothingSelectedEventArgs> NothingSelected;
-        IOnItemClickListener itemClickListener;
 
         public int SelectedItemPosition { get; private set; } = -1;
-        public View EmptyView { get; set; }
-        public void SetOnItemClickListener(IOnItemClickListener listener) => itemClickListener = listener;
 
         internal abstract IAdapter RawAdapter { get; }
         public Java.Lang.Object SelectedItem => SelectedItemPosition >= 0 && SelectedItemPosition < (RawAdapter?.Count ?? 0) ? RawAdapter.GetItem(SelectedItemPosition) : null;
-        public Java.Lang.Object GetItemAtPosition(int position) => RawAdapter?.GetItem(position);
         public long GetItemIdAtPosition(int position) => RawAdapter?.GetItemId(position) ?? -1;
         public int Count => RawAdapter?.Count ?? 0;
 
@@ -989,23 +869,15 @@ namespace Android.Widget
         // A tap on a row.
         public bool PerformItemClick(View view, int position, long id)
         {
-            if (ItemClick == null && itemClickListener == null)
+            if (ItemClick == null)
             {
                 return false;
             }
-            itemClickListener?.OnItemClick(this, view, position, id);
             ItemClick?.Invoke(this, new ItemClickEventArgs(this, view, position, id));
             return true;
         }
 
         public bool PerformItemClick(int position) => PerformItemClick(RowView(position), position, GetItemIdAtPosition(position));
-
-        public bool PerformItemLongClick(int position)
-        {
-            var args = new ItemLongClickEventArgs(true, this, RowView(position), position, GetItemIdAtPosition(position));
-            ItemLongClick?.Invoke(this, args);
-            return ItemLongClick != null && args.Handled;
-        }
 
         // The row views, asked of the adapter as Android asks when it lays the list out; the rows are the list's children.
         readonly Android.Database.DataSetObserver observer;
@@ -1064,11 +936,6 @@ namespace Android.Widget
             }
         }
 
-        public interface IOnItemClickListener : IJavaObject
-        {
-            void OnItemClick(AdapterView parent, View view, int position, long id);
-        }
-
         public class ItemClickEventArgs : EventArgs
         {
             public ItemClickEventArgs(AdapterView parent, View view, int position, long id)
@@ -1083,16 +950,6 @@ namespace Android.Widget
             public View View { get; }
             public int Position { get; }
             public long Id { get; }
-        }
-
-        public class ItemLongClickEventArgs : ItemClickEventArgs
-        {
-            public ItemLongClickEventArgs(bool handled, AdapterView parent, View view, int position, long id) : base(parent, view, position, id)
-            {
-                Handled = handled;
-            }
-
-            public bool Handled { get; set; }
         }
 
         public class ItemSelectedEventArgs : ItemClickEventArgs
@@ -1153,14 +1010,6 @@ namespace Android.Widget
 
         [Obsolete("Please use the Adapter property setter")]
         public void SetAdapter(IListAdapter adapter) => Adapter = adapter;
-        public bool SmoothScrollbarEnabled { get; set; }
-        public void SmoothScrollToPosition(int position)
-        {
-        }
-
-        public void SetItemChecked(int position, bool value)
-        {
-        }
 
         public event EventHandler<ScrollEventArgs> Scroll;
 
@@ -1203,14 +1052,10 @@ namespace Android.Widget
 
         public Drawable Divider { get; set; }
         public int DividerHeight { get; set; }
-        public int HeaderViewsCount => headers.Count;
-        public int FooterViewsCount => footers.Count;
 
         public void AddHeaderView(View view) => headers.Add(view);
         public void AddFooterView(View view) => footers.Add(view);
-        public bool RemoveFooterView(View view) => footers.Remove(view);
         public bool RemoveHeaderView(View view) => headers.Remove(view);
-        public void SetSelectionFromTop(int position, int y) => SetSelection(position);
 
         internal override IEnumerable<View> Shown => headers.Concat(base.Shown).Concat(footers);
 
@@ -1228,9 +1073,6 @@ namespace Android.Widget
         public GridView(Context context, IAttributeSet attrs) : base(context, attrs)
         {
         }
-
-        public int NumColumns { get; set; }
-        public void SetNumColumns(int numColumns) => NumColumns = numColumns;
     }
 
     public abstract class AbsSpinner : AdapterView<ISpinnerAdapter>
@@ -1334,7 +1176,6 @@ namespace Android.Widget
         internal DropDownList DropDown { get; private set; }
         public int Threshold { get; set; } = 2;
         public bool IsPopupShowing => dropDown;
-        public int ListSelection { get; set; }
 
         public event EventHandler<AdapterView.ItemClickEventArgs> ItemClick;
         public event EventHandler DismissEvent;
@@ -1400,8 +1241,6 @@ namespace Android.Widget
             }
         }
 
-        public void PerformCompletion() => PickItem(0);
-
         internal void PickItem(int position)
         {
             if (adapter == null || position < 0 || position >= adapter.Count)
@@ -1438,8 +1277,6 @@ namespace Android.Widget
         public int Year { get; private set; }
         public int Month { get; private set; }
         public int DayOfMonth { get; private set; }
-        public long MinDate { get; set; }
-        public long MaxDate { get; set; }
 
         public void UpdateDate(int year, int month, int dayOfMonth)
         {

@@ -58,7 +58,6 @@ namespace AndroidDevice
         public Package Package { get; }
         public string DataDirectory { get; }
         public string PackageName => Package?.Name;
-        public string VersionName => Package?.Assembly.GetName().Version?.ToString(3);
         public List<System.Exception> Crashes { get; } = new List<System.Exception>();
         public List<string> Toasts { get; } = new List<string>();
         public List<Intent> OutgoingIntents { get; } = new List<Intent>();
@@ -331,14 +330,6 @@ namespace AndroidDevice
             }
             Stop(activity);
             activity.DispatchDestroy();
-        });
-
-        internal void FinishTask(Activity activity) => Looper.MainLooper.Post(() =>
-        {
-            foreach (var old in stack.ToList())
-            {
-                Remove(old);
-            }
         });
 
         void Resume(Activity activity)

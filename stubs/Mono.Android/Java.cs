@@ -81,7 +81,6 @@ namespace Java.Lang
         }
 
         public int Value { get; }
-        public int IntValue() => Value;
         public override string ToString() => Value.ToString();
         public override bool Equals(object obj) => obj is Integer other && other.Value == Value;
         public override int GetHashCode() => Value;
@@ -95,7 +94,6 @@ namespace Java.Lang
         }
 
         public bool Value { get; }
-        public bool BooleanValue() => Value;
         public override string ToString() => Value ? "true" : "false";
     }
 
@@ -108,7 +106,6 @@ namespace Java.Lang
 
         public Type Type { get; }
         public string Name => Type.FullName;
-        public string SimpleName => Type.Name;
 
         public static Class FromType(Type type) => new Class(type);
 
@@ -171,11 +168,6 @@ namespace Java.Lang
         {
         }
     }
-
-    public static class JavaSystem
-    {
-        public static long CurrentTimeMillis() => DateTimeOffset.UtcNow.ToUnixTimeMilliseconds();
-    }
 }
 
 namespace Java.Lang.Reflect
@@ -193,7 +185,6 @@ namespace Java.Lang.Reflect
         public bool Accessible { get; set; }
         public Java.Lang.Object Get(Java.Lang.Object target) => field.GetValue(target) as Java.Lang.Object;
         public void Set(Java.Lang.Object target, Java.Lang.Object value) => field.SetValue(target, value);
-        public void SetInt(Java.Lang.Object target, int value) => field.SetValue(target, value);
     }
 }
 
@@ -271,12 +262,10 @@ namespace Java.Util
         }
 
         public static Locale Default => new Locale(System.Globalization.CultureInfo.CurrentCulture);
-        public static Locale Us => new Locale("en", "US");
 
         public string Language => culture.TwoLetterISOLanguageName;
         public string Country => culture.Name.Contains("-") ? new System.Globalization.RegionInfo(culture.Name).TwoLetterISORegionName : "";
         public string ISO3Country => culture.Name.Contains("-") ? new System.Globalization.RegionInfo(culture.Name).ThreeLetterISORegionName : "";
-        public string ISO3Language => culture.ThreeLetterISOLanguageName;
         public override string ToString() => culture.Name.Replace('-', '_');
     }
 }
@@ -341,7 +330,6 @@ namespace Org.Json
             this.json = System.Text.Json.Nodes.JsonNode.Parse(json).AsObject();
         }
 
-        public bool Has(string name) => json.ContainsKey(name);
         public string GetString(string name) => json[name]?.ToString() ?? throw new JSONException("No value for " + name);
         public string OptString(string name) => json[name]?.ToString() ?? "";
         public string OptString(string name, string fallback) => json[name]?.ToString() ?? fallback;

@@ -160,7 +160,6 @@ namespace Android.Support.V4.App
         public int Commit() => core.Commit();
         public int CommitAllowingStateLoss() => core.Commit();
         public void CommitNow() => core.CommitNow();
-        public void CommitNowAllowingStateLoss() => core.CommitNow();
     }
 
     public class DialogFragment : Fragment, IDialogInterfaceOnDismissListener, IDialogInterfaceOnCancelListener

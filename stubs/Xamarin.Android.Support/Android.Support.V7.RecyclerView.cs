@@ -32,8 +32,6 @@ namespace Android.Support.V7.Widget
 
         public bool HasFixedSize { get; set; }
 
-        public Adapter GetAdapter() => adapter;
-
         public void SetAdapter(Adapter adapter)
         {
             this.adapter?.Views.Remove(this);
