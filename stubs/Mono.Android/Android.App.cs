@@ -1064,7 +1064,6 @@ namespace Android.App
         public void Notify(int id, Notification notification) => Device.System.Notify(null, id, notification);
         public void Notify(string tag, int id, Notification notification) => Device.System.Notify(tag, id, notification);
         public void Cancel(int id) => Device.System.CancelNotification(null, id);
-        public void CancelAll() => Device.System.CancelNotification(null, null);
         public void CreateNotificationChannel(NotificationChannel channel) => Device.System.Channels[channel.Id] = channel;
         public void DeleteNotificationChannel(string channelId) => Device.System.Channels.Remove(channelId);
     }
@@ -1196,8 +1195,6 @@ namespace Android.App.Job
         {
         }
 
-        public IList<JobInfo> AllPendingJobs => Device.System.Jobs.Values.ToList();
-
         public int Schedule(JobInfo job)
         {
             Device.System.Jobs[job.Id] = job;
@@ -1205,7 +1202,6 @@ namespace Android.App.Job
         }
 
         public void Cancel(int jobId) => Device.System.Jobs.Remove(jobId);
-        public void CancelAll() => Device.System.Jobs.Clear();
     }
 }
 
@@ -1224,14 +1220,12 @@ namespace Android
             public const int Button3 = 0x0102001b;
             public const int Message = 0x0102000b;
             public const int Title = 0x01020016;
-            public const int Text1 = 0x01020014;
         }
 
         public static class Layout
         {
             public const int SimpleListItem1 = 0x01090003;
             public const int SimpleSpinnerItem = 0x01090008;
-            public const int SimpleSpinnerDropDownItem = 0x01090009;
             public const int SimpleDropDownItem1Line = 0x0109000a;
         }
 
@@ -1239,7 +1233,6 @@ namespace Android
         {
             public const int ThemeDialog = 0x01030008;
             public const int ThemeTranslucentNoTitleBar = 0x0103000f;
-            public const int ThemeDeviceDefaultLightDialog = 0x010301c3;
         }
 
         public static class Color

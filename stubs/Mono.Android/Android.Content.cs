@@ -16,7 +16,6 @@ namespace Android.Content
 {
     public abstract class Context : Java.Lang.Object
     {
-        public const string ActivityService = "activity";
         public const string ConnectivityService = "connectivity";
         public const string InputMethodService = "input_method";
         public const string JobSchedulerService = "jobscheduler";
@@ -148,18 +147,15 @@ namespace Android.Content
 
     public class Intent : Java.Lang.Object, IParcelable
     {
-        public const string ActionCall = "android.intent.action.CALL";
         public const string ActionDial = "android.intent.action.DIAL";
         public const string ActionMain = "android.intent.action.MAIN";
         public const string ActionSend = "android.intent.action.SEND";
-        public const string ActionSendto = "android.intent.action.SENDTO";
         public const string ActionView = "android.intent.action.VIEW";
         public const string CategoryBrowsable = "android.intent.category.BROWSABLE";
         public const string CategoryDefault = "android.intent.category.DEFAULT";
         public const string CategoryLauncher = "android.intent.category.LAUNCHER";
         public const string ExtraEmail = "android.intent.extra.EMAIL";
         public const string ExtraSubject = "android.intent.extra.SUBJECT";
-        public const string ExtraText = "android.intent.extra.TEXT";
 
         readonly List<string> categories = new List<string>();
         Bundle extras;
@@ -266,25 +262,9 @@ namespace Android.Content
         public Intent PutExtra(string name, IParcelable value) { Put().PutParcelable(name, value); return this; }
         public Intent PutExtra(string name, Java.IO.ISerializable value) { Put().PutSerializable(name, value); return this; }
 
-        public Intent PutExtras(Bundle bundle)
-        {
-            Put().PutAll(bundle);
-            return this;
-        }
-
-        public Intent PutExtras(Intent src)
-        {
-            if (src.extras != null)
-            {
-                Put().PutAll(src.extras);
-            }
-            return this;
-        }
-
         public string GetStringExtra(string name) => extras?.GetString(name);
         public int GetIntExtra(string name, int defaultValue) => extras == null ? defaultValue : extras.GetInt(name, defaultValue);
         public bool GetBooleanExtra(string name, bool defaultValue) => extras == null ? defaultValue : extras.GetBoolean(name, defaultValue);
-        public IList<string> GetStringArrayListExtra(string name) => extras?.GetStringArrayList(name);
         public Java.Lang.Object GetParcelableExtra(string name) => extras?.GetParcelable(name);
 
         // The activity that would take the intent: the app's own, or (the stand-in records intents to other apps) another app.
@@ -346,11 +326,6 @@ namespace Android.Content
     {
         void Cancel();
         void Dismiss();
-    }
-
-    public interface IDialogInterfaceOnClickListener : Android.Runtime.IJavaObject
-    {
-        void OnClick(IDialogInterface dialog, int which);
     }
 
     public interface IDialogInterfaceOnDismissListener : Android.Runtime.IJavaObject

@@ -192,7 +192,6 @@ namespace Android.Graphics
         public ColorFilter ColorFilter { get; set; }
         public float TextSize { get; set; }
         public Typeface Typeface { get; set; }
-        public bool AntiAlias { get; set; }
         public void SetColorFilter(ColorFilter filter) => ColorFilter = filter;
         public Typeface SetTypeface(Typeface typeface) => Typeface = typeface;
     }
@@ -200,7 +199,6 @@ namespace Android.Graphics
     [Flags]
     public enum PaintFlags
     {
-        AntiAlias = 1,
         UnderlineText = 8
     }
 

@@ -150,12 +150,6 @@ namespace Android.Provider
             }
         }
     }
-
-    public static class Settings
-    {
-        public const string ActionLocationSourceSettings = "android.settings.LOCATION_SOURCE_SETTINGS";
-        public const string ActionApplicationDetailsSettings = "android.settings.APPLICATION_DETAILS_SETTINGS";
-    }
 }
 
 namespace Android.Locations
@@ -218,9 +212,6 @@ namespace Android.Locations
 
     public class LocationManager : Java.Lang.Object
     {
-        public const string GpsProvider = "gps";
-        public const string NetworkProvider = "network";
-
         internal LocationManager()
         {
         }

@@ -245,7 +245,6 @@ namespace Android.OS
         public void PutStringArray(string key, string[] value) => values[key] = value;
         public void PutIntArray(string key, int[] value) => values[key] = value;
         public int[] GetIntArray(string key) => Read<int[]>(key, null);
-        public IList<string> GetStringArrayList(string key) => Read<List<string>>(key, null);
         public void PutParcelable(string key, IParcelable value) => values[key] = value;
         public Java.Lang.Object GetParcelable(string key) => Read<Java.Lang.Object>(key, null);
         public void PutSerializable(string key, Java.IO.ISerializable value) => values[key] = value;

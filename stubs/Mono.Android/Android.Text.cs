@@ -203,10 +203,6 @@ namespace Android.Text.Style
 
         public string Family { get; }
     }
-
-    public class MetricAffectingSpan : CharacterStyle
-    {
-    }
 }
 
 namespace Android.Util

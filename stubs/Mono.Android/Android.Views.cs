@@ -123,7 +123,6 @@ namespace Android.Views
 
         public void SetBackgroundColor(Color color) => Background = new ColorDrawable(color);
         public void SetBackgroundResource(int resid) => Background = Resources.GetDrawable(resid);
-        public void SetBackgroundDrawable(Drawable background) => Background = background;
 
         public void SetMinimumWidth(int minWidth) => MinimumWidth = minWidth;
 
@@ -464,7 +463,6 @@ namespace Android.Views
 
         public class LayoutParams : Java.Lang.Object
         {
-            public const int FillParent = -1;
             public const int MatchParent = -1;
             public const int WrapContent = -2;
 
@@ -531,8 +529,6 @@ namespace Android.Views
         public ViewPropertyAnimator ScaleY(float value) { view.ScaleY = value; return this; }
         public ViewPropertyAnimator Rotation(float value) { view.Rotation = value; return this; }
         public ViewPropertyAnimator SetDuration(long duration) => this;
-        public ViewPropertyAnimator WithEndAction(Java.Lang.IRunnable runnable) { view.Post(runnable.Run); return this; }
-        public ViewPropertyAnimator WithEndAction(Action action) { view.Post(action); return this; }
         public void Start()
         {
         }
@@ -617,7 +613,6 @@ namespace Android.Views
         public void SetFlags(WindowManagerFlags flags, WindowManagerFlags mask) => Flags = (Flags & ~mask) | (flags & mask);
         public void SetSoftInputMode(SoftInput mode) => SoftInputMode = mode;
         public void SetStatusBarColor(Color color) => StatusBarColor = color;
-        public void SetBackgroundDrawable(Drawable drawable) => DecorView.Background = drawable;
 
         public void SetGravity(GravityFlags gravity)
         {
@@ -683,8 +678,6 @@ namespace Android.Views
         Right = 5,
         Top = 48,
         Bottom = 80,
-        CenterVertical = 16,
-        CenterHorizontal = 1,
         Center = 17,
         Start = 8388611,
         End = 8388613
@@ -818,22 +811,7 @@ namespace Android.Views.InputMethods
         None = 0
     }
 
-    [Flags]
-    public enum ShowFlags
-    {
-        Implicit = 1,
-        Forced = 2
-    }
-
-    [Flags]
-    public enum ShowSoftInputFlags
-    {
-        None = 0,
-        Implicit = 1,
-        Forced = 2
-    }
-
-    // The stand-in's keyboard is the person's: showing or hiding it changes nothing.
+    // The stand-in's keyboard is the person's: hiding it changes nothing.
     public class InputMethodManager : Java.Lang.Object
     {
         internal InputMethodManager()
@@ -841,8 +819,6 @@ namespace Android.Views.InputMethods
         }
 
         public bool HideSoftInputFromWindow(Android.OS.IBinder windowToken, HideSoftInputFlags flags) => true;
-        public bool ShowSoftInput(View view, ShowFlags flags) => true;
-        public bool ShowSoftInput(View view, ShowSoftInputFlags flags) => true;
     }
 }
 
@@ -858,13 +834,6 @@ namespace Android.Views.Animations
     public class AlphaAnimation : Animation
     {
         public AlphaAnimation(float fromAlpha, float toAlpha)
-        {
-        }
-    }
-
-    public class TranslateAnimation : Animation
-    {
-        public TranslateAnimation(float fromXDelta, float toXDelta, float fromYDelta, float toYDelta)
         {
         }
     }

@@ -123,8 +123,6 @@ namespace Android.Widget
 
         public new class LayoutParams : MarginLayoutParams
         {
-            readonly Dictionary<LayoutRules, int> rules = new Dictionary<LayoutRules, int>();
-
             public LayoutParams(int width, int height) : base(width, height)
             {
             }
@@ -132,16 +130,7 @@ namespace Android.Widget
             public LayoutParams(ViewGroup.LayoutParams source) : base(source)
             {
             }
-
-            public void AddRule(LayoutRules verb) => rules[verb] = -1;
-            public void AddRule(LayoutRules verb, int subject) => rules[verb] = subject;
         }
-    }
-
-    public enum LayoutRules
-    {
-        CenterHorizontal = 14,
-        CenterVertical = 15
     }
 
     public class ScrollView : FrameLayout
@@ -256,11 +245,6 @@ namespace Android.Widget
             compoundDrawables[1] = top;
             compoundDrawables[2] = right;
             compoundDrawables[3] = bottom;
-        }
-
-        public void SetCompoundDrawablesWithIntrinsicBounds(Drawable left, Drawable top, Drawable right, Drawable bottom) => SetCompoundDrawables(left, top, right, bottom);
-        public void SetCompoundDrawablesWithIntrinsicBounds(int left, int top, int right, int bottom)
-        {
         }
 
         public Drawable[] GetCompoundDrawables() => (Drawable[])compoundDrawables.Clone();
@@ -433,28 +417,6 @@ namespace Android.Widget
         }
 
         public Switch(Context context, IAttributeSet attrs) : base(context, attrs)
-        {
-        }
-    }
-
-    public class RadioButton : CompoundButton
-    {
-        public RadioButton(Context context) : base(context)
-        {
-        }
-
-        public RadioButton(Context context, IAttributeSet attrs) : base(context, attrs)
-        {
-        }
-    }
-
-    public class ToggleButton : CompoundButton
-    {
-        public ToggleButton(Context context) : base(context)
-        {
-        }
-
-        public ToggleButton(Context context, IAttributeSet attrs) : base(context, attrs)
         {
         }
     }
@@ -880,7 +842,6 @@ namespace Android.Widget
         public bool PerformItemClick(int position) => PerformItemClick(RowView(position), position, GetItemIdAtPosition(position));
 
         // The row views, asked of the adapter as Android asks when it lays the list out; the rows are the list's children.
-        readonly Android.Database.DataSetObserver observer;
         bool stale = true;
 
         internal void Observe(IAdapter old, IAdapter adapter)
@@ -1010,24 +971,6 @@ namespace Android.Widget
 
         [Obsolete("Please use the Adapter property setter")]
         public void SetAdapter(IListAdapter adapter) => Adapter = adapter;
-
-        public event EventHandler<ScrollEventArgs> Scroll;
-
-        public class ScrollEventArgs : EventArgs
-        {
-            public ScrollEventArgs(AbsListView view, int firstVisibleItem, int visibleItemCount, int totalItemCount)
-            {
-                View = view;
-                FirstVisibleItem = firstVisibleItem;
-                VisibleItemCount = visibleItemCount;
-                TotalItemCount = totalItemCount;
-            }
-
-            public AbsListView View { get; }
-            public int FirstVisibleItem { get; }
-            public int VisibleItemCount { get; }
-            public int TotalItemCount { get; }
-        }
     }
 
     public enum ChoiceMode
@@ -1062,17 +1005,6 @@ namespace Android.Widget
         // Row N counts the header views first, as Android's list puts them before the adapter's rows.
         internal override bool TapRow(int position) =>
             position >= 0 && position < headers.Count ? headers[position].PerformClick() : base.TapRow(position - headers.Count);
-    }
-
-    public class GridView : AbsListView
-    {
-        public GridView(Context context) : base(context)
-        {
-        }
-
-        public GridView(Context context, IAttributeSet attrs) : base(context, attrs)
-        {
-        }
     }
 
     public abstract class AbsSpinner : AdapterView<ISpinnerAdapter>

@@ -104,7 +104,6 @@ namespace AndroidDevice
         public Activity Activity { get; }
         public IFragment Parent { get; }
         public int BackStackCount => backStack.Count;
-        public IReadOnlyList<IFragment> Fragments => added.ToList();
 
         internal static FragmentState HostState(ActivityState state) => state switch
         {

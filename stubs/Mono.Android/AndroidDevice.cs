@@ -71,7 +71,6 @@ namespace AndroidDevice
         public bool FingerprintEnrolled { get; set; }
         public bool AtHome { get; private set; }
 
-        public IReadOnlyList<Activity> Activities => stack.ToList();
         public Activity Top => stack.LastOrDefault();
         public Dialog TopDialog => dialogs.LastOrDefault(d => Top != null && ActivityOf(d.Context) == Top);
         public IEnumerable<(string kind, string prompt)> Requests => requests.Select(r => (r.kind, r.prompt)).ToList();

@@ -121,18 +121,6 @@ namespace Java.Lang
         void Run();
     }
 
-    public sealed class Runnable : Object, IRunnable
-    {
-        readonly Action action;
-
-        public Runnable(Action action)
-        {
-            this.action = action;
-        }
-
-        public void Run() => action();
-    }
-
     public class Throwable : System.Exception
     {
         public Throwable()
