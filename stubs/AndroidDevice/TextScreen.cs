@@ -70,11 +70,6 @@ namespace AndroidDevice
             return 0;
         }
 
-        // The views shown in a window, the window's own first.
-        static IEnumerable<Android.Views.View> Views(Android.Views.View view) => view == null || view.Visibility != Android.Views.ViewStates.Visible
-            ? Enumerable.Empty<Android.Views.View>()
-            : new[] { view }.Concat(view is Android.Views.ViewGroup group ? Enumerable.Range(0, group.ChildCount).SelectMany(i => Views(group.GetChildAt(i))) : Enumerable.Empty<Android.Views.View>());
-
         static string Option(string[] args, string name)
         {
             var index = Array.IndexOf(args, name);
@@ -144,7 +139,7 @@ namespace AndroidDevice
                     device.Contacts.Add((parts[0].Replace('_', ' '), parts[1], parts.Length > 2 ? parts[2] : null));
                     return true;
                 case "marker":
-                    var markers = device.Run(() => Views(device.TopDialog?.Window.DecorView ?? device.Top?.Window.DecorView).OfType<Android.Gms.Maps.MapView>()
+                    var markers = device.Run(() => device.VisibleViews<Android.Gms.Maps.MapView>()
                         .SelectMany(m => m.Map.Markers.Where(k => k.Visible).Select(k => (map: m.Map, marker: k))).ToList());
                     if (parts.Length == 0)
                     {

@@ -17,6 +17,9 @@ namespace AndroidDevice
         // The window on top: the last dialog shown over the top activity, else the activity.
         View TopWindowView() => TopDialog?.Window.DecorView ?? Top?.Window.DecorView;
 
+        // The views of a kind shown in the window on top.
+        public List<T> VisibleViews<T>() where T : View => Run(() => Visible(TopWindowView()).OfType<T>().ToList());
+
         static IEnumerable<View> Visible(View view)
         {
             if (view == null || view.Visibility != ViewStates.Visible)
