@@ -1,11 +1,6 @@
 // Stand-in for Mono.Android's Android.Webkit types: a WebView that records what it was asked to load and loads nothing;
-// the person at the text screen answers its JavaScript ("web" requests) and calls the objects the app exposes to its
-// JavaScript (Device.CallJavascript). The cookie store is empty, since no page is ever loaded.
+// the person at the text screen answers its JavaScript ("web" requests). The cookie store is empty, since no page is ever loaded.
 using System;
-using System.Collections.Generic;
-using System.Linq;
-using System.Reflection;
-using System.Threading.Tasks;
 using Android.Content;
 using Android.OS;
 using Android.Runtime;
@@ -17,8 +12,6 @@ namespace Android.Webkit
 {
     public class WebView : ViewGroup
     {
-        readonly Dictionary<string, Java.Lang.Object> interfaces = new Dictionary<string, Java.Lang.Object>();
-
         public WebView(Context context) : base(context)
         {
         }
@@ -33,8 +26,6 @@ namespace Android.Webkit
         // What the view was last asked to show: a URL, or the data as a data: URL.
         public string Url { get; private set; }
 
-        internal IReadOnlyDictionary<string, Java.Lang.Object> JavascriptInterfaces => interfaces;
-
         public virtual void LoadUrl(string url) => Url = url;
         public virtual void LoadData(string data, string mimeType, string encoding) => Url = "data:" + mimeType + "," + data;
 
@@ -43,7 +34,10 @@ namespace Android.Webkit
         {
         }
 
-        public void AddJavascriptInterface(Java.Lang.Object @object, string name) => interfaces[name] = @object;
+        // No page runs here, so no script calls the object.
+        public void AddJavascriptInterface(Java.Lang.Object @object, string name)
+        {
+        }
 
         // The page's JavaScript runs on the person's side: they hand back its result (JSON, as Android does; "null" if they cancel).
         public void EvaluateJavascript(string script, IValueCallback resultCallback) =>
@@ -173,41 +167,6 @@ namespace Android.Webkit
 
         public void Sync()
         {
-        }
-    }
-}
-
-namespace AndroidDevice
-{
-    public sealed partial class Device
-    {
-        // The page's JavaScript calls a method of an object the app gave a WebView on the screen ("Device.showBody(...)"),
-        // on the JavaBridge thread as Android does. False when no WebView on the screen has such an object and method.
-        public bool CallJavascript(string objectName, string method, params string[] arguments)
-        {
-            var target = Run(() => (TopDialog?.Window.Decor ?? Top?.Window.Decor)?.Descendants().OfType<Android.Webkit.WebView>()
-                .Select(w => w.JavascriptInterfaces.TryGetValue(objectName, out var o) ? o : null).FirstOrDefault(o => o != null));
-            var callable = target?.GetType().GetMethods(BindingFlags.Public | BindingFlags.Instance).FirstOrDefault(m =>
-                (m.GetCustomAttribute<Java.Interop.ExportAttribute>()?.Name ?? m.Name) == method && m.GetParameters().Length == arguments.Length &&
-                (m.IsDefined(typeof(Android.Webkit.JavascriptInterfaceAttribute)) || m.IsDefined(typeof(Java.Interop.ExportAttribute))));
-            if (callable == null)
-            {
-                return false;
-            }
-            var values = callable.GetParameters().Select((p, i) => Convert.ChangeType(arguments[i], p.ParameterType, global::System.Globalization.CultureInfo.InvariantCulture)).ToArray();
-            try
-            {
-                Task.Run(() => callable.Invoke(target, values)).Wait();
-            }
-            catch (AggregateException e)
-            {
-                // An exception on the JavaBridge thread crashes the app.
-                var error = e.InnerException is TargetInvocationException t ? t.InnerException : e.InnerException;
-                Crashes.Add(error);
-                news.Add("FATAL EXCEPTION: " + error);
-            }
-            Settle();
-            return true;
         }
     }
 }
