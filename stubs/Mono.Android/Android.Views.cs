@@ -68,7 +68,6 @@ namespace Android.Views
         public virtual bool Enabled { get; set; } = true;
         public Java.Lang.Object Tag { get; set; }
         public IViewParent Parent { get; internal set; }
-        public View RootView => Parent is View parent ? parent.RootView : this;
         public ViewGroup.LayoutParams LayoutParameters { get; set; }
         public Drawable Background { get; set; }
         public float Elevation { get; set; }
@@ -86,7 +85,6 @@ namespace Android.Views
         public bool Activated { get; set; }
         public virtual bool IsFocused => Window?.CurrentFocus == this;
         public bool HasFocus => IsFocused;
-        public bool IsShown => Visibility == ViewStates.Visible && (Parent is View parent ? parent.IsShown : Parent != null || Window != null);
         public int Width => 0;
         public int Height => 0;
         public int MeasuredHeight => 0;

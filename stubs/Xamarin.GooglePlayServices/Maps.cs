@@ -24,11 +24,8 @@ namespace Android.Gms.Maps
 
     public sealed class GoogleMap : Java.Lang.Object
     {
-        public const int MapTypeNone = 0;
         public const int MapTypeNormal = 1;
-        public const int MapTypeSatellite = 2;
         public const int MapTypeTerrain = 3;
-        public const int MapTypeHybrid = 4;
         const float MaxZoom = 21;
 
         readonly View view;
