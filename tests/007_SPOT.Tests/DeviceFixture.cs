@@ -111,6 +111,18 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         /// <summary>
+        /// The dialog with this title on top: home's checks open theirs in the order the server's answers come, so the ones over
+        /// it are closed (the back key).
+        /// </summary>
+        public void DialogOnTop(string title)
+        {
+            for (int i = 0; i < 9 && Device.TopDialog != null && Text("dialog_title") != title; i++)
+            {
+                Device.Back();
+            }
+        }
+
+        /// <summary>
         /// A customer's record on the server, by e-mail address or id.
         /// </summary>
         public JsonObject Customer(string emailOrId) => Server.Data["Customers"].AsArray().OfType<JsonObject>()

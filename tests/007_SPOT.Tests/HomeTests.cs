@@ -32,6 +32,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             _fixture.LogIn("jane@example.test", "Secret123");
 
             Assert.Contains("Jane", _fixture.Device.Run(() => _fixture.Device.Top.FindViewById<global::Android.Widget.TextView>(Resource.Id.welcomeCaption).Text));
+            _fixture.DialogOnTop("Orders ready");
             Assert.Equal("Orders ready", _fixture.Text("dialog_title"));
             _fixture.Device.Tap("dialog_active_button");
             Assert.IsType<RoutePickupActivity>(_fixture.Device.Top);
@@ -62,7 +63,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         public void UnpaidLockerOrder_PayNowPaysIt_AndShowsTheReadyOrders()
         {
             _fixture.LogIn("jane@example.test", "Secret123");
-            _fixture.Device.Tap("dialog_negative_button");
+            _fixture.DialogOnTop("Unpaid Orders Ready");
 
             _fixture.Restoring(() =>
             {
@@ -81,7 +82,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         public void PayNow_RefusedByTheServer_ShowsItsMessage()
         {
             _fixture.LogIn("jane@example.test", "Secret123");
-            _fixture.Device.Tap("dialog_negative_button");
+            _fixture.DialogOnTop("Unpaid Orders Ready");
 
             _fixture.Restoring(() =>
             {
@@ -99,6 +100,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         {
             _fixture.LogIn("john@example.test", "Pass4567");
 
+            _fixture.DialogOnTop(AndroidApp.Settings.Views.General.AlertsErrors.ErrorTitle.Value);
             Assert.Equal(AndroidApp.Settings.Views.Menu.CCOFExpiredWarning.Value, _fixture.Text("dialog_text"));
             _fixture.Device.Tap("dialog_active_button");
             Assert.Equal("CreditCardActivity", _fixture.Device.Top.GetType().Name);
