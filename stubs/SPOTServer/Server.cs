@@ -255,7 +255,16 @@ public sealed class Server : IDisposable
 				a["SignupAttemptID"] = attemptId;
 				Replace("SignupAttempts", Find("SignupAttempts", "SignupAttemptID", attemptId), a);
 				return new JsonObject { ["SignupAttemptID"] = attemptId };
-			case "Signup_VELRENIA": return SaveCustomer(null, a);
+			case "Signup_VELRENIA":
+				// A promo code gives the new customer its award's coupon and a referral code is recorded for the code's customer, as
+				// IssueAward and CreateReferralRequest do; an unknown code refuses the sign-up before anything is saved.
+				var award = string.IsNullOrEmpty(S(a["AwardID"])) ? null : Find("Awards", "ID", S(a["AwardID"])) ?? throw new Fail("Award not found");
+				var referrer = string.IsNullOrEmpty(S(a["ReferralCode"])) ? null : Find("Customers", "ReferralCode", S(a["ReferralCode"])) ?? throw new Fail("Referral code not found");
+				SaveCustomer(null, a);
+				var joined = Find("Customers", "EmailAddress", S(a["EmailAddress"]));
+				if (award != null) IssueAward(joined, S(award["ID"]));
+				if (referrer != null) Record("Referrals", new JsonObject { ["EmailAddress"] = S(a["EmailAddress"]), ["FirstName"] = S(a["FirstName"]), ["LastName"] = S(a["LastName"]), ["ReferralCode"] = S(a["ReferralCode"]) }, S(referrer["CustomerID"]));
+				return Ok;
 			case "GiftCardBalance": return GiftCard(Find("GiftCards", "GiftCardBarcode", S(a["GiftCardNumber"])) ?? throw new Fail("Gift card not found"));
 			case "RetrieveLockerBanks": return LockerBanks(a, c);
 			case "RetrieveLockerBank": return Public(Find("LockerBanks", "ID", S(a["LockerID"])) ?? throw new Fail("Locker bank not found"));
@@ -294,14 +303,13 @@ public sealed class Server : IDisposable
 				Send(S(Data["Settings"]["CustomerConnectSettings"]["Email"]["Manager Email"]), $"{S(a["Subject"])}: {S(a["Body"])} (from {S(c["EmailAddress"])})");
 				return Ok;
 			case "IssueAward":
-				var award = Find("Awards", "ID", S(a["ID"])) ?? throw new Fail("Award not found");
-				if (Objs("Coupons").Any(x => Same(x["CustomerID"], c["CustomerID"]) && Same(x["AwardID"], award["ID"]))) throw new Fail("Award already issued");
-				var coupon = Public(award, "ValidDays");
-				coupon["AwardID"] = coupon["ID"].DeepClone();
-				coupon["ID"] = Guid.NewGuid().ToString();
-				coupon["AwardedDateTime"] = DateTime.Now.ToString("s");
-				coupon["ExpirationDateTime"] = DateTime.Today.AddDays((double)D(award["ValidDays"])).ToString("s");
-				return Record("Coupons", coupon, id);
+				// A coupon of the customer's named by its barcode is redeemed; else the award (a promo code) is issued.
+				if (Objs("Coupons").FirstOrDefault(x => Same(x["CustomerID"], c["CustomerID"]) && Same(x["Barcode"], a["ID"]) && x["RedemptionDateTime"] == null) is JsonObject owned)
+				{
+					owned["RedemptionDateTime"] = DateTime.Now.ToString("s");
+					return Ok;
+				}
+				return IssueAward(c, S(a["ID"]));
 			case "CreateReferralRequest":
 				if (Find("Customers", "ReferralCode", S(a["ReferralCode"])) == null) throw new Fail("Referral code not found");
 				if (Find("Customers", "EmailAddress", S(a["EmailAddress"])) != null) throw new Fail("Email address is already in use");
@@ -434,14 +442,14 @@ public sealed class Server : IDisposable
 			Replace("Customers", null, c);
 		}
 		foreach (var k in CustomerFields) if (a[k] != null) c[k] = a[k].DeepClone();
-		// Each notification sent turns its method on for its type, "Disabled" turns the type off; the rest stay (the profile sends none).
+		// The notifications sent for a type are its methods now ("Disabled" turns the type off); other types stay (the profile sends none).
 		var notes = (c["Notifications"] ??= new JsonArray()).AsArray();
-		foreach (var n in a["Notifications"]?.AsArray() ?? new JsonArray())
+		var sent = a["Notifications"]?.AsArray() ?? new JsonArray();
+		foreach (var x in notes.Where(x => sent.Any(n => Same(x["NotificationTypeName"], n["NotificationTypeName"]))).ToList()) notes.Remove(x);
+		foreach (var n in sent)
 		{
-			var off = S(n["NotificationMethodName"]) == "Disabled";
-			foreach (var x in notes.Where(x => Same(x["NotificationTypeName"], n["NotificationTypeName"]) && (off || S(x["NotificationMethodName"]) == "Disabled" || Same(x["NotificationMethodName"], n["NotificationMethodName"]))).ToList()) notes.Remove(x);
 			notes.Add(n.DeepClone());
-			notes[notes.Count - 1]["NotificationValue"] = !off;
+			notes[notes.Count - 1]["NotificationValue"] = S(n["NotificationMethodName"]) != "Disabled";
 		}
 		foreach (var k in new[] { "AccountNodeID", "RouteID" }) if (S(a[k]) != null && S(a[k]) != Guid.Empty.ToString()) c[k] = S(a[k]);
 		if (c["RouteID"] != null) c["RouteName"] = S(Find("Routes", "RouteID", S(c["RouteID"]))?["RouteName"]);
@@ -468,11 +476,24 @@ public sealed class Server : IDisposable
 			{
 				["CardId"] = Guid.NewGuid().ToString(), ["CardInfo"] = issued != null ? $"{S(issued["card-type"])} *{S(issued["last-four-digits"])}" : $"{CardType(number)} *{number.Substring(number.Length - 4)}",
 				["CardExpiration"] = S(k["Expiration"]), ["FormattedCardExpiration"] = S(k["Expiration"]), ["CardUsage"] = "", ["CardDisabled"] = false,
-				["CardOrdinal"] = cards.Count + 1, ["CardIsToken"] = token != null, ["SetPrimary"] = B(k["SetPrimary"]), ["MarkDeleted"] = false
+				["CardOrdinal"] = cards.Select(x => D(x["CardOrdinal"])).DefaultIfEmpty().Max() + 1, ["CardIsToken"] = token != null, ["SetPrimary"] = B(k["SetPrimary"]), ["MarkDeleted"] = false,
+				["PostCode"] = S(k["PostCode"])
 			});
 		}
 		c["CreditCards"] = new JsonArray(cards.OrderBy(x => D(x["CardOrdinal"])).Select(x => x.DeepClone()).ToArray());
 		return Ok;
+	}
+
+	JsonObject IssueAward(JsonObject c, string awardId)
+	{
+		var award = Find("Awards", "ID", awardId) ?? throw new Fail("Award not found");
+		if (Objs("Coupons").Any(x => Same(x["CustomerID"], c["CustomerID"]) && Same(x["AwardID"], award["ID"]))) throw new Fail("Award already issued");
+		var coupon = Public(award, "ValidDays");
+		coupon["AwardID"] = coupon["ID"].DeepClone();
+		coupon["ID"] = Guid.NewGuid().ToString();
+		coupon["AwardedDateTime"] = DateTime.Now.ToString("s");
+		coupon["ExpirationDateTime"] = DateTime.Today.AddDays((double)D(award["ValidDays"])).ToString("s");
+		return Record("Coupons", coupon, S(c["CustomerID"]));
 	}
 
 	JsonArray Coupons(JsonObject c, Func<JsonObject, bool> filter) =>
@@ -665,7 +686,8 @@ public sealed class Server : IDisposable
 		};
 	}
 
-	static string Text(JsonNode a) => $"{S(a["Address1"])}, {S(a["City"])}, {S(a["State"])} {S(a["Zip"])}";
+	// An address on one line, as the app writes it ("9 Lake Rd Springfield IL 62704") and looks it up.
+	static string Text(JsonNode a) => $"{S(a["Address1"])} {S(a["City"])} {S(a["State"])} {S(a["Zip"])}";
 
 	JsonObject Geocode(JsonNode address) => address == null ? null : Objs("Addresses").FirstOrDefault(p => Same(p["Address"]["Address1"], address["Address1"]) && Same(p["Address"]["Zip"], address["Zip"]));
 

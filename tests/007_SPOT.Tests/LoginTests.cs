@@ -214,7 +214,8 @@ namespace SPOT.Mobile.Client.Android.Tests
                 D.Tap("dialog_active_button");
                 Assert.IsType<LoginByEmailActivity>(D.Top);
 
-                D.Open("https://app.example/action/changepassword/" + _f.Server.Outbox.Last().Split('/').Last());
+                // The link as mailed.
+                D.Open(_f.Server.Outbox.Last().Split(' ').Last());
                 Assert.IsType<LoginNewPasswordActivity>(D.Top);
                 D.Type("et_password", "Fresh1234");
                 D.Type("et_confirm_password", "Fresh9999");

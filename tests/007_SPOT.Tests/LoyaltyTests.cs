@@ -58,8 +58,29 @@ namespace SPOT.Mobile.Client.Android.Tests
             Assert.True(ShowsImage("CouponDetailContents"));
             Device.Back();
             Device.Tap("tabRedeemedCoupons");
-            Assert.Contains("Summer Deal", Enumerable.Range(0, 6).Select(i => _fixture.Text("couponName", i)));
+            Assert.Contains("Summer Deal", Names());
+
+            // Opened again, from the cache.
+            Device.Back();
+            Device.Run(() => Device.Top.StartActivity(new global::Android.Content.Intent(Device.Top, typeof(CouponActivity))));
+            Device.Settle();
+            Assert.Equal(new[] { "Free Shirt", "Ten Off" }, Names().Take(2));
         }
+
+        private string[] Names() => Enumerable.Range(0, 6).Select(i => _fixture.Text("couponName", i)).Where(n => n != null).ToArray();
+
+        [Fact]
+        public void Coupons_ARedeemedCouponMovesToTheRedeemedTab() => _fixture.Restoring(() =>
+        {
+            _fixture.OpenAsJane<CouponActivity>();
+            Device.Tap("couponRedeem", 1);
+            Assert.Equal("Coupon Redeemed", _fixture.Text("dialog_title"));
+            Device.Tap("dialog_active_button");
+
+            Assert.Equal(new[] { "Free Shirt" }, Names());
+            Device.Tap("tabRedeemedCoupons");
+            Assert.Equal("Ten Off", Names()[0]);
+        });
 
         [Fact]
         public void Coupons_PromoCode_EmptyUnknownAndRedeemed() => _fixture.Restoring(() =>
@@ -77,6 +98,8 @@ namespace SPOT.Mobile.Client.Android.Tests
 
             Assert.Equal("Promo Code Redeemed", _fixture.Text("dialog_title"));
             Assert.Contains(_fixture.Server.Data["Coupons"].AsArray(), c => (string)c["AwardID"] == "SPRING5");
+            Device.Tap("dialog_active_button");
+            Assert.Contains("Spring Five", Names());
         });
 
         [Fact]

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Text.Json.Nodes;
 using AndroidDevice;
@@ -70,17 +71,32 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         [Fact]
-        public void NotificationGroups_AMethodTurnedOnJoinsTheOnesTheCustomerHad()
+        public void Profile_APreferenceTheCustomerHadNoValueFor()
+        {
+            var customer = EditProfile("john@example.test", "pref@profile.test", "2175550506");
+            D.Tap("fragment_profile_listview_preferences", 7);
+            D.Tap("list", 1);
+            D.Tap("header_app_right");
+
+            Assert.Equal("Light", (string)customer["Preferences"].AsArray().Single(p => (string)p["Name"] == "Starch")["Value"]);
+        }
+
+        [Fact]
+        public void NotificationGroups_AMethodTurnedOnJoinsTheOnesTheCustomerHad_AndOffAgainLeavesThem()
         {
             var customer = EditProfile("jane@example.test", "nat@profile.test", "2175550502");
+            List<string> Methods() => customer["Notifications"].AsArray().Where(n => (string)n["NotificationTypeName"] == "OrderReady")
+                .Select(n => (string)n["NotificationMethodName"]).OrderBy(m => m).ToList();
             D.Tap("fragment_profile_button_notification");
             D.Tap("notificationGroupsListView", 3);
             D.Tap("header_app_right");
+            Assert.Equal(new[] { "Email1", "PhoneSMS" }, Methods());
 
-            var methods = customer["Notifications"].AsArray().Where(n => (string)n["NotificationTypeName"] == "OrderReady")
-                .Select(n => (string)n["NotificationMethodName"]).ToList();
-            Assert.Equal(2, methods.Count);
-            Assert.Contains("Email1", methods);
+            // Reopened, the screen shows what was saved.
+            D.Tap("fragment_profile_button_notification");
+            D.Tap("notificationGroupsListView", 3);
+            D.Tap("header_app_right");
+            Assert.Equal(new[] { "Email1" }, Methods());
         }
 
         [Fact]
@@ -116,6 +132,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             D.Tap("fragment_profile_button_edit_credit_card");
             D.Tap("ivCreditCardNumber");
             D.Answer("card", "378282246310005 10/30");
+            D.Type("etCreditCardBillingZip", "62701");
             D.Tap("btnAdd");
             D.Drag("lvCreditCards", 3, 1);
             D.Tap("removeSearchEntry", 1);
@@ -125,6 +142,7 @@ namespace SPOT.Mobile.Client.Android.Tests
 
             var cards = customer["CreditCards"].AsArray().Select(c => (string)c["CardInfo"] + ((bool)c["SetPrimary"] ? " (default)" : "")).ToList();
             Assert.Equal(new[] { "Discover *1117 (default)", "American Express *0005" }, cards);
+            Assert.Equal("62701", (string)customer["CreditCards"][1]["PostCode"]);
         }
 
         [Fact]

@@ -2,6 +2,7 @@ using System.Linq;
 using System.Text.Json.Nodes;
 using AndroidDevice;
 using SPOT.Mobile.Client.Android.UI.Home;
+using SPOT.Mobile.Client.Android.UI.SignUp;
 using Xunit;
 
 namespace SPOT.Mobile.Client.Android.Tests
@@ -45,9 +46,12 @@ namespace SPOT.Mobile.Client.Android.Tests
             D.Tap("almostdone_address", 0);
         }
 
-        private void ConfirmWithTerms()
+        private void ConfirmWithTerms(bool onConfirmPage = false)
         {
-            D.Tap("signup_next");
+            if (!onConfirmPage)
+            {
+                D.Tap("signup_next");
+            }
             D.Tap("signup_next");
             D.Tap("checkBoxAcceptTerms");
             D.Tap("btnAccept");
@@ -61,7 +65,10 @@ namespace SPOT.Mobile.Client.Android.Tests
             Address("12 Oak");
             D.Type("almostdone_card_number", "4111111111111111");
             D.Type("almostdone_card_expiration", "1229");
-            ConfirmWithTerms();
+            D.Type("almostdone_billing_zip", "62702");
+            D.Tap("signup_next");
+            Assert.Equal("12 Oak St\nSpringfield\nIL\n62702", _f.Text("tvSignUpConfirmPrimaryAddress").Replace("\r", ""));
+            ConfirmWithTerms(onConfirmPage: true);
 
             Assert.Equal("Sign Up Complete", _f.Text("dialog_title"));
             D.Tap("dialog_active_button");
@@ -70,7 +77,17 @@ namespace SPOT.Mobile.Client.Android.Tests
             Assert.Equal("5a000000-0000-0000-0000-000000000002", (string)customer["AccountNodeID"]);
             Assert.Equal("Visa *1111", (string)customer["CreditCards"][0]["CardInfo"]);
             Assert.True((bool)customer["CreditCards"][0]["CardIsToken"]);
+            Assert.Equal("62702", (string)customer["CreditCards"][0]["PostCode"]);
             Assert.Empty(D.Crashes);
+        }
+
+        [Fact]
+        public void TheLoginScreensSignUpLink_OpensTheWizard()
+        {
+            _f.Launch();
+            D.Tap("activityWelcomeBtnLogin");
+            D.Tap("loginSignUpLinkButton");
+            Assert.IsType<SignUpActivity>(D.Top);
         }
 
         [Fact]

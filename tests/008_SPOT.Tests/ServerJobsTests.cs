@@ -123,6 +123,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             model.UserInfo.Email = email;
             model.UserInfo.Password = "Start123";
             model.UserInfo.Phones.Add(new PhoneModel { Number = "217-555-0444", PhoneType = "Mobile" });
+            model.UserInfo.PromoCode = "WELCOME";
+            model.UserInfo.ReferralCode = "JANE10";
             model.ServiceSelector.CleaningServiceType = CleaningServiceType.PickupAndDelivery;
             model.RouteStoreID = Lakeside;
             model.RouteID = NorthRoute;
@@ -138,6 +140,8 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal(Lakeside, customer.AccountNodeID);
             Assert.Equal("North Route", customer.RouteName);
             Assert.Equal("Visa *1111", customer.CreditCards.Single().CardInfo);
+            Assert.Contains(_server.Data["Coupons"].AsArray(), c => (string)c["CustomerID"] == customer.CustomerID.ToString() && (string)c["AwardID"] == "WELCOME");
+            Assert.Contains(_server.Data["Referrals"].AsArray(), r => (string)r["EmailAddress"] == email && (string)r["CustomerID"] == JaneID.ToString());
         }
 
         [Fact]
@@ -195,6 +199,13 @@ namespace SPOT.Mobile.Client.Core.Tests
             for (int i = 0; i < saved.Count; i++) saved[i].CardOrdinal = i + 1;
             await _customers.SaveCreditCards(saved);
             Assert.Equal(saved.Select(c => c.CardNumber), (await Last<List<CreditCardModel>>(h => _customers.GetCreditCards(h))).Select(c => c.CardNumber));
+
+            // a card added after a removal is numbered past the highest
+            saved[0].MarkDeleted = true;
+            saved.Add(new CreditCardModel { IsNewCard = true, CardNumber = "MasterCard *4444", CardToken = token.TokenId, CardExpiration = "01/30" });
+            await _customers.SaveCreditCards(saved);
+            var ordinals = (await Last<List<CreditCardModel>>(h => _customers.GetCreditCards(h))).Select(c => c.CardOrdinal).ToList();
+            Assert.Equal(ordinals.Distinct(), ordinals);
         }
 
         [Fact]

@@ -72,6 +72,9 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal(new string[] { Messages.CardNumberInvalidError.Value, Messages.CardExpirationInvalidError.Value },
                 Errors(validator.Validate(_f.Settings, new CreditCardModel { CardNumber = "4111111111111112", CardExpiration = "01/20" })));
             Assert.False(ValidateHelper.CCExpiration("1/2030"));
+            // Valid through the last day of its expiry month.
+            Assert.True(ValidateHelper.CCExpiration(DateTime.Now.ToString("MM/yy")));
+            Assert.False(ValidateHelper.CCExpiration(DateTime.Now.AddMonths(-1).ToString("MM/yy")));
             Assert.Equal("VISA", ValidateHelper.CCType("4111111111111111"));
         }
 

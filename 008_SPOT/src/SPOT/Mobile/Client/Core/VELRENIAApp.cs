@@ -265,6 +265,8 @@ namespace SPOT.Mobile.Client.Core
                 }
             }
 
+            UI.Address.Models.AddressModel.CityLineSequence = localitySettings.CityLineSequence;
+
             var digitGroupingSymbol = localitySettings.DigitGroupingSymbol;
             if (!string.IsNullOrEmpty(digitGroupingSymbol))
             {

@@ -667,6 +667,9 @@ namespace SPOT.Mobile.Client.Core.Services
 
 			await _client.SaveCustomer(args);
 
+			// The screens read the profile from the cache next: it holds the customer as saved.
+			await _cachedApi.GetCustomer(false, result => { }, CachePolicy.OnlyActualData);
+
             var session = _db.SessionStorage.GetSessionOrNull();
             if (session != null)
             {
@@ -822,6 +825,10 @@ namespace SPOT.Mobile.Client.Core.Services
 				};
 
 			await _client.IssueAward(args);
+
+			// The award changed the customer's coupons: the cached lists are read from the server again.
+			_db.CachedGetCoupons.ClearAllCachedData();
+			_db.CachedGetRedeemedCoupons.ClearAllCachedData();
 			}
 
 		public async Task CreateReferralRequest(CreateReferralRequestArgs args)

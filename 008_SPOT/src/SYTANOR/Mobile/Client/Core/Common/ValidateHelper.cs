@@ -17,13 +17,14 @@ namespace SPOT.Mobile.Client.Core.Common
                     int month = int.Parse(s.Split(new char[] { '/' })[0]);
                     int year = int.Parse(s.Split(new char[] { '/' })[1]) + 2000;
 
-                    DateTime cardExpiry = new DateTime(year, month, 1, 0, 0, 0);
+                    // A card is valid through the last day of its expiry month.
+                    DateTime cardExpiry = new DateTime(year, month, 1, 0, 0, 0).AddMonths(1);
                     if (aboutToExpire)
                     {
                         cardExpiry = cardExpiry.AddMonths(-1);
                     }
 
-                    if (DateTime.Now <= cardExpiry)
+                    if (DateTime.Now < cardExpiry)
                     {
                         return (true);
                     }

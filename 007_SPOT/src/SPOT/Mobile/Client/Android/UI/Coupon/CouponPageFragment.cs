@@ -91,13 +91,19 @@ namespace SPOT.Mobile.Client.Android.UI.Coupon
                 _couponList.Adapter = adapter;
             }
 
+            if (UserVisibleHint && NeedLoad)
+            {
+                Reload();
+            }
+
             return root;
         }
 
         public override void SetMenuVisibility(bool menuVisible)
         {
             base.SetMenuVisibility(menuVisible);
-            if (menuVisible && NeedLoad)
+            // The pager shows a page before it attaches it: a page not attached yet loads when its view is made.
+            if (menuVisible && NeedLoad && Activity != null)
             {
                 Reload();
             }

@@ -924,6 +924,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
 
 			_etCreditCardExpiration.Text = billingInfo.CardExpiration;
 			_etCreditCardNumber.Text = billingInfo.CardNumber;
+			_etCreditCardBillingZip.Text = billingInfo.PostalCode;
 			_sCreditCardNotification.Checked = billingInfo.TextNotification;
 			_etLockerPin.Text = billingInfo.LockerPin;
 			_etBuildingName.Text = billingInfo.BuildingName;
@@ -1011,6 +1012,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
 				DeliveryAddress = null,
 				CardExpiration = _etCreditCardExpiration.Text,
 				CardNumber = _etCreditCardNumber.Text.Replace("-", ""),
+				PostalCode = _etCreditCardBillingZip.Text,
 				TextNotification = _sCreditCardNotification.Checked,
 				LockerPin = _etLockerPin.Text,
 				Notes = _etSpecialInstructions.Text,

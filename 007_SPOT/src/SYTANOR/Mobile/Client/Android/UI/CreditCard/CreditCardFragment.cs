@@ -117,6 +117,7 @@ namespace SPOT.Mobile.Client.Android.UI.CreditCard
             {
                 CardExpiration = _etCreditCardExpiration.Text,
                 CardNumber = cardNumber,
+                PostalCode = _etCreditCardBillingZip.Text,
                 IsNewCard = true
             };
 

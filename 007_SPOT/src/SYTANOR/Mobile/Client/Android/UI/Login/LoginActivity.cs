@@ -116,9 +116,9 @@ namespace SPOT.Mobile.Client.Android.UI.Login
                     Settings.Views.General.LabelAppearance.LinkTitleFont,
                     true,
                     Settings.Views.General.LabelAppearance.TextColor);
-            btnSignupLink.Click += (s, args) =>
+            btnSignupLink.Click += async (s, args) =>
             {
-				if ((GetSignupSettings()?? new GetSettingsReturnObject_SignupSetting()).BypassWebRequests != "1")
+				if ((await GetSignupSettings()?? new GetSettingsReturnObject_SignupSetting()).BypassWebRequests != "1")
                 {
                     AlertDialog.Builder alert = new AlertDialog.Builder(this);
                     alert.SetTitle(Settings.Views.Welcome.EmailSignupPopupTitle);
@@ -228,7 +228,7 @@ namespace SPOT.Mobile.Client.Android.UI.Login
             return image.Bitmap();
         }
 
-        private GetSettingsReturnObject_SignupSetting GetSignupSettings() => GetCustomerConnectSettings().Result?.Signup ?? new GetSettingsReturnObject_SignupSetting();
+        private async Task<GetSettingsReturnObject_SignupSetting> GetSignupSettings() => (await GetCustomerConnectSettings())?.Signup ?? new GetSettingsReturnObject_SignupSetting();
 
         private async Task<GetSettingsReturnObject_CustomerConnectSettings> GetCustomerConnectSettings() {
 

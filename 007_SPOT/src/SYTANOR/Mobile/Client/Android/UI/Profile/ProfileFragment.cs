@@ -1565,6 +1565,12 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
 
         private void OnChangePreference(ProfilePreferenceViewModel model)
         {
+            // A preference the customer has no value for yet (shown with its first value) is added.
+            if (!this.Model.Data.Preferences.Any(preferenceModel => preferenceModel.Name.Equals(model.Id)))
+            {
+                this.Model.Data.Preferences.Add(new ProfilePreferenceModel { Name = model.Id });
+            }
+
             this.Model.Data.Preferences.ForEach(preferenceModel =>
             {
                 if (preferenceModel.Name.Equals(model.Id))

@@ -482,10 +482,13 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
         private List<NotificationModel> GetNotificationDiff(List<NotificationModel> prevNotifications, List<NotificationModel> curnotifications)
         {
             var notifications = new List<NotificationModel>();
+            // A type whose methods changed goes whole, so that a method turned off is left out of it.
+            Func<NotificationModel, List<NotificationModel>, bool> isNew = (notification, others) => !others.Any(n => n.MethodName == notification.MethodName && n.TypeName == notification.TypeName);
+            var changedTypes = curnotifications.Where(n => isNew(n, prevNotifications)).Concat(prevNotifications.Where(n => isNew(n, curnotifications))).Select(n => n.TypeName).ToList();
             for (int i = 0; i < curnotifications.Count; i++)
             {
                 NotificationModel notification = curnotifications[i];
-                if (!prevNotifications.Any(n => n.MethodName == notification.MethodName && n.TypeName == notification.TypeName))
+                if (changedTypes.Contains(notification.TypeName))
                 {
                     notifications.Add(notification);
                 }

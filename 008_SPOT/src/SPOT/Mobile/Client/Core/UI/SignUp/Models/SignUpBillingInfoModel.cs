@@ -20,6 +20,8 @@ namespace SPOT.Mobile.Client.Core.UI.SignUp.Models
 
         public string CardExpiration { get; set; }
 
+        public string PostalCode { get; set; }
+
         public string LockerPin { get; set; }
 
         public bool TextNotification { get; set; }

@@ -101,7 +101,8 @@ namespace SPOT.Mobile.Client.Core.UI.SignUp.Models
                 args.CreditCardsToSave.Add(new SaveCustomerArgs_CreditCardsToSaveItem
                 {
                     Token = BillingInfo.CardToken,
-                    Expiration = BillingInfo.CardExpiration
+                    Expiration = BillingInfo.CardExpiration,
+                    PostCode = BillingInfo.PostalCode
                 });
             }
             else if (!string.IsNullOrEmpty(BillingInfo.CardNumber))
@@ -109,7 +110,8 @@ namespace SPOT.Mobile.Client.Core.UI.SignUp.Models
                 args.CreditCardsToSave.Add(new SaveCustomerArgs_CreditCardsToSaveItem
                 {
                     Number = BillingInfo.CardNumber,
-                    Expiration = BillingInfo.CardExpiration
+                    Expiration = BillingInfo.CardExpiration,
+                    PostCode = BillingInfo.PostalCode
                 });
             }
 
