@@ -156,8 +156,8 @@ Public MustInherit Class App
     End Function
 
     ''' <summary>
-    ''' This records each node's lexical key and each property value's serialized text and kind,
-    ''' which GetChangeSet compares against.
+    ''' This records each node's lexical key and each property value's serialized text, script
+    ''' text and kind, which GetChangeSet compares against.
     ''' </summary>
     Private Sub SetOriginalValuesForChangeTracking(current As MetaStoreNode)
         current.OriginalLexicalKey = current.LexicalKey
@@ -178,6 +178,7 @@ Public MustInherit Class App
                 value.DynamicSet("OriginalSerializedValue", serializedValue)
                 Dim kind As ValueKind = value.DynamicGet(Of ValueKind)("Kind")
                 value.DynamicSet("OriginalKind", kind)
+                value.DynamicSet("OriginalScriptText", value.DynamicGet(Of String)("ScriptText"))
             Next
         End If
     End Sub
@@ -315,6 +316,14 @@ Public MustInherit Class App
                     currentNode.DynamicInvoke("SetValueAsScript", .SerializedValue, level, .LevelSpecifier, .Tag)
                     currentNode.DynamicInvoke("SetNodeInstanceID", level, .LevelSpecifier, .Tag, .InstanceID)
             End Select
+
+            ' Script and Use Default entries record their originals here, as
+            ' SetValueFromSerializedString does for specified values.
+            If setOriginalValues AndAlso (kind = ValueKind.UseRoot OrElse kind = ValueKind.Script) Then
+                Dim value As CrossAppDomainObject = currentNode.DynamicInvoke(Of CrossAppDomainObject)("ValueAtLevel", level, .LevelSpecifier, .Tag, False)
+                value.DynamicSet("OriginalKind", kind)
+                value.DynamicSet("OriginalScriptText", .SerializedValue)
+            End If
         End With
     End Sub
 
@@ -565,6 +574,7 @@ Public MustInherit Class App
                     Case ValueKind.Script
                         Dim scripText As String = current.DynamicGet(Of String)("ScriptText")
                         .SerializedValue = scripText
+                        .OriginalSerializedValue = current.DynamicGet(Of String)("OriginalScriptText")
                         ' Splitting on the characters of vbNewLine counts each part. For
                         ' example, "a" & vbLf & "b" gives 2 parts and "<Script (2 lines)>",
                         ' while text with no break gives "<Script (1 line)>".

@@ -103,7 +103,8 @@ Public Class StorageTests
         Dim records = source.GetMetaStoreNodeInstancesFromSettingsObject.Result.Instances
 
         Dim target As New TestApp
-        target.BindMetaStoreNodeInstances(records)
+        target.BindMetaStoreNodeInstances(records, True)
+        Assert.Empty(target.GetChangeSet(target.GetMetaStoreNodeInstancesFromSettingsObject.Result.Instances))
         Dim script = target.Typed.Text.ValueAtLevel(ValueLevel.Device, Device, String.Empty)
         Assert.Equal("Return 1", script.ScriptText)
         Assert.Equal(records.Single(Function(r) r.ValueKind = "S").InstanceID, script.NodeInstanceID)
@@ -128,6 +129,22 @@ Public Class StorageTests
         Assert.Equal("Target of settings rebind is not a value", app.RebindInstance(record, False).StatusDetail)
         record.ParentSPApplicationMetaStoreNodeInstanceID = Guid.NewGuid
         Assert.Equal("Setting not found", app.RebindInstance(record, False).StatusDetail)
+    End Sub
+
+    <Fact>
+    Public Sub Rebind_StoredScriptAndUseDefaultRecordsAreNoChanges()
+        Dim source As New TestApp
+        source.Typed.Text.SetValueAsScript("Return 1", ValueLevel.Device, Device, String.Empty)
+        source.Typed.Flag.SetValueAsUseRoot(ValueLevel.Device, Device, String.Empty)
+        Dim records = source.GetMetaStoreNodeInstancesFromSettingsObject.Result.Instances
+        Dim later = records.Where(Function(r) r.ValueKind = "S" OrElse r.ValueKind = "D").ToList
+
+        Dim target As New TestApp
+        target.BindMetaStoreNodeInstances(records.Except(later).ToList, True)
+        For Each record In later
+            Assert.True(target.RebindInstance(record, True).Result)
+        Next
+        Assert.Empty(target.GetChangeSet(target.GetMetaStoreNodeInstancesFromSettingsObject.Result.Instances))
     End Sub
 
 End Class
