@@ -168,7 +168,7 @@ Public Class AppTests
         Dim instanceOverride As New MetaStoreNodeInstance With {
             .InstanceID = Guid.NewGuid, .InstanceType = "V", .SPApplicationMetaStoreNodeID = viewTitleID,
             .LevelType = "I", .ValueKind = "V", .SerializedValue = "Sign In"}
-        ' General.PrimaryColor, from which the menu caption colour is derived.
+        ' General.PrimaryColor, from which the menu and store hours caption colours are derived.
         Dim colorOverride As New MetaStoreNodeInstance With {
             .InstanceID = Guid.NewGuid, .InstanceType = "V", .SPApplicationMetaStoreNodeID = Guid.Parse("36F836B5-F3FA-44E9-A9A7-7DE1382DFCFC"),
             .LevelType = "I", .ValueKind = "V", .SerializedValue = "-65536"}
@@ -185,6 +185,7 @@ Public Class AppTests
         Assert.Equal("WELCOME BACK", s.Views.Login.WelcomeCaption.Value)
         Assert.Equal(-65536, s.Views.General.PrimaryColor.Value)
         Assert.Equal(-65536, s.Views.Menu.MenuCaptionColor.Value)
+        Assert.Equal(-65536, s.Views.Stores.StoreHoursCaptionColor.Value)
         Assert.Equal(a.Context.AppInstance.InstanceID.ToString, instanceOverride.LevelSpecifier)
 
         a.ResetSettings()

@@ -76,12 +76,12 @@ Partial Public Class AppSettings
                 Me.HolidayScheduleCaptionColor = New SPOT.AppFramework.ColorProperty(SPOT.AppFramework.DALTETECColor.DarkGray, "", False)
 
                 ' make sure this exists now
-                Me.StorePrimaryPINColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.App, String.Empty, String.Empty)
-                ' Only the two PIN colours and the two caption colours are set empty at App level.
+                Me.StorePrimaryPINColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.Default, String.Empty, String.Empty)
+                ' Only the two PIN colours and the two caption colours are set empty at root level.
                 ' The other six colour settings keep just their constructor defaults.
-                Me.StoreNonPrimaryPINColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.App, String.Empty, String.Empty)
-                Me.StoreHoursCaptionColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.App, String.Empty, String.Empty)
-                Me.HolidayScheduleCaptionColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.App, String.Empty, String.Empty)
+                Me.StoreNonPrimaryPINColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.Default, String.Empty, String.Empty)
+                Me.StoreHoursCaptionColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.Default, String.Empty, String.Empty)
+                Me.HolidayScheduleCaptionColor.SetValueAsEmpty(SPOT.AppFramework.ValueLevel.Default, String.Empty, String.Empty)
 
             End Sub
 
@@ -449,7 +449,7 @@ Partial Public Class AppSettings
                     Return Me._StorePrimaryPINColor
                 End Get
                 Set(ByVal value As SPOT.AppFramework.ColorProperty)
-                    ' Replacing this object discards the App-level empty value set in the
+                    ' Replacing this object discards the root-level empty value set in the
                     ' constructor. Call SetValueAsEmpty on the new object if the same state is
                     ' needed.
                     Me._StorePrimaryPINColor = value
@@ -466,7 +466,7 @@ Partial Public Class AppSettings
                     Return Me._StoreNonPrimaryPINColor
                 End Get
                 Set(ByVal value As SPOT.AppFramework.ColorProperty)
-                    ' Same as StorePrimaryPINColor: a replacement loses the App-level empty value
+                    ' Same as StorePrimaryPINColor: a replacement loses the root-level empty value
                     ' set in the constructor.
                     Me._StoreNonPrimaryPINColor = value
                 End Set
@@ -580,7 +580,7 @@ Partial Public Class AppSettings
                     Return Me._HolidayScheduleCaptionColor
                 End Get
                 Set(ByVal value As SPOT.AppFramework.ColorProperty)
-                    ' A replacement loses the App-level empty value the constructor set on the
+                    ' A replacement loses the root-level empty value the constructor set on the
                     ' original object.
                     Me._HolidayScheduleCaptionColor = value
                 End Set
