@@ -145,8 +145,10 @@ Public Class ImageProperty
         '// Given resource key path strip and take just the resource item name
         Dim itemKey = Me.ResourceKey.Split("\"c).Last.ToUpper
         ' Only the last backslash segment, upper-cased, is matched. For example, "Images\logo"
-        ' gives "LOGO", matched by prefix against "<prefix>.LOGO...". The match is
-        ' case-sensitive and also catches names like "LOGO_DARK".
+        ' gives "LOGO", matched against "<prefix>.LOGO" and then a density ("@2X") or the
+        ' extension, so "LOGO_DARK" or "LOGOHELP.HTML" is another item. The match is
+        ' case-sensitive.
+        Dim isItem As Func(Of KeyValuePair(Of String, String), Boolean) = Function(s) {".", "@"}.Any(Function(x) s.Key.StartsWith(String.Format("{0}.{1}{2}", resCache.ResourcePrefix, itemKey, x)))
         If Not String.IsNullOrEmpty(itemKey) Then
           '// Add an Image element for every resource of the name in the ResourceCacheInfo
           '// If this is the config definition, then add all, regardless of DPI
@@ -154,9 +156,9 @@ Public Class ImageProperty
             ' For configuration definitions, every variant is loaded, each under its own DPI
             ' tag.
             If c.ConfigOnly Then
-              ' "<prefix>.LOGO@2X..." becomes DPI:2 and "@3X" becomes DPI:3. Any other key with
-              ' the prefix becomes DPI:1.
-              For Each entry In resCache.ResourceMap.Where(Function(s) s.Key.StartsWith(String.Format("{0}.{1}", resCache.ResourcePrefix, itemKey)))
+              ' "<prefix>.LOGO@2X..." becomes DPI:2 and "@3X" becomes DPI:3. Any other key of
+              ' the item becomes DPI:1.
+              For Each entry In resCache.ResourceMap.Where(isItem)
                 Dim tagInfo = String.Empty
                 If entry.Key.StartsWith(String.Format("{0}.{1}@2X", resCache.ResourcePrefix, itemKey)) Then
                   tagInfo = "DPI:2"
@@ -170,7 +172,7 @@ Public Class ImageProperty
             Else
               ' This is the first prefix match in map order, which may itself be an @2X or @3X
               ' variant rather than the base image.
-              Dim r3x As KeyValuePair(Of String, String)? = resCache.ResourceMap.FirstOrDefault(Function(s) s.Key.StartsWith(String.Format("{0}.{1}", resCache.ResourcePrefix, itemKey)))
+              Dim r3x As KeyValuePair(Of String, String)? = resCache.ResourceMap.FirstOrDefault(isItem)
               Dim entry As KeyValuePair(Of String, String)? = Nothing
               ' Densities other than 2 or 3 skip the variant search and use the first prefix
               ' match.
@@ -190,7 +192,7 @@ Public Class ImageProperty
             End If
           Else
             ' Without density tags, the first prefix match is used, whatever its density.
-            Dim entry As KeyValuePair(Of String, String)? = resCache.ResourceMap.FirstOrDefault(Function(s) s.Key.StartsWith(String.Format("{0}.{1}", resCache.ResourcePrefix, itemKey)))
+            Dim entry As KeyValuePair(Of String, String)? = resCache.ResourceMap.FirstOrDefault(isItem)
             If Not String.IsNullOrEmpty(entry?.Key) Then
               '// Load the image values
               Me.SetValueFromElement(New ImageInfo() With {.ImageBytes = resCache.ResourceAssembly.ExtractResourceBytes(entry.Value.Value)}, ValueLevel.Root, "", "")

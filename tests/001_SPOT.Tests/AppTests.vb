@@ -96,6 +96,8 @@ Public Class AppTests
         Assert.Contains("Locker Drop-Off Help", s.Views.LockerDropOff.HelpContentBody.Value)
         Assert.Contains("<html>", s.Views.Signup.TermsAndConditionsContentBody.Value)
         Assert.NotEmpty(s.AppStoreSettings.AppIcons.Icon_29_29.Value.ImageBytes)
+        ' An image is the resource of its own name, not the help page whose name begins with it.
+        Assert.Equal("PNG", Text.Encoding.ASCII.GetString(s.Views.Menu.LockerDropOffIcon.Value.ImageBytes, 1, 3))
     End Function
 
     <Theory>
