@@ -21,7 +21,8 @@ namespace AndroidDevice
   location LAT LON    set the device's position   contact NAME EMAIL [PHONE]   add a contact (_ for a space)
   marker [N]          list the markers of the map on the screen, or tap marker N
   geocode LAT LON|cancel   answer where a place the app looks up is
-  facebook TOKEN|cancel   the Facebook sign-in    web ANSWER|cancel   answer the web page's JavaScript
+  facebook TOKEN [FIRST LAST EMAIL]|cancel   the Facebook sign-in: the token and the profile it gives (_ for a space)
+  web ANSWER|cancel   answer the web page's JavaScript
   push KEY=VALUE ...  a push message (title=..., body=... make its notification)
   notification N      open notification N         open URI    open a link (deep link)
   widget              update the home-screen widget   widget tap ID   tap a widget button

@@ -1,9 +1,10 @@
 // Stand-in for the Facebook SDK as Xamarin binds it (Xamarin.Facebook: Xamarin.Facebook, .Login, .AppLinks). Sign-in runs as
 // on a phone: LoginManager starts Facebook's sign-in activity for a result, the person at the device hands it an access token
-// or cancels, and the app's callback manager passes the result to the registered callback. Facebook's servers are not here:
-// a graph request answers only with what the token itself tells.
+// (with the profile Facebook would keep for it: first name, last name, e-mail) or cancels, and the app's callback manager
+// passes the result to the registered callback. Facebook's servers are not here: a graph request answers with that profile.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Threading.Tasks;
 using Android.App;
 using Android.Content;
@@ -64,35 +65,47 @@ namespace Xamarin.Facebook
 
     public sealed class AccessToken : Java.Lang.Object
     {
-        internal AccessToken(string token)
+        internal AccessToken(string token, string profile)
         {
             Token = token;
+            Profile = profile;
         }
 
         public string Token { get; }
+
+        // The person's profile as Facebook's servers would hand it over for this token.
+        internal string Profile { get; }
 
         // Facebook's servers tell whose token it is; the token alone does not, so it is null here.
         public string UserId => null;
     }
 
-    // Facebook's sign-in screen: it waits for the person to hand over an access token (or cancel) and returns it as its result.
+    // Facebook's sign-in screen: it waits for the person to hand over an access token and their profile ("TOKEN FIRST LAST
+    // EMAIL", _ for a space), or cancel, and returns them as its result.
     [Activity(Label = "Facebook")]
     public class FacebookActivity : Activity
     {
         internal const string TokenExtra = "access_token";
+        internal const string ProfileExtra = "profile";
 
         protected override void OnCreate(Bundle savedInstanceState)
         {
             base.OnCreate(savedInstanceState);
-            AndroidDevice.Device.Ask("facebook", "Facebook sign-in (facebook TOKEN | facebook cancel)", token =>
+            AndroidDevice.Device.Ask("facebook", "Facebook sign-in (facebook TOKEN [FIRST LAST EMAIL] | facebook cancel)", answer =>
             {
                 if (IsFinishing)
                 {
                     return;
                 }
-                if (token != null)
+                if (answer != null)
                 {
-                    SetResult(Result.Ok, new Intent().PutExtra(TokenExtra, token));
+                    var parts = answer.Split(' ');
+                    var profile = new System.Text.Json.Nodes.JsonObject();
+                    foreach (var (field, value) in new[] { "first_name", "last_name", "email" }.Zip(parts.Skip(1)))
+                    {
+                        profile[field] = value.Replace('_', ' ');
+                    }
+                    SetResult(Result.Ok, new Intent().PutExtra(TokenExtra, parts[0]).PutExtra(ProfileExtra, profile.ToJsonString()));
                 }
                 Finish();
             });
@@ -107,22 +120,23 @@ namespace Xamarin.Facebook
 
     public class GraphRequest : Java.Lang.Object
     {
+        readonly AccessToken accessToken;
         readonly IGraphJSONObjectCallback callback;
 
-        GraphRequest(IGraphJSONObjectCallback callback)
+        GraphRequest(AccessToken accessToken, IGraphJSONObjectCallback callback)
         {
+            this.accessToken = accessToken;
             this.callback = callback;
         }
 
         public Bundle Parameters { get; } = new Bundle();
 
-        public static GraphRequest NewMeRequest(AccessToken accessToken, IGraphJSONObjectCallback callback) => new GraphRequest(callback);
+        public static GraphRequest NewMeRequest(AccessToken accessToken, IGraphJSONObjectCallback callback) => new GraphRequest(accessToken, callback);
 
-        // The person's profile (the "fields" asked for) lives on Facebook's servers; the token itself tells none of it,
-        // so the answer is an empty object.
+        // The profile of the token's owner (the person handed it over with the token).
         public GraphRequestAsyncTask ExecuteAsync()
         {
-            var json = new JSONObject("{}");
+            var json = new JSONObject(accessToken.Profile);
             var response = new GraphResponse(json);
             return new GraphRequestAsyncTask(response, () => callback?.OnCompleted(json, response));
         }
@@ -193,7 +207,7 @@ namespace Xamarin.Facebook.Login
                 var token = data?.GetStringExtra(FacebookActivity.TokenExtra);
                 if ((Result)resultCode == Result.Ok && token != null)
                 {
-                    callback.OnSuccess(new LoginResult(new AccessToken(token)));
+                    callback.OnSuccess(new LoginResult(new AccessToken(token, data.GetStringExtra(FacebookActivity.ProfileExtra))));
                 }
                 else
                 {

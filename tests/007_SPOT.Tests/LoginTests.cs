@@ -7,6 +7,7 @@ using AndroidDevice;
 using SPOT.AppFramework;
 using SPOT.Mobile.Client.Android.UI.Home;
 using SPOT.Mobile.Client.Android.UI.Login;
+using SPOT.Mobile.Client.Android.UI.SignUp;
 using SPOT.Mobile.Client.Android.UI.Widget.ViewBase;
 using SPOT.Mobile.Client.AppFramework;
 using Xunit;
@@ -162,6 +163,19 @@ namespace SPOT.Mobile.Client.Android.Tests
             Assert.IsType<HomeActivity>(D.Top);
             Assert.Equal(John, _f.CustomerID());
             Assert.DoesNotContain(Settings.Views.General.AlertsErrors.OfflineAlertTitle.Value, _f.CloseDialogs());
+        }
+
+        [Fact]
+        public void FacebookLogin_ATokenTheServerDoesNotKnow_SignsUpWithTheProfile()
+        {
+            _f.Launch();
+            D.Tap("activityWelcomeBtnLogin");
+            D.Tap("loginFBButton");
+            D.Answer("facebook", "fb-token-newcomer Mary_Ann Newman mary@example.test");
+            Assert.Equal(Settings.Views.Welcome.FacebookLoginSuccessfulMessage.Value, _f.Text("dialog_text"));
+            D.Tap("dialog_active_button");
+            Assert.IsType<SignUpActivity>(D.Top);
+            Assert.Equal(("Mary Ann", "Newman", "mary@example.test"), (_f.Field("tv_first_name"), _f.Field("tv_last_name"), _f.Field("tv_email")));
         }
 
         [Fact]
