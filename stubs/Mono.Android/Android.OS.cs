@@ -10,7 +10,7 @@ namespace Android.OS
     public sealed class Looper : Java.Lang.Object
     {
         static Looper main;
-        readonly List<(long due, long seq, Action action, object token)> queue = new List<(long, long, Action, object)>();
+        readonly List<(long due, long delay, long seq, Action action, object token)> queue = new List<(long, long, long, Action, object)>();
         long seq;
         int outstanding;
 
@@ -48,7 +48,7 @@ namespace Android.OS
         {
             lock (queue)
             {
-                queue.Add((System.Environment.TickCount64 + Math.Max(0, delayMillis), seq++, action, token));
+                queue.Add((System.Environment.TickCount64 + Math.Max(0, delayMillis), delayMillis, seq++, action, token));
                 Monitor.PulseAll(queue);
             }
         }
@@ -61,13 +61,14 @@ namespace Android.OS
             }
         }
 
-        // True when no message is due and no async void method of the app is still running.
-        public bool IsIdle(long withinMillis = 0)
+        // True when no message is due, none was posted for less than shorterThan milliseconds later, and no async void
+        // method of the app is still running.
+        public bool IsIdle(long shorterThan = 0)
         {
             lock (queue)
             {
                 var now = System.Environment.TickCount64;
-                return Volatile.Read(ref outstanding) == 0 && !busy && !queue.Any(m => m.due <= now + withinMillis);
+                return Volatile.Read(ref outstanding) == 0 && !busy && !queue.Any(m => m.due <= now || m.delay < shorterThan);
             }
         }
 
@@ -220,6 +221,7 @@ namespace Android.OS
             string s => new Java.Lang.String(s),
             int i => new Java.Lang.Integer(i),
             bool b => new Java.Lang.Boolean(b),
+            string[] list => new Java.Lang.String("[" + string.Join(", ", list) + "]"),
             null => null,
             _ => new Java.Lang.String(value.ToString())
         };

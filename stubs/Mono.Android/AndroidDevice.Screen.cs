@@ -349,6 +349,6 @@ namespace AndroidDevice
             }
         }
 
-        static string Quote(string text) => "\"" + (text ?? "").Replace("\n", "\\n") + "\"";
+        static string Quote(string text) => "\"" + (text ?? "").Replace("\r", "\\r").Replace("\n", "\\n") + "\"";
     }
 }

@@ -4,6 +4,7 @@
 // person at the text screen (stubs/AndroidDevice) or a test answers. Device is also the API that tests drive.
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -43,6 +44,8 @@ namespace AndroidDevice
             Directory.CreateDirectory(Path.Combine(DataDirectory, "Documents"));
             // The app's files (Environment.GetFolderPath's personal folders) are the device's.
             global::System.Environment.SetEnvironmentVariable("HOME", DataDirectory);
+            // The phone's locale: the app's threads run under it.
+            CultureInfo.DefaultThreadCurrentCulture = CultureInfo.DefaultThreadCurrentUICulture = new CultureInfo("en-US");
             Looper.MainLooper.UncaughtException += e =>
             {
                 Crashes.Add(e);
@@ -67,8 +70,23 @@ namespace AndroidDevice
         public Dictionary<string, Java.Lang.Object> Widgets { get; } = new Dictionary<string, Java.Lang.Object>();
         public List<(string name, string email, string phone)> Contacts { get; } = new List<(string, string, string)>();
         public (double latitude, double longitude)? Location { get; set; }
-        // Whether the person has enrolled a fingerprint on the device (none unless they say so).
-        public bool FingerprintEnrolled { get; set; }
+        // Whether the person has enrolled a fingerprint on the device (none unless they say so); the device keeps it in its data.
+        public bool FingerprintEnrolled
+        {
+            get => File.Exists(FingerprintFile);
+            set
+            {
+                if (value)
+                {
+                    File.WriteAllText(FingerprintFile, "");
+                }
+                else
+                {
+                    File.Delete(FingerprintFile);
+                }
+            }
+        }
+        string FingerprintFile => Path.Combine(DataDirectory, "fingerprint");
         public bool AtHome { get; private set; }
 
         public Activity Top => stack.LastOrDefault();
@@ -99,7 +117,9 @@ namespace AndroidDevice
 
         public void Run(Action action) => Run(() => { action(); return 0; });
 
-        // Waits until the UI thread has nothing due within a second and no async work of the app is running (network calls included).
+        // Waits until the UI thread has nothing due, nor anything the app put off for less than a second (a filter, a button shown
+        // after a page turns), and no async work of the app is running (network calls included). What the app shows for a second
+        // or longer is on the screen then.
         public bool Settle(int timeoutMillis = 30000)
         {
             var deadline = global::System.Environment.TickCount64 + timeoutMillis;

@@ -134,7 +134,7 @@ namespace SPOT.Mobile.Client.Android.Tests
             _fixture.OpenAsJane<KioskActivity>();
 
             Assert.True(ShowsImage("kiosk_barcode"));
-            Assert.StartsWith("2 Orders, 3 Pieces", _fixture.Text("kiosk_available_counts"));
+            Assert.Equal("2 Orders, 3 Pieces, $18.00 Due", _fixture.Text("kiosk_available_counts"));
         }
 
         [Fact]
