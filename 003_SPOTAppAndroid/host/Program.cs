@@ -5,7 +5,7 @@ using SPOT.App.Core;
 
 namespace SPOT.App.Android.Host
 {
-    static class Program
+    public static class Program
     {
         // Xamarin.Essentials' secure storage needs a device: keep the app's durable keys in the stand-in's preferences.
         class PreferencesStorage : ISecureStorage
@@ -23,11 +23,7 @@ namespace SPOT.App.Android.Host
 
         static async Task<int> Main()
         {
-            SPOTApp.SecureStorage = new PreferencesStorage();
-            var activity = new MainActivity();
-            activity.PerformCreate(null);
-            activity.PerformStart();
-            activity.PerformResume();
+            var activity = Start();
             for (int i = 0; i < 1200 && Xamarin.Forms.Application.Current?.MainPage == null; i++)
             {
                 await Task.Delay(50);
@@ -39,6 +35,18 @@ namespace SPOT.App.Android.Host
             activity.PerformStop();
             activity.PerformDestroy();
             return page == null ? 1 : 0;
+        }
+
+        // The device's part before the app runs, then MainActivity created, started and resumed.
+        public static MainActivity Start()
+        {
+            SPOTApp.SecureStorage = new PreferencesStorage();
+            DeviceServices.Current = new FormsPlatform.Host.ConsoleDeviceServices();
+            var activity = new MainActivity();
+            activity.PerformCreate(null);
+            activity.PerformStart();
+            activity.PerformResume();
+            return activity;
         }
     }
 }

@@ -1,4 +1,5 @@
-// Stand-in for Scandit's Android barcode picker: it keeps its licence key, scan settings and scanning state; the stand-in device has no camera, so no code is ever recognised.
+// Stand-in for Scandit's Android barcode picker: it keeps its licence key, scan settings and scanning state. The stand-in device has
+// no camera: whoever plays the device hands the picker the barcode it sees (OnBarcodeSeen).
 using System.Collections.Generic;
 using Android.Content;
 
@@ -71,6 +72,11 @@ namespace ScanditBarcodePicker.Android
         IList<Recognition.Barcode> NewlyRecognizedCodes { get; }
     }
 
+    sealed class ScanSession : IScanSession
+    {
+        public IList<Recognition.Barcode> NewlyRecognizedCodes { get; } = new List<Recognition.Barcode>();
+    }
+
     public interface IOnScanListener
     {
         void DidScan(IScanSession session);
@@ -107,6 +113,17 @@ namespace ScanditBarcodePicker.Android
         public void PauseScanning() => IsPaused = IsScanning;
 
         public void ResumeScanning() => IsPaused = false;
+
+        // The camera sees a barcode: while the picker scans, a code of an enabled symbology is recognised and goes to the listener.
+        public bool OnBarcodeSeen(Recognition.Barcode barcode)
+        {
+            if (!IsScanning || IsPaused || listener == null || !settings.GetSymbologySettings(barcode.Symbology).Enabled)
+            {
+                return false;
+            }
+            listener.DidScan(new ScanSession { NewlyRecognizedCodes = { barcode } });
+            return true;
+        }
     }
 }
 

@@ -49,19 +49,14 @@ namespace SPOT.App.Android.Tests
             Assert.Equal(await SPOTApp.SecureStorage.GetAsync(SPOTApp.DeviceIdKey), SPOTApp.LicenseBackupHandler.RetrieveDeviceId());
         }
 
-        class Seen : IScanSession
-        {
-            public IList<Barcode> NewlyRecognizedCodes { get; } = new List<Barcode>();
-        }
-
         [Fact]
         public async Task Scandit_ScansAnInvoiceThenALocationOnTheRackPage_AndCommits()
         {
+            // Started as the Android host starts it, off a device where Xamarin.Essentials does nothing.
             using var host = await AppHost.StartAsync(() =>
             {
-                var activity = new MainActivity();
-                activity.PerformCreate(null);
-                activity.PerformStart();
+                DeviceServices.Current = new EssentialsDeviceServices();
+                Host.Program.Start();
                 return (App)Xamarin.Forms.Application.Current;
             });
             SPOTApp.BarcodeScanningProvider = BarcodeScanningProvider.Scandit;
@@ -73,7 +68,7 @@ namespace SPOT.App.Android.Tests
             {
                 AppHost.Click(host.Top, "ScanButton");
                 await AppHost.Until(() => picker.IsScanning);
-                ((ScanditHandler)SPOTApp.ScanditHandler).DidScan(new Seen { NewlyRecognizedCodes = { new Barcode { Data = code } } });
+                Assert.True(picker.OnBarcodeSeen(new Barcode { Data = code, Symbology = Barcode.SymbologyCode128 }));
             }
 
             await Scan(".MAIN100202");

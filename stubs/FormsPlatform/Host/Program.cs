@@ -43,19 +43,5 @@ namespace FormsPlatform.Host
                 return Task.CompletedTask;
             }
         }
-
-        /// <summary>The device's screen, vibrator and browser, reported on the console.</summary>
-        class ConsoleDeviceServices : IDeviceServices
-        {
-            public bool KeepScreenOn { get; set; }
-
-            public void Vibrate() => Console.WriteLine("(vibrates)");
-
-            public Task OpenAsync(string uri)
-            {
-                Console.WriteLine($"Open {uri}");
-                return Task.CompletedTask;
-            }
-        }
     }
 }
