@@ -54,7 +54,7 @@ namespace SPOT.App.Views.Scan
             DeviceServices.Current.KeepScreenOn = true;
 
             var timer = new System.Timers.Timer(100) { AutoReset = false };
-            timer.Elapsed += async (s, e) => { await StartScanning(); };
+            timer.Elapsed += (s, e) => { Device.BeginInvokeOnMainThread(async () => await StartScanning()); };
             timer.Start();
         }
 
