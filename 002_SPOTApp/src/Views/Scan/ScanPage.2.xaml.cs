@@ -94,7 +94,7 @@ namespace SPOT.App.Views.Scan
                         var list = response.ResultObject.Items; // for debugger
                         var alreadyAtScannedStep = list.FindLast(dx => dx.ProductionStatusName == ScanProcessStep.Name);
                         // Internal status 129 indicates a valid step performed.
-                        if (list.Count(y => y.InternalStatusID == 129 ) > 1)   // There are multiple entries for valid steps performed.
+                        if (alreadyAtScannedStep != null && list.Count(y => y.InternalStatusID == 129 ) > 1)   // There are multiple entries for valid steps performed.
                         {
                             if (scannedInvoice.ProcessingStep == "Rack")
                             {
