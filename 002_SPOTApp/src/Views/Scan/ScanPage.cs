@@ -95,6 +95,7 @@ namespace SPOT.App.Views.Scan
                     {
                         new PopupAction("Close", RestorePreviousStore)
                     }, false);
+                    return;
                 }
 
                 ScanPage scanPage = new ScanPage(masterPage, ps, ScanMode.ProcessStep, ps.LocationType, null);
