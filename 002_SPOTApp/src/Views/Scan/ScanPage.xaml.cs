@@ -522,6 +522,7 @@ namespace SPOT.App.Views.Scan
                             SPOTApp.PlaySound(Sounds.Error);
                             UpdateInvoiceKey(string.Empty);
                             await ShowErrorMessageAsync(result.Message);
+                            return true;
                         }
                     }
                     break;
@@ -542,10 +543,11 @@ namespace SPOT.App.Views.Scan
 
                         if (!result.Failed && result.ResultObject != null)
                         {
-                            if (!result.ResultObject.Any(inLoc => SPOTApp.CurrentStoreSettings.RackLocations.Any(loc => loc.Name != inLoc.RackLocation)))
+                            if (result.ResultObject.Any(inLoc => SPOTApp.CurrentStoreSettings.RackLocations.Any(loc => loc.Name == inLoc.RackLocation)))
                             {
                                 SPOTApp.PlaySound(Sounds.Error);
                                 await ShowErrorMessageAsync("Invoice belongs to current store");
+                                return true;
                             }
                         }
                         else
@@ -558,6 +560,7 @@ namespace SPOT.App.Views.Scan
                             SPOTApp.PlaySound(Sounds.Error);
                             UpdateInvoiceKey(string.Empty);
                             await ShowErrorMessageAsync(result.Message);
+                            return true;
                         }
                     }
                     break;
