@@ -65,6 +65,8 @@ namespace SPOT.App.Android.Tests
                 control.DispatchTouchEvent(MotionEvent.Obtain(0, 0, action, 0, 0, MetaKeyStates.None));
             }
             Assert.Equal(new[] { "pressed", "released", "pressed", "released" }, events);
+            // the touch goes on to the button itself, which clicks
+            Assert.False(control.DispatchTouchEvent(MotionEvent.Obtain(0, 0, MotionEventActions.Up, 0, 0, MetaKeyStates.None)));
         }
     }
 }

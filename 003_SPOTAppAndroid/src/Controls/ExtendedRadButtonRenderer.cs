@@ -21,6 +21,7 @@ namespace SPOT.App.Android.Controls
             base.OnElementChanged(e);
             ExtendedRadButton extended = e.NewElement as ExtendedRadButton;
             Control.Touch += delegate (object sender, global::Android.Views.View.TouchEventArgs args) {
+                args.Handled = false;
                 if (args.Event.Action == MotionEventActions.Down)
                 {
                     extended.OnCustomPressed();
