@@ -76,11 +76,14 @@ namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
 
                 await UpdateWidget(false);
 
-                await WidgetMetadataUpdate(async (widgetMetadata) =>
+                GetWidgetMetadataReturnObject metadata = null;
+                await WidgetMetadataUpdate((widgetMetadata) =>
                 {
-                    var hasOrders = widgetMetadata?.StoreIDs?.Any() ?? false;
-                    await UpdateWidget(hasOrders);
+                    metadata = widgetMetadata;
                 });
+
+                var hasOrders = metadata?.StoreIDs?.Any() ?? false;
+                await UpdateWidget(hasOrders);
 
                 success(true);
             }
