@@ -300,6 +300,7 @@ namespace SPOT.Mobile.Client.Android.UI
                     async () =>
                     {
                         await LoadSettings(cachePolicy, showError);
+                        task.TrySetResult(true);
                     });
             }
             else
