@@ -281,8 +281,13 @@ namespace SPOT.Mobile.Client.Android.UI.Coupon
             {
                 LogoutHandler.PerformLogout(Activity, loginException);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                Activity?.RunOnUiThread(() =>
+                {
+                    SetProgress(false);
+                    DialogHelper.ShowAlertDialog(ex.Message, Context).Show();
+                });
             }
         }
 
@@ -320,8 +325,13 @@ namespace SPOT.Mobile.Client.Android.UI.Coupon
             {
                 LogoutHandler.PerformLogout(Activity, loginException);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                Activity?.RunOnUiThread(() =>
+                {
+                    SetProgress(false);
+                    DialogHelper.ShowAlertDialog(ex.Message, Context).Show();
+                });
             }
         }
 
