@@ -106,17 +106,23 @@ namespace SPOT.Mobile.Client.Android.UI.FreeCleaning
                 .Where(x => !String.IsNullOrEmpty(x.DisplayName))
                 .OrderBy(x => x.DisplayName).ToArray();
 
-            ListAdapter = new ArrayAdapter<string>(this,
+            var adapter = new ArrayAdapter<string>(this,
                 Resource.Layout.AddressBookItemLayout, sortedContacts.Select(x => x.DisplayName ?? "").ToArray());
+            ListAdapter = adapter;
 
             ListView.TextFilterEnabled = true;
             ListView.ItemClick += (sender, args) =>
             {
                 var intent = new Intent(this, typeof(FreeCleaningReferralActivity));
                 intent.PutExtra("client", serializedCustomer);
-                intent.PutExtra("contactFirstName", sortedContacts[args.Position].FirstName);
-                intent.PutExtra("contactLastName", sortedContacts[args.Position].LastName);
-                intent.PutExtra("contactEmailAddress", sortedContacts[args.Position].EmailAddress);
+                var name = adapter.GetItem(args.Position);
+                int occurrence = 0;
+                for (int i = 0; i < args.Position; i++)
+                    if (adapter.GetItem(i) == name) occurrence++;
+                var contact = sortedContacts.Where(x => (x.DisplayName ?? "") == name).ElementAt(occurrence);
+                intent.PutExtra("contactFirstName", contact.FirstName);
+                intent.PutExtra("contactLastName", contact.LastName);
+                intent.PutExtra("contactEmailAddress", contact.EmailAddress);
                 this.StartActivity(intent);
             };
         }
