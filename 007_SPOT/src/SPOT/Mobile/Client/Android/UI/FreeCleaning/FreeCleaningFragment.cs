@@ -127,6 +127,9 @@ namespace SPOT.Mobile.Client.Android.UI.FreeCleaning
 
         private void BtnInviteOnClick(object sender, EventArgs eventArgs)
         {
+            if (Model == null)
+                return;
+
             var intent = new Intent(Context, typeof(FreeCleaningReferralActivity));
             intent.PutExtra("client", JsonConvert.SerializeObject(Model));
             StartActivity(intent);
