@@ -188,7 +188,8 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
             {
                 var store = stores.FirstOrDefault(s => s.StoreID == storeId);
 
-                DefaultStoreLocation = new LatLng((double)store.PhysicalAddress.GeoLatitude, (double)store.PhysicalAddress.GeoLongitude);
+                if (store != null)
+                    DefaultStoreLocation = new LatLng((double)store.PhysicalAddress.GeoLatitude, (double)store.PhysicalAddress.GeoLongitude);
 
                 mapFrame.Visibility = ViewStates.Visible;
 
@@ -227,8 +228,8 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
                     if (_googleMap != null)
                     {
                         _googleMap.MyLocationEnabled = true;
-                        await ReloadData();
                     }
+                    await ReloadData();
                 }
                 else
                 {
@@ -510,8 +511,10 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
                 }
             };
 
-            _googleMap.MoveCamera(CameraUpdateFactory.NewLatLngZoom(DefaultStoreLocation, 15));
+            if (DefaultStoreLocation != null)
+                _googleMap.MoveCamera(CameraUpdateFactory.NewLatLngZoom(DefaultStoreLocation, 15));
             MapUserLocation();
+            UpdateMapHeight();
         }
 
         public void OnMyLocationChange(global::Android.Locations.Location location)
@@ -520,21 +523,23 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
         private async System.Threading.Tasks.Task ReloadData()
         {
-            await UpdateUserLocation(async location =>
+            GeoLocation location = null;
+            await UpdateUserLocation(current => location = current);
+
+            _userLocation = location;
+
+            if (GeoLocation.IsNullOrEmpty(location))
             {
-                _userLocation = location;
-
-                if (GeoLocation.IsNullOrEmpty(location))
+                ShowAlertPermissionDenied();
+            }
+            else
+            {
+                await RequestWrapper.ExecuteRequest(Activity, async (helper) =>
                 {
-                    ShowAlertPermissionDenied();
-                }
-                else
-                {
-
                     MapUserLocation();
                     await LoadNearbyLockers();
-                }
-            });
+                }, null);
+            }
         }
 
         private async System.Threading.Tasks.Task LoadRecentLockers()
@@ -603,6 +608,8 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
         private void MapLockerBanks(List<LockerDropItem> banks, bool showMarkers)
         {
+            if (_googleMap == null) return;
+
             var _lockerPinSelectedImage = Settings.Views.LockerDropOff.LockerBankPinIcon.BitmapWithTint(Settings.Views.General.PrimaryColor.Color());
             var _lockerPinUnselectedImage = Settings.Views.LockerDropOff.LockerBankPinIcon.BitmapWithTint(Settings.Views.General.SecondaryColor.Color());
 
@@ -645,8 +652,12 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
             {
                 var _userPinImage = Settings.Views.General.MapPin.BitmapWithTint(Settings.Views.General.PrimaryColor.Color());
                 userMarker = _googleMap.AddMarker(new MarkerOptions().SetPosition(new LatLng(_userLocation.Latitude, _userLocation.Longitude)).SetIcon(BitmapDescriptorFactory.FromBitmap(_userPinImage)));
-                _googleMap.AnimateCamera(CameraUpdateFactory.NewLatLngZoom(userMarker.Position, 15));
             }
+            else
+            {
+                userMarker.Position = new LatLng(_userLocation.Latitude, _userLocation.Longitude);
+            }
+            _googleMap.AnimateCamera(CameraUpdateFactory.NewLatLngZoom(userMarker.Position, 15));
         }
 
         private async System.Threading.Tasks.Task GetLockerBanks(GetLockerBanksParams args, Action<List<LockerBankEntry>> handler)
