@@ -103,10 +103,11 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Adapter
         {
             var v = LayoutInflater.From(parent.Context).Inflate(Resource.Layout.adapter_locker_store, parent, false);
             var vh = new LockerStoreViewHolder(v);
-            vh.Container.Click += (s, a) => { _onClickAction(_items[vh.AdapterPosition]); };
-            vh.DirectionBtn.Click += (s, a) => { _onDirectionAction(_items[vh.AdapterPosition]); };
+            vh.Container.Click += (s, a) => { if (vh.AdapterPosition != RecyclerView.NoPosition) _onClickAction(_items[vh.AdapterPosition]); };
+            vh.DirectionBtn.Click += (s, a) => { if (vh.AdapterPosition != RecyclerView.NoPosition) _onDirectionAction(_items[vh.AdapterPosition]); };
             vh.ExpandedImg.Click += (s, a) =>
             {
+                if (vh.AdapterPosition == RecyclerView.NoPosition) return;
                 if (_items[vh.AdapterPosition].Expanded)
                 {
                     _items[vh.AdapterPosition].Expanded = false;
