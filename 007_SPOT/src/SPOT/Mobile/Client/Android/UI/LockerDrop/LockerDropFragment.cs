@@ -346,6 +346,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
             }
 
             var marker = item.Marker;
+            if (marker == null) return;
             marker.ShowInfoWindow();
             _googleMap.AnimateCamera(CameraUpdateFactory.NewLatLngZoom(marker.Position, 15));
         }
@@ -489,7 +490,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
             _googleMap.MarkerClick += (s, a) =>
             {
                 var banks = pageType == NearbyPage ? _nearBanks : _favoriteBanks;
-                var marker = banks.Where(b => b.Marker.Id == a.Marker.Id).FirstOrDefault();
+                var marker = banks.Where(b => b.Marker?.Id == a.Marker.Id).FirstOrDefault();
                 if (marker == null) return;
 
                 banks.Remove(marker);
@@ -615,6 +616,8 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
             banks.ForEach(l =>
             {
+                if (l.Location == null) return;
+
                 if (l.Marker == null)
                 {
                     l.Marker = _googleMap.AddMarker(new MarkerOptions().SetTitle(l.Name).SetPosition(new LatLng(l.Location.Latitude, l.Location.Longitude)).SetIcon(BitmapDescriptorFactory.FromBitmap(l.Selected ? _lockerPinSelectedImage : _lockerPinUnselectedImage)));

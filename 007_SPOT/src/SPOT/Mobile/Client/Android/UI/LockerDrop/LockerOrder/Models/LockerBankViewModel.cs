@@ -23,7 +23,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerOrder.Models
             {
                 Id = lockerBank.ID,
                 Title = lockerBank.LocalNodeKey,
-                Coordinate = new global::Android.Gms.Maps.Model.LatLng(lockerBank.Location.Latitude, lockerBank.Location.Longitude)
+                Coordinate = lockerBank.Location == null ? null : new global::Android.Gms.Maps.Model.LatLng(lockerBank.Location.Latitude, lockerBank.Location.Longitude)
             };
         }
     }
