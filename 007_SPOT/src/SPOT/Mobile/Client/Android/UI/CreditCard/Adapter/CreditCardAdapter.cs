@@ -95,7 +95,12 @@ namespace SPOT.Mobile.Client.Android.UI.CreditCard.Adapter
                     if (_canEdit)
                     {
                         rowView.SetOnLongClickListener(holder);
-                        holder.ButtonRemove.Click += (sender, args) => OnRemove(_items[holder.AdapterPosition]);
+                        holder.ButtonRemove.Click += (sender, args) =>
+                        {
+                            var position = holder.AdapterPosition;
+                            if (position != RecyclerView.NoPosition)
+                                OnRemove(_items[position]);
+                        };
                     }
 
                     return holder;

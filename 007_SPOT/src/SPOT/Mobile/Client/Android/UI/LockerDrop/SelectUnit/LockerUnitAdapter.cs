@@ -37,7 +37,12 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.SelectUnit
         {
             var itemView = LayoutInflater.From(parent.Context).Inflate(Resource.Layout.locker_select_unit_row_layout, parent, false);
             var holder = new LockerUnitViewModelViewHolder(itemView);
-            holder.ItemView.Click += (s, e) => ItemView_Click(_items[holder.AdapterPosition]);
+            holder.ItemView.Click += (s, e) =>
+            {
+                var position = holder.AdapterPosition;
+                if (position != RecyclerView.NoPosition)
+                    ItemView_Click(_items[position]);
+            };
             return holder;
         }
 

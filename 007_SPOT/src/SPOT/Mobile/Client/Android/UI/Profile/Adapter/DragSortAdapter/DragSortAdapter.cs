@@ -45,6 +45,7 @@ namespace SPOT.Mobile.Client.Android.UI.Profile.Adapter.DragSortAdapter
 
         internal void StartDrag(DragViewHolder holder)
         {
+            if (holder.AdapterPosition == RecyclerView.NoPosition) return;
             _draggingId = GetItemId(holder.AdapterPosition);
             holder.ItemView.StartDrag(null, new View.DragShadowBuilder(holder.ItemView), null, 0);
             NotifyDataSetChanged();
