@@ -340,9 +340,9 @@ namespace SPOT.Mobile.Client.Android.UI.Login
                 }
                 catch (Core.Services.SPOTAPI.SPOTAPIException)
                 {
-                    Model.UserInfo.LastName = p0.GetString("last_name");
-                    Model.UserInfo.FirstName = p0.GetString("first_name");
-                    Model.UserInfo.Email = p0.GetString("email");
+                    Model.UserInfo.LastName = p0?.OptString("last_name");
+                    Model.UserInfo.FirstName = p0?.OptString("first_name");
+                    Model.UserInfo.Email = p0?.OptString("email");
 
                     Model.AuthProviderName = "facebook";
                     Model.AuthToken = FacebookToken.Token;

@@ -297,9 +297,9 @@ namespace SPOT.Mobile.Client.Android.UI.Login
                 }
                 catch (SPOTAPIException)
                 {
-                    Model.UserInfo.LastName = p0.GetString("last_name");
-                    Model.UserInfo.FirstName = p0.GetString("first_name");
-                    Model.UserInfo.Email = p0.OptString("email");
+                    Model.UserInfo.LastName = p0?.OptString("last_name");
+                    Model.UserInfo.FirstName = p0?.OptString("first_name");
+                    Model.UserInfo.Email = p0?.OptString("email");
                     Model.AuthProviderName = "facebook";
                     Model.AuthToken = FacebookToken.Token;
                     Model.AuthUserId = FacebookToken.UserId;
