@@ -187,6 +187,11 @@ namespace SPOT.Mobile.Client.Android.UI.Menu
 
                     break;
             }
+
+            if (intent != null)
+            {
+                StartActivity(intent);
+            }
         }
 
         public override async void OnResume()
