@@ -15,14 +15,18 @@ namespace SPOT.Mobile.Client.Android.UI.Route
     {
         protected override async void OnCreate(Bundle savedInstanceState)
         {
+            base.OnCreate(Settings == null ? null : savedInstanceState);
+
             if (Settings == null)
             {
-                if (!await AndroidApp.GetApp()) Finish();
+                if (!await AndroidApp.GetApp())
+                {
+                    Finish();
+                    return;
+                }
             }
 
             Title = Settings.Views.RoutePickup.ViewTitle.Value;
-
-            base.OnCreate(savedInstanceState);
             LeftIcon = LeftIconType.Back;
             SetContentView(Resource.Layout.view_activity_route_pickup);
             SetActionBar();
