@@ -194,7 +194,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                         }
                     });
                    
-                    if (!isExcaptionWasHandled)
+                    if (!isExcaptionWasHandled && resolveAddress == null)
                     {
                         AddressManuallyTypeDialog dialog = AddressManuallyTypeDialog.NewInstance(_address.Text, _manualAddressTypeRequestCode);
                         dialog.SetTargetFragment(this, _manualAddressTypeRequestCode);
