@@ -80,7 +80,9 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
             view.FindViewById(Resource.Id.rl_locker).Visibility = ViewStates.Gone;
             if (FragmentWithContextProperty.Settings.Views.Signup.LockerServiceEnabled.Value)
             {
-                var value = GetCustomerConnectSettings().Result?.Signup?.AllowLockerDelivery;
+                GetCustomerConnectSettings().ContinueWith(t =>
+                {
+                var value = t.Result?.Signup?.AllowLockerDelivery;
                 if (string.IsNullOrEmpty(value) || value == "1")
                 {
                     view.FindViewById(Resource.Id.rl_locker).Visibility = ViewStates.Visible;
@@ -96,6 +98,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                         FragmentWithContextProperty.Settings.Views.General.LabelAppearance.TextColor);
 
                 }
+                }, TaskScheduler.FromCurrentSynchronizationContext());
             }
           
 
