@@ -63,8 +63,8 @@ namespace SPOT.Mobile.Client.Android.UI.FreeCleaning
 
             _etRefEmail = view.FindViewById<EditWithIcon>(Resource.Id.friend_email);
             ResourceHelpers.SetFrameworkEditWithIconAttributes(_etRefEmail, Settings.Views.General.InputFields.EmailInputFieldIcon, Settings.Views.General.InputFields.EmailInputFieldHint, Settings.Views.General.InputFieldAppearance.InputFieldFont, Settings.Views.General.InputFieldAppearance.InputFieldHintTextColor, Settings.Views.General.InputFieldAppearance.TextColor);
-            _etRefFirstName.EditText.InputType = InputTypes.TextFlagCapCharacters;
-            _etRefLastName.EditText.InputType = InputTypes.TextFlagCapCharacters;
+            _etRefFirstName.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapCharacters;
+            _etRefLastName.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapCharacters;
 
             _btnLoadFromContacts = view.FindViewById<TextViewBase>(Resource.Id.btn_select_contacts);
             ResourceHelpers.SetFrameworkButtonAttributes(_btnLoadFromContacts, Settings.Views.Referral.LoadFromContactsButtonCaption, Settings.Views.General.ButtonAppearance.ButtonFontBold, Settings.Views.General.ButtonAppearance.SecondaryButtonForeColor, Settings.Views.General.ButtonAppearance.SecondaryButtonBackgroundGradientColor1, Settings.Views.General.ButtonAppearance.SecondaryButtonBackgroundGradientColor2, Settings.Views.General.ButtonAppearance.CornerRadiusFactor);

@@ -233,7 +233,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
 				this.EnableOrDisableBillingFields();
 			}
 
-			_etSpecialInstructions.EditText.InputType = InputTypes.TextFlagCapSentences;
+			_etSpecialInstructions.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapSentences;
 
 			return layout;
 		}

@@ -164,10 +164,10 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                 UpdatePromoCodeField();
             });
 
-            _etFirstName.EditText.InputType = InputTypes.TextFlagCapWords;
-            _etLastName.EditText.InputType = InputTypes.TextFlagCapWords;
-            _etReferralCode.EditText.InputType = InputTypes.TextFlagCapCharacters;
-            _etPromoCode.EditText.InputType = InputTypes.TextFlagCapCharacters;
+            _etFirstName.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapWords;
+            _etLastName.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapWords;
+            _etReferralCode.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapCharacters;
+            _etPromoCode.EditText.InputType = InputTypes.ClassText | InputTypes.TextFlagCapCharacters;
 
             _tvDate = view.FindViewById<TextViewBase>(Resource.Id.tv_date);
             ResourceHelpers.SetFrameworkLabelAttributes(_tvDate, "",
