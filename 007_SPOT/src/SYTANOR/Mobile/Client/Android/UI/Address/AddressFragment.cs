@@ -110,7 +110,7 @@ namespace SPOT.Mobile.Client.Android.UI.Address
                     return;
                 }
 
-                if (!string.Equals(Model.Address.ToString(), _address.Text.ToString()))
+                if (Model.Address == null || !string.Equals(Model.Address.ToString(), _address.Text.ToString()))
                 {
                     var adapter = _address.Adapter;
                     bool isExcaptionWasHandled = false;
@@ -129,7 +129,7 @@ namespace SPOT.Mobile.Client.Android.UI.Address
                         }
                     }
                     );
-                    if (!isExcaptionWasHandled)
+                    if (!isExcaptionWasHandled && resolveAddress == null)
                     {
                         var manualAddressTypeDialog = AddressManuallyTypeDialog.NewInstance(_address.Text, _manualAddressTypeRequestCode);
                         manualAddressTypeDialog.SetTargetFragment(this, _manualAddressTypeRequestCode);
@@ -155,7 +155,7 @@ namespace SPOT.Mobile.Client.Android.UI.Address
 
                 _addressLoading.Visibility = adaptsCount > 0 ? ViewStates.Visible : ViewStates.Gone;
 
-                if (!string.Equals(Model.Address.ToString(), args.Text.ToString()))
+                if (Model.Address != null && !string.Equals(Model.Address.ToString(), args.Text.ToString()))
                 {
                     Model.Address.ResetAddress();
                 }
