@@ -130,8 +130,8 @@ namespace SPOT.Mobile.Client.Android.UI.Help
                     string.IsNullOrEmpty(this.Model.Stores?[0].MapAddress?.City) ||
                     string.IsNullOrEmpty(this.Model.Stores?[0].MapAddress?.Zip)) ||
                     (
-                        this.Model.Stores?[0].MapAddress?.GeoLatitude != 0 &&
-                        this.Model.Stores?[0].MapAddress?.GeoLongitude != 0
+                        (this.Model.Stores?[0].MapAddress?.GeoLatitude ?? 0) != 0 &&
+                        (this.Model.Stores?[0].MapAddress?.GeoLongitude ?? 0) != 0
                      )
                 )
                 {
