@@ -173,7 +173,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
         public static LockerUnit GetResult(int requestCode, [GeneratedEnum] Result resultCode, Intent data)
         {
-            if (resultCode == Result.Ok && data != null)
+            if (resultCode == Result.Ok && data != null && !string.IsNullOrEmpty(data.GetStringExtra(LockerExt)))
             {
                 return JsonConvert.DeserializeObject<LockerUnit>(
                     data.GetStringExtra(LockerExt));
@@ -262,7 +262,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
             builder.AppendLine(string.Empty);
 
-            nodeKey = model.GetLockerUnitWithId(model.LockerUnitId).LocalNodeKey;
+            nodeKey = model.GetLockerUnitWithId(model.LockerUnitId)?.LocalNodeKey;
             var startIndex = 0;
             var finishIndex = 0;
             if (!string.IsNullOrEmpty(nodeKey))
@@ -353,7 +353,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
             builder.AppendLine(string.Empty);
 
-            builder.AppendLine(Settings.Views.General.InputFields.LockerIDHint.Value + ":\n" + model.GetLockerUnitWithId(model.LockerUnitId).LocalNodeKey.ToString());
+            builder.AppendLine(Settings.Views.General.InputFields.LockerIDHint.Value + ":\n" + model.GetLockerUnitWithId(model.LockerUnitId)?.LocalNodeKey?.ToString());
 
             var dialogArgument = new DialogHelper.DialogHelperArgument()
             {

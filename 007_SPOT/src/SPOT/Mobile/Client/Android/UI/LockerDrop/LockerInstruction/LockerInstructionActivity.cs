@@ -66,7 +66,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerInstruction
         /// <param name="data">Data.</param>
         public static LockerUnit GetResult(int requestCode, [GeneratedEnum] Result resultCode, Intent data)
         {
-            if (resultCode == Result.Ok && data != null)
+            if (resultCode == Result.Ok && data != null && !string.IsNullOrEmpty(data.GetStringExtra(LockerExt)))
             {
                 return JsonConvert.DeserializeObject<LockerUnit>(data.GetStringExtra(LockerExt));
             }

@@ -196,7 +196,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerInstruction
             var lockerBankAddress = lockerBank?.Address?.ToString() ?? Settings.Views.General.AlertsErrors.AddressUndefinedError.Value;
             locationAddress.Text = lockerBankAddress;
 
-            var lockerUnit = _lockerDropOff.GetLockerUnitWithId(_lockerDropOff.LockerUnitId).LocalNodeKey;
+            var lockerUnit = _lockerDropOff.GetLockerUnitWithId(_lockerDropOff.LockerUnitId)?.LocalNodeKey;
 
             int start = 0;
             int end = 0;
@@ -278,7 +278,7 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop.LockerInstruction
             }
 
             builder.AppendLine(string.Empty);
-            builder.AppendLine($"{Settings.Views.General.InputFields.LockerIDHint.Value}:\n{_lockerDropOff.GetLockerUnitWithId(_lockerDropOff.LockerUnitId).LocalNodeKey}");
+            builder.AppendLine($"{Settings.Views.General.InputFields.LockerIDHint.Value}:\n{_lockerDropOff.GetLockerUnitWithId(_lockerDropOff.LockerUnitId)?.LocalNodeKey}");
             DialogHelper.CreateDialog(new DialogHelper.DialogHelperArgument
             {
                 Title = Settings.Views.LockerDropOff.LockerConfirmPromptMessage.Value,
