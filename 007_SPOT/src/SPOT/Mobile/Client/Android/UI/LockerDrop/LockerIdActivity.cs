@@ -29,6 +29,8 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
 
         protected override async void OnCreate(Bundle savedInstanceState)
         {
+            base.OnCreate(Settings == null ? null : savedInstanceState);
+
             if (Settings == null)
             {
                 if (!await AndroidApp.GetApp())
@@ -41,7 +43,6 @@ namespace SPOT.Mobile.Client.Android.UI.LockerDrop
             Title = Settings.Views.LockerDropOff.LockerIdViewTitle.Value;
             IsReturnBack = true;
 
-            base.OnCreate(savedInstanceState);
             SetContentView(Resource.Layout.LockerIdActivity);
 
             LeftIcon = LeftIconType.Back;

@@ -26,13 +26,18 @@ namespace SPOT.Mobile.Client.Android.UI.Login
 
      protected override async void OnCreate(Bundle savedInstanceState)
     {
+      base.OnCreate(Settings == null ? null : savedInstanceState);
+
       if (Settings == null)
       {
-        if (!await AndroidApp.GetApp()) Finish();
+        if (!await AndroidApp.GetApp())
+        {
+          Finish();
+          return;
+        }
       }
 
       Title = Settings.Views.Signup.PasswordSetupTitle.Value;
-      base.OnCreate(savedInstanceState);
       SetContentView(Resource.Layout.activity_login_new_password);
       SetActionBar();
 

@@ -13,16 +13,18 @@ namespace SPOT.Mobile.Client.Android.UI.OnMyWay
     {
         protected override async void OnCreate(Bundle savedInstanceState)
         {
+            base.OnCreate(Settings == null ? null : savedInstanceState);
+
             if (Settings == null)
             {
                 if (!await AndroidApp.GetApp())
                 {
                     Finish();
+                    return;
                 }
             }
 
             this.Title = Settings.Views.OnMyWay.ViewTitle.Value;
-            base.OnCreate(savedInstanceState);
 
             LeftIcon = LeftIconType.Back;
 
