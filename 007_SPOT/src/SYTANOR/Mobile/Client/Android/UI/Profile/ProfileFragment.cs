@@ -226,12 +226,12 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
             _etPhoneNumber.SelectItem += (item =>
             {
                 PhoneType curPhoneTypeIndex = _phoneTypes.FirstOrDefault(r => r.Name == _sPhoneType.Text);
-                PhoneModel phone = Model.Data.Phones.FirstOrDefault(p=>p.PhoneType == curPhoneTypeIndex.Name);
+                PhoneModel phone = Model.Data.Phones.FirstOrDefault(p=>p.PhoneType == curPhoneTypeIndex.Key.ToString());
                 if(phone == null)
                 {
                     phone = new PhoneModel
                     {
-                        PhoneType = curPhoneTypeIndex.Name
+                        PhoneType = curPhoneTypeIndex.Key.ToString()
                     };
                     Model.Data.Phones.Add(phone);
                 }
@@ -303,7 +303,8 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
             }
             _etCity.EditText.TextChanged += (sender, args) =>
             {
-                ChechCanChangeAddress((EditText)sender, args.Text.ToString(), Model.Data.PrimaryAddress.City);
+                ChechCanChangeAddress((EditText)sender, args.Text.ToString(),
+                    FragmentWithContextProperty.Settings.System.Locality.LocalityNameShort.Value != "USA" ? Model.Data.PrimaryAddress.State : Model.Data.PrimaryAddress.City);
             };
             _etState = view.FindViewById<EditWithIcon>(Resource.Id.fragment_profile_edit_state);
             if (FragmentWithContextProperty.Settings.System.Locality.LocalityNameShort.Value == "NZ")
@@ -1709,6 +1710,7 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                                 result = await Save();
                                 if (IsNotReadyWork)
                                 {
+                                    tks.TrySetResult(result ? 1 : -1);
                                     return;
                                 }
                                 tks.SetResult(result ? 1 : -1);
@@ -1721,9 +1723,14 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                                     result = await Save();
                                     if (IsNotReadyWork)
                                     {
+                                        tks.TrySetResult(result ? 1 : -1);
                                         return;
                                     }
                                     tks.SetResult(result ? 1 : -1);
+                                }
+                                else
+                                {
+                                    tks.TrySetResult(-1);
                                 }
                             }
                         }

@@ -184,7 +184,10 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                             result = await Save();
 
                             if (IsNotReadyWork)
+                            {
+                                tks.TrySetResult(result ? 1 : -1);
                                 return;
+                            }
 
                             tks.SetResult(result ? 1 : -1);
                         }
