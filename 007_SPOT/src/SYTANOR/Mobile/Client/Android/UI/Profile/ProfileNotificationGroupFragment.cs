@@ -219,7 +219,7 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
 
         public override View OnCreateView(LayoutInflater inflater, ViewGroup container, Bundle savedInstanceState)
         {
-            var result = inflater.Inflate(Resource.Layout.profile_notification_group_fragment, container);
+            var result = inflater.Inflate(Resource.Layout.profile_notification_group_fragment, container, false);
             listView = result.FindViewById<ListView>(Resource.Id.notificationGroupsListView);
             header = inflater.Inflate(Resource.Layout.pference_list_cell, listView, false);
             var headerTextView = header.FindViewById<TextView>(Resource.Id.name);
@@ -465,7 +465,7 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                 ProfileModel.Notifications = GetNotificationDiff(prevNotifications, curnotifications);
                 await _customerService.SaveProfile(ProfileModel);
 
-                ProfileModel.Notifications = curnotifications;
+                ProfileModel.Notifications = new List<NotificationModel>(curnotifications);
                 SharedHelper.IsCustomerProfileWasChanged(this.Activity, true);
 
                 result = true;
