@@ -70,12 +70,11 @@ namespace SPOT.Mobile.Client.Android.UI.Route.Adapter
 
         public ListRowContainer GetParentGroupItem(int position)
         {
-            int startIndex = 0;
-            for (int i = 0; i < position && i < _ListItems.Count; i++)
+            for (int i = Math.Min(position, _ListItems.Count - 1); i >= 0; i--)
             {
-                if (_ListItems[i].isHeader) startIndex++;
+                if (_ListItems[i].isHeader) return _ListItems[i] as ListRowContainer;
             }
-            return _routeVisits[startIndex - 1];
+            return null;
         }
 
         public override long GetItemId(int position)
