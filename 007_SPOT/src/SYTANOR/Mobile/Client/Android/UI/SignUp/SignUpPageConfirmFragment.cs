@@ -37,6 +37,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
         private TextView _tvSignUpConfirmCCExpiration;
         private TextView _tvAddressLabel;
         private TextViewBase _btnTerms;
+        private EventHandler _termsClickHandler;
         private string AgreeTag { get; set; } = "AgreeTag";
         public TermsRequirementType TermsRequirement { get; set; }
         public override void OnCreate(global::Android.OS.Bundle savedInstanceState)
@@ -102,7 +103,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                                                    FragmentWithContextProperty.Settings.Views.General.LabelAppearance.TextColor);
 
             _btnTerms.Visibility = TermsRequirement == TermsRequirementType.NotProvided ? ViewStates.Gone : ViewStates.Visible;
-            _btnTerms.Click += (sender, args) =>
+            _termsClickHandler = (sender, args) =>
             {
                 ShowAgreeTerms(() =>
                 {
@@ -116,6 +117,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                     }
                 });
             };
+            _btnTerms.Click += _termsClickHandler;
 
             _tvAddressLabel = view.FindViewById<TextViewBase>(Resource.Id.tvSignUpAddressLabel);
             var _tvCreditCard = (TextView)view.FindViewById<TextViewBase>(Resource.Id.tvSignUpCreditCardLabel);
@@ -124,6 +126,16 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
                                                           FragmentWithContextProperty.Settings.Views.General.LabelAppearance.TextColor);
             return view;
         }
+        public override void OnDestroyView()
+        {
+            if (_btnTerms != null && _termsClickHandler != null)
+            {
+                _btnTerms.Click -= _termsClickHandler;
+                _termsClickHandler = null;
+            }
+            base.OnDestroyView();
+        }
+
         private void ShowAgreeTerms(Action access)
         {
             var addTermsDialog = TermsOfUseDialogFragment.NewInstance(TermsOfUseType.SignUp, TermsRequirement, AgreeCode);
