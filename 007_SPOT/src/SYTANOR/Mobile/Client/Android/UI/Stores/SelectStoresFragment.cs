@@ -164,11 +164,11 @@ namespace SPOT.Mobile.Client.Android.UI.Stores
 					if (_googleMap != null)
 					{
 						_googleMap.MyLocationEnabled = true;
-						MapFragment mapFrag = FragmentManager.FindFragmentByTag("map") as MapFragment;
-						if (mapFrag != null)
-						{
-							mapFrag.GetMapAsync(this);
-						}
+					}
+					MapFragment mapFrag = FragmentManager.FindFragmentByTag("map") as MapFragment;
+					if (mapFrag != null)
+					{
+						mapFrag.GetMapAsync(this);
 					}
 				}
 				else
@@ -241,6 +241,7 @@ namespace SPOT.Mobile.Client.Android.UI.Stores
 						if (IsVisible)
 						{
 							InitializeAdapter();
+							MapStores();
 						}
 						storesAdapter.selectedItemPosition = selectedItemPosition;
 					});
