@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel.DataAnnotations;
+using System.Reflection;
 
 namespace SPOT.Mobile.Client.Core.Common.Validation
 {
@@ -32,7 +33,17 @@ namespace SPOT.Mobile.Client.Core.Common.Validation
         /// <returns>value is invalid result.</returns>
         private ValidationResult GetValueIsInvalidResult(ValidationContext validationContext)
         {
-            return new ValidationResult(string.Format(this.ErrorMessage, validationContext.DisplayName), new [] { validationContext.MemberName });
+            var message = this.ErrorMessage;
+            if (!string.IsNullOrEmpty(this.ErrorMessageResourceName) && this.ErrorMessageResourceType != null)
+            {
+                var property = this.ErrorMessageResourceType.GetRuntimeProperty(this.ErrorMessageResourceName);
+                if (property != null)
+                {
+                    message = property.GetValue(null, null) as string ?? message;
+                }
+            }
+
+            return new ValidationResult(string.Format(message, validationContext.DisplayName), new [] { validationContext.MemberName });
         }
 
         /// <summary>
