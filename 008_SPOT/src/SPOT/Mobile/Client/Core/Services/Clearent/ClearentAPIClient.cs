@@ -43,7 +43,7 @@ namespace SPOT.Mobile.Client.Core.Services.Clearent
             {
                 _eventLogger?.NotifyRequest($"{requestMethod} {requestUrl}");
 
-                HttpWebRequest request = _requestFactory.Create(requestUrl) ?? (HttpWebRequest)WebRequest.Create(requestUrl);
+                HttpWebRequest request = _requestFactory?.Create(requestUrl) ?? (HttpWebRequest)WebRequest.Create(requestUrl);
                 request.Method          = requestMethod;
                 request.Accept          = "application/json";
                 request.ContentType     = "application/json";
