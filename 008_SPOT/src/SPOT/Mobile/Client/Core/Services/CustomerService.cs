@@ -104,6 +104,8 @@ namespace SPOT.Mobile.Client.Core.Services
 		public async Task SetPushToken(string pushToken, Guid applicationId)
 		{
 			SessionStorage session = _db.SessionStorage.GetSessionOrNull();
+			if (session == null)
+				return;
 			session.PushToken = pushToken;
 			_db.SessionStorage.Save(session);
 			await SetPushTokenInternal(Guid.Parse(session.CustomerID), applicationId, pushToken, true);
