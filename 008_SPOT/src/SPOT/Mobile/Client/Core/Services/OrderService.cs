@@ -18,7 +18,7 @@ namespace SPOT.Mobile.Client.Core.Services
         private readonly SPOTAPIClient _client;
         private readonly CachedSPOTAPIManager _cachedApi;
 
-        private const string DateTimeFormat = "MM/dd/yyyy";
+        private const string DateTimeFormat = "MM'/'dd'/'yyyy";
         private readonly DateTime _startDate = DateTime.UtcNow.AddMonths(-3);
 
         public OrderService(CachedSPOTAPIManager cachedApi, SPOTAPIClient client, ILog log)

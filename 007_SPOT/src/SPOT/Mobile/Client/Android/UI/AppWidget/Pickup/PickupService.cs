@@ -24,7 +24,7 @@ namespace SPOT.Mobile.Client.Android.UI.AppWidget.Pickup
     [Service(Permission = "android.permission.BIND_JOB_SERVICE")]
     public class PickupService : JobService
     {
-        private const string DateTimeFormat = "MM/dd/yyyy";
+        private const string DateTimeFormat = "MM'/'dd'/'yyyy";
 
         private static VELRENIAApp VELRENIAApp => AndroidApp.VELRENIAApp;
         private static AppSettings Settings => AndroidApp.Settings;
