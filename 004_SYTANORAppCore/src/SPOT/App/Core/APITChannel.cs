@@ -300,8 +300,13 @@ namespace SPOT.App.Core
                     try
                     {
                         var errorResponse = (HttpWebResponse)ex.Response;
+                        Stream errorStream = errorResponse.GetResponseStream();
+                        if (errorResponse.ContentEncoding.ToLower().Contains("gzip"))
+                            errorStream = new GZipStream(errorStream, CompressionMode.Decompress);
+                        else if (errorResponse.ContentEncoding.ToLower().Contains("deflate"))
+                            errorStream = new DeflateStream(errorStream, CompressionMode.Decompress);
 
-                        using (var reader = new StreamReader(errorResponse.GetResponseStream()))
+                        using (var reader = new StreamReader(errorStream))
                         {
                             return reader.ReadToEnd();
                         }

@@ -107,8 +107,17 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
                         try
                         {
                             {
-                                using (StreamReader streamReader = new StreamReader(((HttpWebResponse)exc.Response)
-                                    .GetResponseStream()))
+                                var errorResponse = (HttpWebResponse)exc.Response;
+                                Stream errorStream = errorResponse.GetResponseStream();
+                                if (errorResponse.ContentEncoding.ToLower().Contains("gzip"))
+                                {
+                                    errorStream = new GZipStream(errorStream, CompressionMode.Decompress);
+                                }
+                                else if (errorResponse.ContentEncoding.ToLower().Contains("deflate"))
+                                {
+                                    errorStream = new DeflateStream(errorStream, CompressionMode.Decompress);
+                                }
+                                using (StreamReader streamReader = new StreamReader(errorStream))
                                 {
                                     {
                                         var errorBody = streamReader.ReadToEnd();
