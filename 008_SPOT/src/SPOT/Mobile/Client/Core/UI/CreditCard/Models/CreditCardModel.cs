@@ -53,6 +53,7 @@ namespace SPOT.Mobile.Client.Core.UI.CreditCard.Models
                 CardInfo = creditCard.CardInfo,
                 CardExpiration = creditCard.CardExpiration,
                 FormattedCardExpiration = creditCard.FormattedCardExpiration,
+                CardToken = creditCard.CardToken,
                 CardNumber = creditCard.CardNumber,
                 CardUsage = creditCard.CardUsage,
                 CardDisabled = creditCard.CardDisabled,
