@@ -185,6 +185,7 @@ namespace SPOT.Mobile.Client.Core.Tests
             Assert.Equal("555-1234", MaskHelper.PhoneNumber("5551234", masks));
             Assert.Equal("(555) 123-4567", MaskHelper.PhoneNumber("555.123.4567", masks));
             Assert.Equal("anything", MaskHelper.PhoneNumber("anything", "*"));
+            Assert.Equal("2175550111", MaskHelper.PhoneNumber("217-555-0111", new string[0]));
 
             Assert.Equal("K1A 0B1", MaskHelper.PostalCode("K1A0B1", new[] { "#####", "?#? #?#" }));
             Assert.Equal("62701", MaskHelper.PostalCode("62701", new[] { "#####", "?#? #?#" }));

@@ -99,7 +99,7 @@ namespace SPOT.Mobile.Client.Core.Common
 		{
 			Regex maskCleaner = new Regex(@"[^\\*\\#\\?]");
 			masks = masks ?? new string[0];
-			return masks.All((mask) => maskCleaner.Replace(mask, String.Empty).ToCharArray().All((c) => c.Equals('#')));
+			return masks.All((mask) => maskCleaner.Replace((mask ?? String.Empty), String.Empty).ToCharArray().All((c) => c.Equals('#')));
 		}
 
 		public static bool IsDoNothingMask(string mask)
