@@ -57,6 +57,11 @@ namespace SPOT.Mobile.Client.Android.Tests
                     _fixture.Device.Back();
                 }
             }
+
+            // home started for a shortcut's action opens that action's screen
+            _fixture.Device.Run(() => _fixture.Device.Top.StartActivity(new global::Android.Content.Intent(_fixture.Device.Top, typeof(HomeActivity)).SetAction("DeliveryAction")));
+            _fixture.Device.Settle();
+            Assert.IsType<RoutePickupActivity>(_fixture.Device.Top);
         }
 
         [Fact]

@@ -88,8 +88,11 @@ namespace SPOT.Mobile.Client.Android.Tests
         [Fact]
         public void DropOff_TypedBarcode_UnknownOneAndOccupiedLockerRefused() => _fixture.Restoring(() =>
         {
+            // a recent bank without coordinates is listed all the same
+            _fixture.Server.Data["LockerBanks"][0]["Location"] = null;
             _fixture.OpenAsJane<LockerOrderActivity>();
             Device.Tap("dialogInstructions_ok");
+            Assert.Equal("Station Lockers", _fixture.Text("tvName"));
             Device.Tap("barcodeLayout");
             Device.Tap("manualEntryButtonView");
             Device.Type("etBarcode", "NOPE-2");

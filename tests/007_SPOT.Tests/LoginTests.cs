@@ -176,6 +176,14 @@ namespace SPOT.Mobile.Client.Android.Tests
             D.Tap("dialog_active_button");
             Assert.IsType<SignUpActivity>(D.Top);
             Assert.Equal(("Mary Ann", "Newman", "mary@example.test"), (_f.Field("tv_first_name"), _f.Field("tv_last_name"), _f.Field("tv_email")));
+
+            // a profile without names or e-mail goes on to the sign-up all the same
+            _f.Launch();
+            D.Tap("activityWelcomeBtnLogin");
+            D.Tap("loginFBButton");
+            D.Answer("facebook", "fb-token-nameless");
+            D.Tap("dialog_active_button");
+            Assert.IsType<SignUpActivity>(D.Top);
         }
 
         [Fact]

@@ -129,6 +129,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         public void ReferAFriend_CodeThenInvites_FromContactsAndErrors() => _fixture.Restoring(() =>
         {
             Device.Contacts.Clear();
+            Device.Contacts.Add(("Ann Archer", "ann@example.test", null));
             Device.Contacts.Add(("Carl Cole", "carl@example.test", null));
             _fixture.OpenAsJane<FreeCleaningActivity>();
             Assert.Equal("JANE10", _fixture.Text("freecleaning_code"));
@@ -144,11 +145,29 @@ namespace SPOT.Mobile.Client.Android.Tests
             Assert.Equal("Email address is already in use", _fixture.Text("dialog_text"));
             Device.Tap("dialog_active_button");
             Device.Tap("btn_select_contacts");
+            Device.Run(() => ((ArrayAdapter)((ListView)Device.Find("list")).Adapter).Filter.InvokeFilter("Carl"));
+            Device.Settle();
             Device.Tap("list", 0);
             Device.Tap("btn_send_invite");
 
             Assert.Equal("Carl has been Notified!", _fixture.Text("dialog_title"));
             Assert.Contains(_fixture.Server.Data["Referrals"].AsArray(), r => (string)r["EmailAddress"] == "carl@example.test" && (string)r["ReferralCode"] == "JANE10");
+
+            // offline the customer is not read, and Invite has no code to send
+            Device.Crashes.Clear();
+            _fixture.Offline(true);
+            try
+            {
+                Device.Run(() => Device.Top.StartActivity(new global::Android.Content.Intent(Device.Top, typeof(FreeCleaningActivity))));
+                Device.Settle();
+                _fixture.CloseDialogs();
+                Device.Tap("btn_invite");
+            }
+            finally
+            {
+                _fixture.Offline(false);
+            }
+            Assert.Empty(Device.Crashes);
         });
 
         [Fact]
@@ -181,6 +200,13 @@ namespace SPOT.Mobile.Client.Android.Tests
             Device.Tap("btnSendFeedback");
             var feedback = _fixture.Server.Data["Feedback"].AsArray().Last();
             Assert.Equal((4, "Great service"), ((int)feedback["Rating"], (string)feedback["Comments"]));
+
+            // with no stores listed there is no store information to open
+            _fixture.Server.Data["Stores"] = new System.Text.Json.Nodes.JsonArray();
+            _fixture.Launch();
+            _fixture.OpenAsJane<HelpActivity>();
+            Device.Tap("helpList", 0);
+            Assert.IsNotType<StoresActivity>(Device.Top);
         });
     }
 }

@@ -1,5 +1,7 @@
 using System.Linq;
 using System.Text.Json.Nodes;
+using Android.Gms.Maps;
+using Android.Views;
 using AndroidDevice;
 using SPOT.Mobile.Client.Android.UI.Home;
 using SPOT.Mobile.Client.Android.UI.SignUp;
@@ -61,6 +63,7 @@ namespace SPOT.Mobile.Client.Android.Tests
         public void StoreCustomer_SignsUpWithATokenisedCardAndIsLoggedIn()
         {
             Welcome("store@signup.test", "2175550401", "tv_service");
+            Assert.Equal(2, ((((ViewGroup)D.Find("map")).GetChildAt(0) as MapView).Map.Markers.Count));
             D.Tap("ListView", 1);
             Address("12 Oak");
             D.Type("almostdone_card_number", "4111111111111111");
@@ -68,6 +71,11 @@ namespace SPOT.Mobile.Client.Android.Tests
             D.Type("almostdone_billing_zip", "62702");
             D.Tap("signup_next");
             Assert.Equal("12 Oak St\nSpringfield\nIL\n62702", _f.Text("tvSignUpConfirmPrimaryAddress").Replace("\r", ""));
+            // back and on to the confirm page again: the terms link opens one dialog
+            D.Back();
+            D.Tap("signup_next");
+            D.Tap("tvSignUpTermsOfuse");
+            Assert.Single(_f.CloseDialogs());
             ConfirmWithTerms(onConfirmPage: true);
 
             Assert.Equal("Sign Up Complete", _f.Text("dialog_title"));
