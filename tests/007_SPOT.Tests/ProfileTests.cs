@@ -9,8 +9,8 @@ using Xunit;
 namespace SPOT.Mobile.Client.Android.Tests
 {
     /// <summary>
-    /// The profile (job 12: edit and save, notification groups, special instructions, convert to delivery) and the credit
-    /// cards (job 13: add by the camera or typed, tokenised; reorder; remove).
+    /// The profile (edit and save, notification groups, special instructions, convert to delivery) and the credit
+    /// cards (add by the camera or typed, tokenised; reorder; remove).
     /// </summary>
     [Collection(DeviceCollection.Name)]
     public class ProfileTests

@@ -10,7 +10,7 @@ using Xunit;
 namespace SPOT.Mobile.Client.Android.Tests
 {
     /// <summary>
-    /// The sign-up wizard (job 6): welcome, service, store, almost done, confirm with the terms, then the new customer logged in.
+    /// The sign-up wizard: welcome, service, store, almost done, confirm with the terms, then the new customer logged in.
     /// </summary>
     [Collection(DeviceCollection.Name)]
     public class SignUpTests
