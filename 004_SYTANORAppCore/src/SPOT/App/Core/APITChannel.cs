@@ -271,17 +271,8 @@ namespace SPOT.App.Core
                         "Error fetching data. Status code: {0}", httpResponse.StatusCode));
                     }
 
-                    using (var responseStream = httpResponse.GetResponseStream())
+                    using (var stream = ResponseBody(httpResponse))
                     {
-                        Stream stream = responseStream;
-                        if (httpResponse.ContentEncoding != null)
-                        {
-                            if (httpResponse.ContentEncoding.ToLower().Contains("gzip"))
-                                stream = new GZipStream(stream, CompressionMode.Decompress);
-                            else if (httpResponse.ContentEncoding.ToLower().Contains("deflate"))
-                                stream = new DeflateStream(stream, CompressionMode.Decompress);
-                        }
-
                         using (var reader = new StreamReader(stream))
                         using (var json = new JsonTextReader(reader))
                         {
@@ -300,13 +291,8 @@ namespace SPOT.App.Core
                     try
                     {
                         var errorResponse = (HttpWebResponse)ex.Response;
-                        Stream errorStream = errorResponse.GetResponseStream();
-                        if (errorResponse.ContentEncoding.ToLower().Contains("gzip"))
-                            errorStream = new GZipStream(errorStream, CompressionMode.Decompress);
-                        else if (errorResponse.ContentEncoding.ToLower().Contains("deflate"))
-                            errorStream = new DeflateStream(errorStream, CompressionMode.Decompress);
 
-                        using (var reader = new StreamReader(errorStream))
+                        using (var reader = new StreamReader(ResponseBody(errorResponse)))
                         {
                             return reader.ReadToEnd();
                         }
@@ -321,6 +307,20 @@ namespace SPOT.App.Core
 
                 throw ex;
             }
+        }
+
+        // The response's body, decompressed as its encoding says (the request accepts gzip and deflate).
+        private static Stream ResponseBody(HttpWebResponse response)
+        {
+            Stream stream = response.GetResponseStream();
+            if (response.ContentEncoding != null)
+            {
+                if (response.ContentEncoding.ToLower().Contains("gzip"))
+                    stream = new GZipStream(stream, CompressionMode.Decompress);
+                else if (response.ContentEncoding.ToLower().Contains("deflate"))
+                    stream = new DeflateStream(stream, CompressionMode.Decompress);
+            }
+            return stream;
         }
 
         private string GetBase64String(string value)

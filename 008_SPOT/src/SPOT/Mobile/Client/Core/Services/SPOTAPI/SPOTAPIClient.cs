@@ -73,17 +73,8 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
                     if (response.StatusCode != HttpStatusCode.OK)
                         throw new Exception(String.Format("Error fetching data. Status code: {0}", response.StatusCode));
 
-                    using (var responseStream = response.GetResponseStream())
+                    using (var stream = ResponseBody(response))
                     {
-                        Stream stream = responseStream;
-                        if (response.ContentEncoding.ToLower().Contains("gzip"))
-                        {
-                            stream = new GZipStream(stream, CompressionMode.Decompress);
-                        }
-                        else if (response.ContentEncoding.ToLower().Contains("deflate"))
-                        {
-                            stream = new DeflateStream(stream, CompressionMode.Decompress);
-                        }
                         using (var reader = new StreamReader(stream))
                         using (var jsonTextReader = new JsonTextReader(reader))
                         {
@@ -107,17 +98,7 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
                         try
                         {
                             {
-                                var errorResponse = (HttpWebResponse)exc.Response;
-                                Stream errorStream = errorResponse.GetResponseStream();
-                                if (errorResponse.ContentEncoding.ToLower().Contains("gzip"))
-                                {
-                                    errorStream = new GZipStream(errorStream, CompressionMode.Decompress);
-                                }
-                                else if (errorResponse.ContentEncoding.ToLower().Contains("deflate"))
-                                {
-                                    errorStream = new DeflateStream(errorStream, CompressionMode.Decompress);
-                                }
-                                using (StreamReader streamReader = new StreamReader(errorStream))
+                                using (StreamReader streamReader = new StreamReader(ResponseBody((HttpWebResponse)exc.Response)))
                                 {
                                     {
                                         var errorBody = streamReader.ReadToEnd();
@@ -132,6 +113,21 @@ namespace SPOT.Mobile.Client.Core.Services.SPOTAPI
                 }
                 throw exc;
             }
+        }
+
+        // The response's body, decompressed as its encoding says (the request accepts gzip and deflate).
+        private static Stream ResponseBody(HttpWebResponse response)
+        {
+            Stream stream = response.GetResponseStream();
+            if (response.ContentEncoding.ToLower().Contains("gzip"))
+            {
+                stream = new GZipStream(stream, CompressionMode.Decompress);
+            }
+            else if (response.ContentEncoding.ToLower().Contains("deflate"))
+            {
+                stream = new DeflateStream(stream, CompressionMode.Decompress);
+            }
+            return stream;
         }
 
         protected string ToBase64Json(object data)
