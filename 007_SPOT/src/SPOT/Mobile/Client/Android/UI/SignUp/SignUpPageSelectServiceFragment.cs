@@ -80,25 +80,7 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
             view.FindViewById(Resource.Id.rl_locker).Visibility = ViewStates.Gone;
             if (FragmentWithContextProperty.Settings.Views.Signup.LockerServiceEnabled.Value)
             {
-                GetCustomerConnectSettings().ContinueWith(t =>
-                {
-                var value = t.Result?.Signup?.AllowLockerDelivery;
-                if (string.IsNullOrEmpty(value) || value == "1")
-                {
-                    view.FindViewById(Resource.Id.rl_locker).Visibility = ViewStates.Visible;
-                    ResourceHelpers.SetFrameworkImage(
-                        view.FindViewById<ImageView>(Resource.Id.iv_ic_locker),
-                        FragmentWithContextProperty.Settings.Views.Signup.LockerServiceIcon,
-                        FragmentWithContextProperty.Settings.Views.General.PrimaryColor);
-
-                    ResourceHelpers.SetFrameworkLabelAttributes(
-                        view.FindViewById<TextView>(Resource.Id.tv_locker),
-                        FragmentWithContextProperty.Settings.Views.Signup.LockerServiceCaption,
-                        FragmentWithContextProperty.Settings.Views.General.LabelAppearance.LabelFont,
-                        FragmentWithContextProperty.Settings.Views.General.LabelAppearance.TextColor);
-
-                }
-                }, TaskScheduler.FromCurrentSynchronizationContext());
+                ShowLockerService(view);
             }
           
 
@@ -123,6 +105,27 @@ namespace SPOT.Mobile.Client.Android.UI.SignUp
             }
            
             return view;
+        }
+
+        // The locker service is offered unless the settings, awaited on the UI thread, turn it off.
+        private async void ShowLockerService(View view)
+        {
+            var value = (await GetCustomerConnectSettings())?.Signup?.AllowLockerDelivery;
+            if (string.IsNullOrEmpty(value) || value == "1")
+            {
+                view.FindViewById(Resource.Id.rl_locker).Visibility = ViewStates.Visible;
+                ResourceHelpers.SetFrameworkImage(
+                    view.FindViewById<ImageView>(Resource.Id.iv_ic_locker),
+                    FragmentWithContextProperty.Settings.Views.Signup.LockerServiceIcon,
+                    FragmentWithContextProperty.Settings.Views.General.PrimaryColor);
+
+                ResourceHelpers.SetFrameworkLabelAttributes(
+                    view.FindViewById<TextView>(Resource.Id.tv_locker),
+                    FragmentWithContextProperty.Settings.Views.Signup.LockerServiceCaption,
+                    FragmentWithContextProperty.Settings.Views.General.LabelAppearance.LabelFont,
+                    FragmentWithContextProperty.Settings.Views.General.LabelAppearance.TextColor);
+
+            }
         }
 
         private async Task<GetSettingsReturnObject_CustomerConnectSettings> GetCustomerConnectSettings()
