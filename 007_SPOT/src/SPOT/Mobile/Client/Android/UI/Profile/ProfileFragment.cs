@@ -1708,11 +1708,6 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                                 Model.Data.DeliveryAddress?.Longitude != 0)
                             {
                                 result = await Save();
-                                if (IsNotReadyWork)
-                                {
-                                    tks.TrySetResult(result ? 1 : -1);
-                                    return;
-                                }
                                 tks.SetResult(result ? 1 : -1);
                             }
                             else
@@ -1721,11 +1716,6 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                                 if (isValid && _isBilingAddressValid && _isPrimaryAddressValid && _isDeliveryAddressValid)
                                 {
                                     result = await Save();
-                                    if (IsNotReadyWork)
-                                    {
-                                        tks.TrySetResult(result ? 1 : -1);
-                                        return;
-                                    }
                                     tks.SetResult(result ? 1 : -1);
                                 }
                                 else

@@ -183,12 +183,6 @@ namespace SPOT.Mobile.Client.Android.UI.Profile
                             var result = false;
                             result = await Save();
 
-                            if (IsNotReadyWork)
-                            {
-                                tks.TrySetResult(result ? 1 : -1);
-                                return;
-                            }
-
                             tks.SetResult(result ? 1 : -1);
                         }
                     },
