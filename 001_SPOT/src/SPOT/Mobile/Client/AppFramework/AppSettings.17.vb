@@ -160,7 +160,7 @@ Partial Public Class AppSettings
             Public Property EmailRequiredMessage As StringProperty = New StringProperty("Email is required", Nothing, False)
 
             '''<item>Password is invalid</item>
-            <Ordinal(9)>
+            <Ordinal(8)>
             <ID("{322A44FC-DF99-4AD9-A31E-3A3E0884FD76}")>
             <Caption("Password Invalid Message")>
             <Access(AccessLevel.Public)>
