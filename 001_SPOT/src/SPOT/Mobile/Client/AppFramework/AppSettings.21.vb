@@ -505,7 +505,7 @@ Partial Public Class AppSettings
                 End Set
             End Property
 
-            <Ordinal(55)> <ID("{B16207F0-623A-4DC0-BF1D-63F0D5CF23D5}")> <Caption("Locker PIN Label")> <Access(AccessLevel.Customer)>
+            <Ordinal(56)> <ID("{B16207F0-623A-4DC0-BF1D-63F0D5CF23D5}")> <Caption("Locker PIN Label")> <Access(AccessLevel.Customer)>
             Public Property LockerPINLabel() As StringProperty
                 Get
                     Return _LockerPINLabel
@@ -520,7 +520,7 @@ Partial Public Class AppSettings
             ''' Hidden. Because display order follows the ordinal, moving the declaration without
             ''' changing the ordinal does not move the setting.
             ''' </summary>
-            <Ordinal(56)> <ID("{FB2110D3-8524-481D-981C-0FA1BB8F5438}")> <Caption("Hide Item Prices")> <Access(AccessLevel.Customer)>
+            <Ordinal(57)> <ID("{FB2110D3-8524-481D-981C-0FA1BB8F5438}")> <Caption("Hide Item Prices")> <Access(AccessLevel.Customer)>
             Public Property HideItemPrices() As BooleanProperty
                 Get
                     Return _HideItemPrices
