@@ -313,7 +313,7 @@ Namespace SPOT.Mobile.Client.AppFramework
 						End Set
 					End Property
 
-					<OrdinalAttribute(26)>
+					<OrdinalAttribute(27)>
 					<IDAttribute("{FA4DB8CA-1ADD-4EC9-9956-34D88D25EB1C}")>
 					<CaptionAttribute("Password Input Hide Icon")>
 					<TagAttribute("DPI")>
