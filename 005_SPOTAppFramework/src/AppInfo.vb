@@ -124,7 +124,7 @@ Public Class AppInfo
                                                                                                      ' share an InstanceID. Version entries for groups
                                                                                                      ' that cannot be found are left out of the
                                                                                                      ' assignment map entirely.
-                                                                                                     Dim group = currentTopology.DeploymentGroups.Values.SingleOrDefault(Function(z) z.InstanceID = dg.Key)
+                                                                                                     Dim group = t.DeploymentGroups.Values.SingleOrDefault(Function(z) z.InstanceID = dg.Key)
                                                                                                      ' Groups are keyed by display name, so Add throws if
                                                                                                      ' two groups with default versions share a name.
                                                                                                      If group IsNot Nothing Then assignment.Add(group.Name, dg.Value)
