@@ -11,6 +11,7 @@ Public Class ByteArrayProperty
 
   Public Sub New(ByVal bytes() As Byte, origin As String, Optional ByVal caption As String = "", Optional isRequired As Boolean = False)
     MyBase.New(New ByteArrayInfo() With {.Bytes = bytes, .Origin = origin}, caption, Nothing, "", PropertyTarget.All, isRequired)
+    Init()
   End Sub
 
 
