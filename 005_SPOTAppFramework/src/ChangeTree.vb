@@ -207,8 +207,7 @@ Partial Public Class ChangeTree
                                          f As Func(Of TRoot, TElement, Boolean),
                                          Optional hideValues As Boolean = False)
 
-    ' hideValues is not passed on to the string overload here.
-    Me.Compare(currentRoot, previousRoot, propertyName, currentElement, previousElement, Function(t, x) If(f(t, x), "TRUE", "FALSE"))
+    Me.Compare(currentRoot, previousRoot, propertyName, currentElement, previousElement, Function(t, x) If(f(t, x), "TRUE", "FALSE"), hideValues:=hideValues)
 
   End Sub
 
@@ -224,7 +223,7 @@ Partial Public Class ChangeTree
 
     ' The comparison runs on the formatted text, so differences under one minute are not reported.
     ' A value whose text IsADate cannot parse becomes an empty string.
-    Me.Compare(currentRoot, previousRoot, propertyName, currentElement, previousElement, Function(t, x) If(Me.IsADate(f(t, x)), String.Format("{0:yyyy-MM-dd HH:mm}", f(t, x)), String.Empty))
+    Me.Compare(currentRoot, previousRoot, propertyName, currentElement, previousElement, Function(t, x) If(Me.IsADate(f(t, x)), String.Format("{0:yyyy-MM-dd HH:mm}", f(t, x)), String.Empty), hideValues:=hideValues)
 
   End Sub
 
@@ -243,7 +242,7 @@ Partial Public Class ChangeTree
                                          f As Func(Of TRoot, TElement, Integer),
                                          Optional hideValues As Boolean = False)
 
-    Me.Compare(currentRoot, previousRoot, propertyName, currentElement, previousElement, Function(t, x) CStr(f(t, x)))
+    Me.Compare(currentRoot, previousRoot, propertyName, currentElement, previousElement, Function(t, x) CStr(f(t, x)), hideValues:=hideValues)
 
   End Sub
 
