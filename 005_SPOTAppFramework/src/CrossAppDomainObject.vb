@@ -117,6 +117,10 @@ Public MustInherit Class CrossAppDomainObject
                     Return ml.Invoke(Me, args)
                 End If
             End If
+        Next
+
+        For Each ml In (From x In Me.GetType.GetTypeInfo.GetMethods Where x.Name = name)
+            Dim params = ml.GetParameters()
 
             'Second pass - This time we'll try to marry up any overloads with MORE parameters and fill in the optional ones we ignored above.
             If params.Count >= args.Count Then
@@ -132,6 +136,10 @@ Public MustInherit Class CrossAppDomainObject
                             Exit For
                         End If
                     End If
+                Next
+
+                For i = args.Count To params.Count - 1
+                    If Not params(i).IsOptional Then MatchFound = True
                 Next
 
                 If Not MatchFound Then
@@ -151,7 +159,7 @@ Public MustInherit Class CrossAppDomainObject
             End If
         Next
 
-        Return New MissingMemberException($"Method {name} could not be found")
+        Throw New MissingMemberException($"Method {name} could not be found")
     End Function
 
     ''' <summary>
