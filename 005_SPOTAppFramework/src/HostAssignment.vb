@@ -107,13 +107,12 @@ Public Class HostAssignment : Inherits CrossAppDomainObject
 	End Function
 
 	Public Function Clone() As HostAssignment
-		' The clone shares the same HostGroups and Hosts list instances, so a change to either
-		' list shows in both objects.
+		' The clone gets its own HostGroups and Hosts lists, though the list items are shared.
 		Return New HostAssignment With {
 			.UseDefault = Me.UseDefault,
 			.IsHostedByAllHosts = Me.IsHostedByAllHosts,
-			.HostGroups = Me.HostGroups,
-			.Hosts = Me.Hosts
+			.HostGroups = If(Me.HostGroups Is Nothing, Nothing, New List(Of GuidAndProperties)(Me.HostGroups)),
+			.Hosts = If(Me.Hosts Is Nothing, Nothing, New List(Of GuidAndProperties)(Me.Hosts))
 		}
 	End Function
 
