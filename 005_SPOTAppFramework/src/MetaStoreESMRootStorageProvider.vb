@@ -53,7 +53,7 @@ Public Class MetaStoreESMRootStorageProvider
             ' separates that from a genuinely empty value.
             .ValueNotLoaded = Not CBool(dr("IsValueLoaded"))
             .RetrievedFromStorage = True
-            If (dr("IsDeleted").ToString.ValueOrEmpty = "1") Then
+            If (dr("IsDeleted").ToString.ValueOrEmpty = Boolean.TrueString) Then
                 .IsDeleted = True
             Else
                 .IsDeleted = False
