@@ -46,7 +46,7 @@ Module PersistedValueExtensions
       Select Case mspv.Level
         Case ValueLevel.AppInstance
           If mspv.LevelSpecifier.ValueOrEmpty = "*" Then
-            sb.Append("<AppInstance Default>")
+            sb.Append($"{Sep}<AppInstance Default>")
           Else
             Dim FoundName As Boolean = False
             sb.Append(Sep)
