@@ -835,6 +835,7 @@ Public MustInherit Class MetaStoreProperty(Of TValue)
       If v Is Nothing Then
         Return value Is Nothing
       Else
+        If v.Value Is Nothing Then Return value Is Nothing
         Return v.Value.Equals(value)
       End If
 
