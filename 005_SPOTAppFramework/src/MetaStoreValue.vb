@@ -34,7 +34,7 @@ Public NotInheritable Class MetaStoreValue(Of TElement)
 
   <DataMember(Name:="E")>
   <JsonProperty(PropertyName:="E")> Public Property ScriptText As String
-  <DataMember(Name:="E")>
+  <DataMember(Name:="ES")>
   <JsonProperty(PropertyName:="ES")> Public Property OriginalScriptText As String
   <DataMember(Name:="S")>
   <JsonProperty(PropertyName:="S")> Public Property Kind As ValueKind
@@ -117,9 +117,9 @@ Public NotInheritable Class MetaStoreValue(Of TElement)
         Case ValueKind.UseRoot
           Return "<Use Default>"
         Case ValueKind.Script
-          ' Splits on each CR and each LF character separately. Text with no line break gives
+          ' Splits on CR-LF pairs and on lone CR or LF characters. Text with no line break gives
           ' "<Script (1 line)>".
-          Dim i = ScriptText.ValueOrEmpty.Split(vbCrLf.ToCharArray).Length
+          Dim i = ScriptText.ValueOrEmpty.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None).Length
           Return $"<Script ({i} line{If(i = 1, String.Empty, "s")})>"
         Case Else
           ' While the value is not loaded, the display text comes from the cache and Value is
