@@ -1,3 +1,5 @@
+Imports System.Text.RegularExpressions
+
 Public Class StringProperty
 	Inherits MetaStoreProperty(Of String)
 
@@ -15,13 +17,17 @@ Public Class StringProperty
 	Public Overrides Property Deserializer As ElementDeserializer(Of String)
 	Public Overridable Property MaxLength As Integer?
 
+	Private Shared Function UnescapeDisplay(v As String) As String
+		Return Regex.Replace(v, "\\[\\rnt]", Function(m As Match) If(m.Value = "\r", vbCr, If(m.Value = "\n", vbLf, If(m.Value = "\t", vbTab, "\"))))
+	End Function
+
 	Public Sub New()
 		' Backslash is escaped first so the escapes added afterwards are not doubled. For example,
 		' "a\b" followed by CR displays as "a\\b\r". An empty value displays as "<Empty>".
 		Me.ElementToDisplayConverter = Function(v As String) If(v.ValueOrEmpty = String.Empty, "<Empty>", v.Replace("\", "\\").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(vbTab, "\t"))
 		' Maps "<Empty>" back to an empty string and turns the \r, \n and \t escapes back into
 		' control characters.
-		Me.DisplayToElementConverter = Function(v As String, c As MetaStoreValue(Of String)) If(v = "<Empty>", String.Empty, v.Replace("\r", vbCr).Replace("\n", vbLf).Replace("\t", vbTab).Replace("\\", "\"))
+		Me.DisplayToElementConverter = Function(v As String, c As MetaStoreValue(Of String)) If(v = "<Empty>", String.Empty, UnescapeDisplay(v))
 		Me.Serializer = Function(v As MetaStoreValue(Of String)) v.Value.ValueOrEmpty
 		Me.Deserializer = Function(d As String) d.ValueOrEmpty
 	End Sub
@@ -31,7 +37,7 @@ Public Class StringProperty
 		Me.IsRequired = isRequired
 
 		Me.ElementToDisplayConverter = Function(v As String) If(v.ValueOrEmpty = String.Empty, "<Empty>", v.Replace("\", "\\").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(vbTab, "\t"))
-		Me.DisplayToElementConverter = Function(v As String, c As MetaStoreValue(Of String)) If(v = "<Empty>", String.Empty, v.Replace("\r", vbCr).Replace("\n", vbLf).Replace("\t", vbTab).Replace("\\", "\"))
+		Me.DisplayToElementConverter = Function(v As String, c As MetaStoreValue(Of String)) If(v = "<Empty>", String.Empty, UnescapeDisplay(v))
 		Me.Serializer = Function(v As MetaStoreValue(Of String)) v.Value.ValueOrEmpty
 		Me.Deserializer = Function(d As String) d.ValueOrEmpty
 	End Sub
