@@ -188,12 +188,9 @@ Partial Public Class Version
         End If
 
         'reviston is less than or equal to others
-        If (Me.SpecialVersion <> version.SpecialVersion) Then
-            ' When all numeric parts tie, differing special version strings give False.
-            Return False
-        Else
-            Return True
-        End If
+        ' When all numeric parts tie, neither equal versions nor ones that differ only in their
+        ' special version strings are less.
+        Return False
     End Function
 
     ''' <summary>
@@ -260,11 +257,7 @@ Partial Public Class Version
         End If
 
         'revision is less than or equal to others
-        If (Me.SpecialVersion <> version.SpecialVersion) Then
-            Return False
-        Else
-            Return True
-        End If
+        Return False
     End Function
 
 #End Region
@@ -272,9 +265,12 @@ Partial Public Class Version
 
     ''' <summary>
     ''' Output stops at the first Nothing part and writes "*" there, so Major 1, Minor 2 with Build
-    ''' Nothing prints "1.2.*". Major is always written, so a blank version prints ".*".
+    ''' Nothing prints "1.2.*". A Nothing Major prints "*".
     ''' </summary>
     Public Overrides Function ToString() As String
+        If Me.Major Is Nothing Then
+            Return "*"
+        End If
         Dim sb As New StringBuilder
         sb.Append(String.Format("{0}.", Me.Major))
         If Me.Minor Is Nothing Then
