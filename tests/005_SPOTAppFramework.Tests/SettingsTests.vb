@@ -140,6 +140,8 @@ Public Class SettingsTests
     Public Sub Value_DefaultModelAndDevelopmentNameTheRootEntry()
         Dim s As New AllKinds
         s.Initialize(Context, s, Nothing)
+        s.Text.SetValueAsEmpty(ValueLevel.Root, String.Empty, String.Empty)
+        Assert.False(s.Text = "#####")
 
         s.Text.SetValue(ValueLevel.Model, String.Empty, "#####", String.Empty)
         Assert.Equal("#####", s.Text.Value)
@@ -164,6 +166,12 @@ Public Class SettingsTests
         Assert.Equal("#FF336699 (255,51,102,153)", s.Tint.DisplayValue)
         Assert.Equal("<Font> (Not Specified)", s.Font.ElementToDisplayConverter.Invoke(Nothing))
         Assert.Equal(String.Empty, s.Database.DisplayValue)
+        ' A backslash before r, n or t stays a backslash; a two-line script counts two lines.
+        Dim shown = s.Text.ElementToDisplayConverter.Invoke("C:\new" & vbTab)
+        Assert.Equal("C:\\new\t", shown)
+        Assert.Equal("C:\new" & vbTab, s.Text.DisplayToElementConverter.Invoke(shown, Nothing))
+        s.Lines.SetValueAsScript("Dim a = 1" & vbCrLf & "Return a", ValueLevel.Root, String.Empty, String.Empty)
+        Assert.Equal("<Script (2 lines)>", s.Lines.DisplayValue)
         s.Count.SetValueFromSerializedString("42", ValueLevel.Root, String.Empty, String.Empty, Nothing, False, True)
         Assert.Equal(42, s.Count.Value)
         Assert.Throws(Of InvalidCastException)(Function() s.Font.DisplayToElementConverter.Invoke("Sans", Nothing))

@@ -49,6 +49,19 @@ Public Class TopologyTests
         ' The job's action is compared down to its method's parameter values.
         Assert.Contains("Jobs" & vbLf & "    purge" & vbLf & "      Versions" & vbLf & "        1.0.0.0" & vbLf & "          Action" & vbLf & "            Parameters" & vbLf & "              days" & vbLf & "                Values ='30' (was '7')", text)
         Assert.DoesNotContain("Apps", text)
+
+        ' A version pinned on a renamed deployment group, and an instance default beside a value.
+        Dim group = Guid.NewGuid
+        previous.DeploymentGroups.Add("blue", New DeploymentGroupInfo With {.InstanceID = group, .Name = "Blue"})
+        current.DeploymentGroups.Add("blue", New DeploymentGroupInfo With {.InstanceID = group, .Name = "Green"})
+        previous.Apps("MDCM").DeploymentGroupDefaultVersions.Add(group, "1.0")
+        current.Apps("MDCM").DeploymentGroupDefaultVersions.Add(group, "1.0")
+        current.Jobs("purge").Actions("1.0.0.0").AppMethodInfo.Parameters(0).Values.Add(
+            New MetaStorePersistedValue With {.Level = ValueLevel.AppInstance, .LevelSpecifier = "*", .Kind = ValueKind.SpecifiedValue, .DisplayValue = "14"})
+        current.GenerateChangeTree(previous)
+        text = current.ChangeTree.AsDetailIndentedText.Replace(vbCr, "")
+        Assert.Contains("      Version Assignments" & vbLf & "        +Green='1.0'" & vbLf & "        -Blue='1.0'" & vbLf, text)
+        Assert.Contains("Values ='30 | <AppInstance Default>=14' (was '7')", text)
     End Sub
 
     <Fact>
@@ -106,6 +119,10 @@ Public Class TopologyTests
         Assert.True(New Version("1.2.3.4") <> "1.3")
         Assert.True(CType(New Version("1.2"), IEquatable(Of Version)).Equals(New Version("1.2.7.0")))
         Assert.False(CType(New Version("1.2"), IEquatable(Of String)).Equals("2.2"))
+        ' Strict comparisons of equal versions are false, and the blank version prints "*", which parses back.
+        Assert.False(New Version("1.2.3.4") < New Version("1.2.3.4"))
+        Assert.False(New Version("1.2.3.4") > "1.2.3.4")
+        Assert.Equal("*", New Version(New Version().ToString).ToString)
         Dim none As Version = Nothing
         Assert.True(none = none)
         Assert.False(v = none)
