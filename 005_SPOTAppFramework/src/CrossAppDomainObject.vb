@@ -87,14 +87,14 @@ Public MustInherit Class CrossAppDomainObject
     End Sub
 
     Public Function DynamicInvoke(ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Dim MatchFound As Boolean
+        Dim Mismatch As Boolean
 
         'Look for an overload with the same # of Parameters and compatible parameter types (that might have more optional parameters, but filled in).
         For Each ml In (From x In Me.GetType.GetTypeInfo.GetMethods Where x.Name = name)
             Dim params = ml.GetParameters()
-            ' MatchFound is set when an argument does not fit. If it is still False after the
+            ' Mismatch is set when an argument does not fit. If it is still False after the
             ' loop, the overload fits.
-            MatchFound = False
+            Mismatch = False
 
             'First Pass - look for overload with EXACTLY the same # of parameters (optional parameters not allowed)
             If params.Count = args.Count Then
@@ -105,14 +105,14 @@ Public MustInherit Class CrossAppDomainObject
                     If args(i) IsNot Nothing Then
                         If Not params(i).ParameterType.GetTypeInfo.IsAssignableFrom(args(i).GetType.GetTypeInfo) Then
                             'The parameters won't work.
-                            MatchFound = True
+                            Mismatch = True
 
                             Exit For
                         End If
                     End If
                 Next
 
-                If Not MatchFound Then
+                If Not Mismatch Then
                     'This method overload will work.
                     Return ml.Invoke(Me, args)
                 End If
@@ -125,13 +125,13 @@ Public MustInherit Class CrossAppDomainObject
             'Second pass - This time we'll try to marry up any overloads with MORE parameters and fill in the optional ones we ignored above.
             If params.Count >= args.Count Then
                 'Check parameter types against argument types.
-                MatchFound = False
+                Mismatch = False
 
                 For i = 0 To args.Count - 1
                     If args(i) IsNot Nothing Then
                         If Not params(i).ParameterType.GetTypeInfo.IsAssignableFrom(args(i).GetType.GetTypeInfo) Then
                             'The parameters won't work.
-                            MatchFound = True
+                            Mismatch = True
 
                             Exit For
                         End If
@@ -139,10 +139,10 @@ Public MustInherit Class CrossAppDomainObject
                 Next
 
                 For i = args.Count To params.Count - 1
-                    If Not params(i).IsOptional Then MatchFound = True
+                    If Not params(i).IsOptional Then Mismatch = True
                 Next
 
-                If Not MatchFound Then
+                If Not Mismatch Then
                     'Invoke the method providing the default values from our pool of missing parameters.
                     Dim passedParameters(params.Count - 1) As Object
 
