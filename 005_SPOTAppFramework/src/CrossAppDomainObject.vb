@@ -88,9 +88,10 @@ Public MustInherit Class CrossAppDomainObject
 
     Public Function DynamicInvoke(ByVal name As String, ByVal ParamArray args() As Object) As Object
         Dim Mismatch As Boolean
+        Dim methods = (From x In Me.GetType.GetTypeInfo.GetMethods Where x.Name = name).ToList
 
         'Look for an overload with the same # of Parameters and compatible parameter types (that might have more optional parameters, but filled in).
-        For Each ml In (From x In Me.GetType.GetTypeInfo.GetMethods Where x.Name = name)
+        For Each ml In methods
             Dim params = ml.GetParameters()
             ' Mismatch is set when an argument does not fit. If it is still False after the
             ' loop, the overload fits.
@@ -119,7 +120,7 @@ Public MustInherit Class CrossAppDomainObject
             End If
         Next
 
-        For Each ml In (From x In Me.GetType.GetTypeInfo.GetMethods Where x.Name = name)
+        For Each ml In methods
             Dim params = ml.GetParameters()
 
             'Second pass - This time we'll try to marry up any overloads with MORE parameters and fill in the optional ones we ignored above.
