@@ -1486,7 +1486,7 @@ Imports System.Xml
     If StringIsEmpty(fileName) Then
       Return bytes.ToByteArray
     Else
-      WriteToFile(fileName, bytes)
+      System.IO.File.WriteAllBytes(fileName, bytes.ToByteArray)
       Return New Byte() {}
     End If
   End Function
@@ -2107,6 +2107,10 @@ Imports System.Xml
       XMLEatWhiteSpace(data, offset, True)
 
       While True
+        If offset >= data.Length Then
+          Throw New FormatException("The closing tag of " & node.Key & " is missing")
+        End If
+
         origOffset = offset
         typeName = XMLGetKey(data, origOffset)
 
@@ -2176,7 +2180,7 @@ Imports System.Xml
       End If
 
     Catch ex As Exception
-      offset = 0
+      Throw New Exception("Deserialization Exception", ex)
 
     End Try
 

@@ -244,9 +244,7 @@ Public Class VTreeTests
     Assert.Equal(Dump(tree), Dump(New VTree().Deserialize(sealedBytes, "s3cret")))
     Assert.Equal(Dump(tree), Dump(VTree.DeserializeString(tree.SerializeString(False, "s3cret"), "s3cret")))
 
-    Dim wrong As VTree = New VTree().Deserialize(sealedBytes, "guess")
-    Assert.Equal(0, wrong.Count)
-    Assert.Equal("", wrong.Key)
+    Assert.Throws(Of Exception)(Function() New VTree().Deserialize(sealedBytes, "guess"))
     Assert.Throws(Of Exception)(Function() VTree.DeserializeString(tree.SerializeString(False, "s3cret"), "guess"))
   End Sub
 
@@ -265,6 +263,8 @@ Public Class VTreeTests
       ' UTF-8 bytes carried two to a character of a string
       Dim utf8 As Byte() = Text.Encoding.UTF8.GetBytes(tree.SerializeXML & " ")
       Assert.Equal(Dump(tree), Dump(VTree.DeserializeString(Text.Encoding.Unicode.GetString(utf8, 0, utf8.Length And Not 1))))
+      ' a file that cannot be written
+      Assert.Throws(Of IO.DirectoryNotFoundException)(Function() tree.SerializeBinary(False, "", IO.Path.Combine(fileName & ".missing", "tree.bin")))
     Finally
       IO.File.Delete(fileName)
     End Try
@@ -293,10 +293,16 @@ Public Class VTreeTests
   End Sub
 
   <Fact>
-  Public Sub UnreadableInputGivesAnEmptyTree()
+  Public Sub UnknownInputGivesAnEmptyTreeAndBrokenInputAnError()
     Dim tree As VTree = Sample()
     tree.Deserialize(New Byte() {7, 7, 7, 7})
     Assert.Equal("()", Dump(tree))
-    Assert.Equal("()", Dump(New VTree(New Byte() {AscW("~"c), 0, 200, 0, 0, 0, 1})))
+    Assert.Throws(Of Exception)(Function() New VTree(New Byte() {AscW("~"c), 0, 200, 0, 0, 0, 1}))
+
+    ' cut short
+    Dim binary As Byte() = Sample().SerializeBinary
+    Assert.Throws(Of Exception)(Function() New VTree().Deserialize(binary.Take(binary.Length - 9).ToArray))
+    Dim xml As String = Sample().SerializeXML(False)
+    Assert.Throws(Of Exception)(Function() VTree.DeserializeString(xml.Substring(0, xml.LastIndexOf("</"))))
   End Sub
 End Class
