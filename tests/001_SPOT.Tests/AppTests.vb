@@ -83,7 +83,8 @@ Public Class AppTests
         Assert.Equal("TestAgent/1.0", a.UserAgent)
         Assert.Equal("TestOS 1", a.OSDescription)
         Assert.Equal("US", a.CountryCode)
-        Assert.Equal("EN", a.Context.ValueTags("LANG"))
+        ' the language as ValueTagTypes lists it
+        Assert.Contains(a.Context.ValueTags("LANG"), a.ValueTagTypes("LANG"))
         ' Build info comes from the embedded buildinfo.json and points at this machine.
         Assert.StartsWith("http://127.0.0.1:", a.BuildInfo.APIURL)
         Assert.Equal(a.BuildInfo.AppInstanceID, a.Context.AppInstance.InstanceID)

@@ -438,8 +438,8 @@ Namespace SPOT.Mobile.Client.AppFramework
                     Case Else
                         .ValueTags("DPI") = "2"
                 End Select
-                ' GetLanguageCode must not return Nothing, or ToUpper throws.
-                .ValueTags("LANG") = platformHandler.GetLanguageCode().ToUpper()
+                ' GetLanguageCode must not return Nothing, or ToLower throws.
+                .ValueTags("LANG") = platformHandler.GetLanguageCode().ToLower()
             End With
             newApp.Context = runtimeContext
             newApp.InitializeSettings()
