@@ -370,15 +370,16 @@ Public MustInherit Class App
     Public InitLock As New Object
 
     ''' <summary>
-    ''' The cache is Shared, so it is built once per AppDomain under double-checked locking.
+    ''' The cache is Shared, so it is built once per AppDomain under double-checked locking, and
+    ''' published only once it is filled.
     ''' </summary>
     Public Overridable Function GetResources() As ResourceCacheInfo
         If ResourceCache Is Nothing Then
             SyncLock InitLock
                 If ResourceCache Is Nothing Then
-                    ResourceCache = New ResourceCacheInfo
+                    Dim cache As New ResourceCacheInfo
 
-                    With ResourceCache
+                    With cache
                         .ResourceType = SettingsRootType.GetTypeInfo
                         .ResourceAssembly = .ResourceType.Assembly
                         .ResourcePrefix = .ResourceAssembly.GetName.Name.ToUpper
@@ -392,6 +393,7 @@ Public MustInherit Class App
 
                     End With
 
+                    ResourceCache = cache
                 End If
             End SyncLock
         End If

@@ -443,7 +443,7 @@ Public Module Extensions
     End Function
 
     ''' <summary>
-    ''' Attempts to return an enumerator instance based on a string that matches it's name.
+    ''' Attempts to return an enumerator instance based on a string that matches it's EnumMember value, or else it's name.
     ''' </summary>
     ''' <typeparam name="T"></typeparam>
     ''' <param name="target"></param>
@@ -455,10 +455,13 @@ Public Module Extensions
             Return Nothing
         Else
             Dim returnValue As T = Nothing
+            Dim field As FieldInfo = GetType(T).GetTypeInfo.DeclaredFields.FirstOrDefault(Function(f) f.IsStatic AndAlso String.Equals(f.GetAttribute(Of EnumMemberAttribute)?.Value, target))
 
-            ' This behaves the same as AsEnumFromName: TryParse matches names or numbers, not
-            ' EnumMember values. Failure yields the zero value of T.
-            If Not [Enum].TryParse(target, returnValue) Then
+            ' The member whose EnumMember value (as EnumValue gives it) is the target; else, as
+            ' AsEnumFromName, TryParse matches names or numbers. Failure yields the zero value of T.
+            If field IsNot Nothing Then
+                Return CType(field.GetValue(Nothing), T)
+            ElseIf Not [Enum].TryParse(target, returnValue) Then
                 Return Nothing
             Else
                 Return returnValue

@@ -108,6 +108,8 @@ Public Class StorageTests
         Dim script = target.Typed.Text.ValueAtLevel(ValueLevel.Device, Device, String.Empty)
         Assert.Equal("Return 1", script.ScriptText)
         Assert.Equal(records.Single(Function(r) r.ValueKind = "S").InstanceID, script.NodeInstanceID)
+        ' a record's kind code read back as the kind
+        Assert.Equal(ValueKind.Script, records.Single(Function(r) r.ValueKind = "S").ValueKind.AsEnumFromValue(Of ValueKind))
         Dim useRoot = target.Typed.Flag.ValueAtLevel(ValueLevel.Device, Device, String.Empty)
         Assert.Equal(ValueKind.UseRoot, useRoot.Kind)
         Assert.Equal(records.Single(Function(r) r.ValueKind = "D").InstanceID, useRoot.NodeInstanceID)
