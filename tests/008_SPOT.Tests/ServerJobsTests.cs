@@ -295,10 +295,12 @@ namespace SPOT.Mobile.Client.Core.Tests
         [Fact]
         public async Task Locker_banks_and_drop_off()
         {
+            _f.App.SPOTAPIManager.ClearCache();
             await LoginJane();
             var lockers = _f.App.Services.Locker;
+            // nothing cached yet: the server's banks
             var nearby = await Last<List<LockerBankEntry>>(h => lockers.GetLockerBanks(new GetLockerBanksParams
-                { RequestType = "Nearby", Latitude = 39.80, Longitude = -89.64, MaximumDistance = 2000, IncludeLockers = true }, h));
+                { RequestType = "Nearby", Latitude = 39.80, Longitude = -89.64, MaximumDistance = 2000, IncludeLockers = true }, h, CachePolicy.CachedOrActualData));
             var bank = nearby.Single();
             var free = bank.Lockers.First(u => !u.Occupied);
 

@@ -643,7 +643,12 @@ namespace SPOT.Mobile.Client.Core.Managers
                 {
                     var res = _db.KeyValuePairs.Get<System.Collections.Generic.List<CachedGetLockerBanksItem>>(RecordKeys.CachedGetLockerBanks);
 
-                    var cachedResult = res.HasValue ? Mapper.Map<GetLockerBanksReturnObject>(res.Value) : new GetLockerBanksReturnObject();
+                    if (!res.HasValue)
+                    {
+                        return null;
+                    }
+
+                    var cachedResult = Mapper.Map<GetLockerBanksReturnObject>(res.Value);
 
                     if (!args.IncludeDisabled)
                     {
