@@ -131,8 +131,17 @@ namespace SPOT.Mobile.Client.Android.Tests
             Device.Contacts.Clear();
             Device.Contacts.Add(("Ann Archer", "ann@example.test", null));
             Device.Contacts.Add(("Carl Cole", "carl@example.test", null));
-            _fixture.OpenAsJane<FreeCleaningActivity>();
+            _fixture.Set(LoginSteps.Settings.Views.Referral.CreditHidden, false);
+            try
+            {
+                _fixture.OpenAsJane<FreeCleaningActivity>();
+            }
+            finally
+            {
+                _fixture.Set(LoginSteps.Settings.Views.Referral.CreditHidden, null);
+            }
             Assert.Equal("JANE10", _fixture.Text("freecleaning_code"));
+            Assert.Equal("5.00", _fixture.Text("sCashCredit"));
             Assert.Contains("$10.00", _fixture.Text("freecleaning_text_info"));
             Device.Tap("btn_invite");
 

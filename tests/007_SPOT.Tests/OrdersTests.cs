@@ -87,6 +87,25 @@ namespace SPOT.Mobile.Client.Android.Tests
         }
 
         [Fact]
+        public void OnMyWay_StoreClosedAllWeekWithoutHolidays_ShowsItsHours()
+        {
+            _fixture.Restoring(() =>
+            {
+                var store = _fixture.Server.Data["Stores"].AsArray().Single(s => (string)s["StoreID"] == MainStreet);
+                foreach (var day in store["HoursOfOperationList"].AsArray())
+                {
+                    day["IsOpen"] = false;
+                }
+                store["HolidaySchedule"] = null;
+                OpenJanesReadyOrders();
+                _fixture.Device.Tap("button", 0);
+                _fixture.Device.Tap("btnOnMyWay");
+
+                Assert.Equal("Hours of Operation", _fixture.Text("txtTitle"));
+            });
+        }
+
+        [Fact]
         public void OnMyWay_WithoutACardOnFile_AsksForWhatTheCashCreditLeavesDue()
         {
             _fixture.Restoring(() =>

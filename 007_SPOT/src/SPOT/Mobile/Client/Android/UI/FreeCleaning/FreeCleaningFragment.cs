@@ -123,6 +123,7 @@ namespace SPOT.Mobile.Client.Android.UI.FreeCleaning
             _sReferralCode.Text = Model.ReferralCode;
             string caption = Settings.Views.Profile.RewardPointsCaption.Value;
             _sRewardsBalance.Text = string.Format(caption, ((int) Model.FBPoints).ToString("D"));
+            _sCashCredit.Text = Model.CashCreditBalance.ToString("0.00");
         }
 
         private void BtnInviteOnClick(object sender, EventArgs eventArgs)

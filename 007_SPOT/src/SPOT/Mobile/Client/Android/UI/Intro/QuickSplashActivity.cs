@@ -47,6 +47,7 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
     public class QuickSplashActivity : AppCompatActivity
     {
         private Timer timer;
+        private Task firebaseIntentTask = Task.CompletedTask;
 
         private VELRENIAApp      VELRENIAApp   => AndroidApp.VELRENIAApp;
         private AppSettings Settings => AndroidApp.Settings;
@@ -57,7 +58,7 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
 
             if (Intent.Extras != null && Intent.Extras.ContainsKey("velrenia_action") && AndroidApp.VELRENIAApp != null)
             {
-                HandleFirebaseIntent();
+                firebaseIntentTask = HandleFirebaseIntent();
             }
 
             System.Net.ServicePointManager.Expect100Continue    = true;
@@ -106,7 +107,7 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
             InitializeApp();
         }
 
-        private async void HandleFirebaseIntent()
+        private async Task HandleFirebaseIntent()
         {
             bool isAuthenticated       = false;
 
@@ -208,6 +209,9 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
             {
                 signUpPreference.Clear();
             }
+            // A push's screen opens first; the splash goes on only where the push opened none.
+            await firebaseIntentTask;
+            if (IsFinishing) return;
             OpenFirstScreen();
         }
 

@@ -261,7 +261,7 @@ namespace SPOT.Mobile.Client.Android.UI.OnMyWay
                                     }
                                     else
                                     {
-                                        StoresHoursDialog.CreateDialog(_store.HoursOfOperationList, _store.HolidaySchedule.Entries, Context, FragmentWithContextProperty.Settings.Views.OnMyWay.StoreIsAboutToCloseTitle.Value, message, new DialogHelper.DialogHelperButtonArgs(
+                                        StoresHoursDialog.CreateDialog(_store.HoursOfOperationList, _store.HolidaySchedule?.Entries, Context, FragmentWithContextProperty.Settings.Views.OnMyWay.StoreIsAboutToCloseTitle.Value, message, new DialogHelper.DialogHelperButtonArgs(
                                             FragmentWithContextProperty.Settings.Views.General.Buttons.ContinueButtonCaption.Value,
                                             async (o, dialog) =>
                                             {
@@ -350,7 +350,7 @@ namespace SPOT.Mobile.Client.Android.UI.OnMyWay
             }
             else
             {
-                StoresHoursDialog.CreateDialog(_store.HoursOfOperationList, _store.HolidaySchedule.Entries, Context, title, message, new DialogHelper.DialogHelperButtonArgs(
+                StoresHoursDialog.CreateDialog(_store.HoursOfOperationList, _store.HolidaySchedule?.Entries, Context, title, message, new DialogHelper.DialogHelperButtonArgs(
                 FragmentWithContextProperty.Settings.Views.General.Buttons.OKButtonCaption.Value,
                 (o, dialog) =>
                 {
