@@ -228,7 +228,7 @@ namespace SPOT.Mobile.Client.Android.UI.Intro
 
         private void OpenHomeScreen()
         {
-            // A push's screen is already open over Home.
+            // The splash may have been closed while the settings loaded (a push's screen is handled before).
             if (IsFinishing) return;
 
             VELRENIAApp.EventLogger.NotifyLogin(AndroidApp.VELRENIAApp.Services.Customer, "LOGIN_AUTO");
